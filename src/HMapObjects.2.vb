@@ -1,0 +1,5 @@
+Partial Public Class HMapObjects
+
+
+
+End Class

@@ -1,0 +1,3 @@
+Partial Class UC_HMapMainUI
+    Inherits System.Windows.Forms.UserControl
+End Class

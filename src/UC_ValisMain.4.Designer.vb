@@ -1,0 +1,63 @@
+Partial Class UC_ValisMain
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents Panel38 As System.Windows.Forms.Panel
+    Friend WithEvents Panel39 As System.Windows.Forms.Panel
+    Friend WithEvents Panel32 As System.Windows.Forms.Panel
+    Friend WithEvents Panel37 As System.Windows.Forms.Panel
+    Friend WithEvents Panel34 As System.Windows.Forms.Panel
+    Friend WithEvents Panel33 As System.Windows.Forms.Panel
+    Friend WithEvents Panel31 As System.Windows.Forms.Panel
+    Friend WithEvents Panel36 As System.Windows.Forms.Panel
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Panel35 As System.Windows.Forms.Panel
+    Friend WithEvents Panel48 As System.Windows.Forms.Panel
+    Friend WithEvents Panel42 As System.Windows.Forms.Panel
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Panel43 As System.Windows.Forms.Panel
+    Friend WithEvents SPLIT03a_CreateEditVertical As System.Windows.Forms.Splitter
+    Friend WithEvents PAN03a_CreateEditRight As System.Windows.Forms.Panel
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CMD_GisLayer_OnOff As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents PAN04_PlotFunctions As System.Windows.Forms.Panel
+    Friend WithEvents L_04_PlotFunctions As System.Windows.Forms.Label
+    Friend WithEvents CMD_DwgTemplate_Select As System.Windows.Forms.Button
+    Friend WithEvents Panel8 As System.Windows.Forms.Panel
+    Friend WithEvents COMB04_PlotTemplate As System.Windows.Forms.ComboBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents CMD_DwgTemplateLayouts_Refresh As System.Windows.Forms.Button
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents COMB04_PlotTemplateLayouts As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents COMB04_PlotPlaFiles As System.Windows.Forms.ComboBox
+    Friend WithEvents CHK_04_PanVisible_PlotFunctions As System.Windows.Forms.CheckBox
+    Friend WithEvents CMD_PlaFiles_Refresh As System.Windows.Forms.Button
+    Friend WithEvents CMD_DwgTemplateLayouts_Import As System.Windows.Forms.Button
+    Friend WithEvents CMD_PlaFiles_AssignToViewport As System.Windows.Forms.Button
+    Friend WithEvents CMD_GisDataRemoveFromGeom As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents CMD_02_NewFile_Create As System.Windows.Forms.Button
+    Friend WithEvents Panel14 As System.Windows.Forms.Panel
+    Friend WithEvents COMB_02_NewTemplateFile As System.Windows.Forms.ComboBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Panel17 As System.Windows.Forms.Panel
+    Friend WithEvents COMB_02_QueryFunction As System.Windows.Forms.ComboBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents CMD_02_QueryFunction_Execute As System.Windows.Forms.Button
+    Friend WithEvents TXT_02_QueryFilter_Value As System.Windows.Forms.TextBox
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Panel18 As System.Windows.Forms.Panel
+    Friend WithEvents COMB_02_QryFilterTablename As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel19 As System.Windows.Forms.Panel
+    Friend WithEvents COMB_ValisMassStab As System.Windows.Forms.ComboBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+
+End Class
