@@ -1,10 +1,10 @@
 Option Strict On
 Option Explicit On
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.Geometry
 
 Imports TORTERIO.TORTERIOAcadTextLesbar
 Imports TORTERIO.TORTERIOTools
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports Bricscad.ApplicationServices
 
 ''' <summary>
 ''' Names and settings shared across the add-in, plus cached lookups of the symbol folder and its

@@ -1,12 +1,12 @@
 Imports System.Runtime
 Imports TORTERIO.TORTERIOAcadConn
-Imports Autodesk
-Imports Autodesk.AutoCAD
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.Colors
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.ApplicationServices.DocumentExtension
+Imports Bricscad
+Imports Teigha
+Imports Teigha.Geometry
+Imports Teigha.Colors
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Bricscad.ApplicationServices.DocumentExtension
 Imports Microsoft.VisualBasic.DateAndTime
 
 ''' <summary>
@@ -35,10 +35,10 @@ Public Class DwgConnect
                                     ByVal outputErrMsg As Boolean) As Integer()
         Dim resCount(1) As Integer
         Dim initMaxMsgId As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID
-        Dim AcadDocMdiActive As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
-        Dim AcadDocLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
+        Dim AcadDocMdiActive As Bricscad.ApplicationServices.Document = Nothing
+        Dim AcadDocLock As Bricscad.ApplicationServices.DocumentLock = Nothing
         Try
-            AcadDocMdiActive = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+            AcadDocMdiActive = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             If AcadDocMdiActive.Database IsNot Nothing Then
                 ' Changing the database from outside a command needs a document lock. Finally
                 ' releases it on every path.
@@ -151,7 +151,7 @@ Public Class DwgConnect
                                             ' resCount(1) stays 0.
                                             If Not GisOnly Then
                                                 For Each geomItem As vGisGeomBase In geomList
-                                                    Dim dispRepObjIDs As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = geomItem.createDispRepEnts(AcadDocDB, TrAct, lay, ScaleCodeStr, geomRegenPass)
+                                                    Dim dispRepObjIDs As Teigha.DatabaseServices.ObjectIdCollection = geomItem.createDispRepEnts(AcadDocDB, TrAct, lay, ScaleCodeStr, geomRegenPass)
                                                     If dispRepObjIDs IsNot Nothing Then
                                                         resCount(1) += dispRepObjIDs.Count
                                                         geomCount2 += dispRepObjIDs.Count
@@ -222,9 +222,9 @@ Public Class DwgConnect
     ''' Appends all IDs of SourceColl to DestColl, which must not be Nothing. A Nothing source is
     ''' ignored, and duplicates are not filtered.
     ''' </summary>
-    Friend Shared Sub addToColl(ByRef DestColl As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection, ByRef SourceColl As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection)
+    Friend Shared Sub addToColl(ByRef DestColl As Teigha.DatabaseServices.ObjectIdCollection, ByRef SourceColl As Teigha.DatabaseServices.ObjectIdCollection)
         If SourceColl IsNot Nothing Then
-            For Each ObjItem As Autodesk.AutoCAD.DatabaseServices.ObjectId In SourceColl
+            For Each ObjItem As Teigha.DatabaseServices.ObjectId In SourceColl
                 DestColl.Add(ObjItem)
             Next
         End If
@@ -350,7 +350,7 @@ Public Class DwgConnect
                 Dim LayOutId As ObjectId = TORTERIOAcLayout.createLayout(AcadDocDB, layOutName, layOutPlotterConfigName, layOutPaperName, False, True)
                 If LayOutId.IsValid Then
                     Dim LayOutPS As Layout = TrAct.GetObject(LayOutId, OpenMode.ForRead)
-                    Autodesk.AutoCAD.DatabaseServices.LayoutManager.Current.CurrentLayout = LayOutPS.LayoutName
+                    Teigha.DatabaseServices.LayoutManager.Current.CurrentLayout = LayOutPS.LayoutName
                     Dim LayOutBlockR As BlockTableRecord = TrAct.GetObject(LayOutPS.BlockTableRecordId, OpenMode.ForWrite)
                     Me.pLayoutBlDefID = LayOutPS.BlockTableRecordId
 
@@ -430,7 +430,7 @@ Public Class DwgConnect
                     'Draw in LAYOUT BLOCK (first viewport)
                     'transform from original coords to viewport aware coords (Titleblock = 0,0)
 
-                    Dim VectToCadOrig As New Autodesk.AutoCAD.Geometry.Vector3d(-Me.pPlaInfoView_TitleblockBorder.pX, -Me.pPlaInfoView_TitleblockBorder.pY, 0)
+                    Dim VectToCadOrig As New Teigha.Geometry.Vector3d(-Me.pPlaInfoView_TitleblockBorder.pX, -Me.pPlaInfoView_TitleblockBorder.pY, 0)
                     ' Moves Ent itself. Example: with the title block at pX=1000, pY=500, a vertex
                     ' at (1200, 650) ends up at (200, 150) on the sheet.
                     Ent.TransformBy(Geometry.Matrix3d.Displacement(VectToCadOrig))
@@ -449,8 +449,8 @@ Public Class DwgConnect
             End Select
 
             ' Only objects whose exact type is Hatch are checked, not derived types.
-            If Ent.GetType.Equals(GetType(Autodesk.AutoCAD.DatabaseServices.Hatch)) Then
-                Dim Hatch As Autodesk.AutoCAD.DatabaseServices.Hatch = CType(Ent, Autodesk.AutoCAD.DatabaseServices.Hatch)
+            If Ent.GetType.Equals(GetType(Teigha.DatabaseServices.Hatch)) Then
+                Dim Hatch As Teigha.DatabaseServices.Hatch = CType(Ent, Teigha.DatabaseServices.Hatch)
                 ' "SOLID", "*SOLID" and "_solid" all compare equal after removing asterisks and
                 ' underscores and ignoring case.
                 If Hatch.PatternName.ToUpper.Replace("*", "").Replace("_", "") = "SOLID" Then
@@ -470,7 +470,7 @@ Public Class DwgConnect
         Public Function addBlockRef(ByRef TrAct As Transaction,
                                     ByRef ModSP As BlockTableRecord,
                                     ByVal ValisValue_PLAN As Integer,
-                                    ByVal Pnt As Autodesk.AutoCAD.Geometry.Point3d,
+                                    ByVal Pnt As Teigha.Geometry.Point3d,
                                     ByVal BlockName As String,
                                     ByVal Scale As Double,
                                     ByVal Rot As Double,
@@ -489,11 +489,11 @@ Public Class DwgConnect
                     Dim BTDef As BlockTableRecord = TrAct.GetObject(Me.pLayoutBlDefID, OpenMode.ForWrite)
                     ' Same shift as addEntity, with Z set to 0 on the sheet. Example: pX=1000,
                     ' pY=500 and Pnt (1200, 650, 3) give (200, 150, 0).
-                    Dim InsPnt As New Autodesk.AutoCAD.Geometry.Point3d(Pnt.X - Me.pPlaInfoView_TitleblockBorder.pX,
+                    Dim InsPnt As New Teigha.Geometry.Point3d(Pnt.X - Me.pPlaInfoView_TitleblockBorder.pX,
                                                                         Pnt.Y - Me.pPlaInfoView_TitleblockBorder.pY,
                                                                         0)
 
-                    Dim InsScale As New Autodesk.AutoCAD.Geometry.Scale3d(Scale)
+                    Dim InsScale As New Teigha.Geometry.Scale3d(Scale)
                     Dim insObjID As ObjectId
                     insObjID = TORTERIOAcTools.BlockRefInsert(TrAct, BTDef, BlockName,
                                                          InsPnt,
@@ -501,7 +501,7 @@ Public Class DwgConnect
                     If insObjID.IsValid Then resObjID = insObjID
                 Case 3
                     'Draw in MODEL-SPACE BLOCk
-                    Dim InsScale As New Autodesk.AutoCAD.Geometry.Scale3d(Scale * (1000 / Me.pPlaInfoView_DataBorder.pMaßstabsZahl))
+                    Dim InsScale As New Teigha.Geometry.Scale3d(Scale * (1000 / Me.pPlaInfoView_DataBorder.pMaßstabsZahl))
                     Dim insObjID As ObjectId
                     insObjID = TORTERIOAcTools.BlockRefInsert(TrAct, ModSP, BlockName,
                                                          Pnt,
@@ -627,17 +627,17 @@ Public Class DwgConnect
             Raster = 8
         End Enum
 
-        Public MustOverride Function createGisBaseEnt(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                                                      ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                                      ByRef ModSP As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
+        Public MustOverride Function createGisBaseEnt(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                                                      ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                                                      ByRef ModSP As Teigha.DatabaseServices.BlockTableRecord,
                                                       ByRef Layout As ValisLayout,
                                                       ByRef RowData As System.Data.DataRow,
-                                                      ByRef RowGraphic As System.Data.DataRow) As Autodesk.AutoCAD.DatabaseServices.ObjectId
-        Public MustOverride Function createDispRepEnts(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                                                       ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
+                                                      ByRef RowGraphic As System.Data.DataRow) As Teigha.DatabaseServices.ObjectId
+        Public MustOverride Function createDispRepEnts(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                                                       ByRef TrAct As Teigha.DatabaseServices.Transaction,
                                                        ByRef Layout As ValisLayout,
                                                        ByVal ScaleCodeStr As String,
-                                                       ByVal geomRegenPass As Integer) As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+                                                       ByVal geomRegenPass As Integer) As Teigha.DatabaseServices.ObjectIdCollection
 
         Public Sub New(ByRef RowData As System.Data.DataRow,
                        ByVal geomType As geomValisType,
@@ -663,7 +663,7 @@ Public Class DwgConnect
         ''' and "ValisGisBaseData" from the data row. Assigning XData replaces only the data of the
         ''' application names in the buffer, so the second assignment keeps the first group.
         ''' </summary>
-        Friend Function addGisGeomEED(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction) As Boolean
+        Friend Function addGisGeomEED(ByRef TrAct As Teigha.DatabaseServices.Transaction) As Boolean
             Dim res As Boolean = False
             Dim RowD As DataRow = Me.pRowData
             Dim RowG As DataRow = Me.pRowGraphic
@@ -726,8 +726,8 @@ Public Class DwgConnect
         ''' layer for the graphic row, or on layer "0" when no layer could be created. Without a
         ''' graphic row the layer is left as it was.
         ''' </summary>
-        Friend Function setDispRepEnt_Defaults(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                               ByVal DispRepObjID As Autodesk.AutoCAD.DatabaseServices.ObjectId,
+        Friend Function setDispRepEnt_Defaults(ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                                               ByVal DispRepObjID As Teigha.DatabaseServices.ObjectId,
                                                ByRef RowData As DataRow,
                                                ByRef RowGraphic As DataRow) As Boolean
             Dim res As Boolean = False
@@ -818,10 +818,10 @@ Public Class DwgConnect
         ''' color 254, not plotted and frozen in new viewports. freezeGisBaseLayers finds it by this
         ''' name. The LAYER column of the data row wins over that of the graphic row.
         ''' </summary>
-        Friend Function createGisGeomBaseLayer(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                                               ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
+        Friend Function createGisGeomBaseLayer(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                                               ByRef TrAct As Teigha.DatabaseServices.Transaction,
                                                ByRef RowData As System.Data.DataRow,
-                                               ByRef RowGraphic As System.Data.DataRow) As Autodesk.AutoCAD.DatabaseServices.ObjectId
+                                               ByRef RowGraphic As System.Data.DataRow) As Teigha.DatabaseServices.ObjectId
             Dim extPart As String = "_" & RowData.Table.TableName & "_"
             Dim ValisLayerNr As Integer = -1
             If RowData IsNot Nothing AndAlso RowData.Table.Columns.Contains("LAYER") Then
@@ -837,8 +837,8 @@ Public Class DwgConnect
         ''' SEGMENT_ID, or one from the table type. Only valid items are returned, and each gets its
         ''' XData.
         ''' </summary>
-        Public Shared Function createGisGeomBaseEntity(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                                                       ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
+        Public Shared Function createGisGeomBaseEntity(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                                                       ByRef TrAct As Teigha.DatabaseServices.Transaction,
                                                        ByRef ModSP As BlockTableRecord,
                                                        ByRef Layout As ValisLayout,
                                                        ByRef RowData As DataRow,
@@ -989,13 +989,13 @@ Public Class DwgConnect
 
 #Region "GisBase Entities"
     Public Class vGisPoint : Inherits vGisGeomBase
-        Private pPnt As Autodesk.AutoCAD.Geometry.Point3d
+        Private pPnt As Teigha.Geometry.Point3d
         Private pRotCAD As Double = 0
         Private pScale As Double = 1
 
-        Public Sub New(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                       ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                       ByRef ModSp As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
+        Public Sub New(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                       ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                       ByRef ModSp As Teigha.DatabaseServices.BlockTableRecord,
                        ByRef Layout As ValisLayout,
                        ByRef RowData As DataRow,
                        ByVal Index As Integer,
@@ -1170,7 +1170,7 @@ Public Class DwgConnect
         ''' <summary>
         ''' Returns the base entity as a block reference, or Nothing when no base entity exists.
         ''' </summary>
-        Public Function getGisBaseEnt(ByRef TrAct As Transaction, ByVal OpenMode As Autodesk.AutoCAD.DatabaseServices.OpenMode) As Autodesk.AutoCAD.DatabaseServices.BlockReference
+        Public Function getGisBaseEnt(ByRef TrAct As Transaction, ByVal OpenMode As Teigha.DatabaseServices.OpenMode) As Teigha.DatabaseServices.BlockReference
             Dim Blockref As BlockReference = Nothing
             If Me.pGeomObjID.IsValid Then Blockref = TrAct.GetObject(Me.pGeomObjID, OpenMode)
             Return Blockref
@@ -1183,9 +1183,9 @@ Public Class DwgConnect
     ''' was created.
     ''' </summary>
     Public Class vGisLine : Inherits vGisGeomBase
-        Public Sub New(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                       ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                       ByRef ModSp As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
+        Public Sub New(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                       ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                       ByRef ModSp As Teigha.DatabaseServices.BlockTableRecord,
                        ByRef Layout As ValisLayout,
                        ByRef RowData As DataRow,
                        ByRef SegmentRows() As DataRow,
@@ -1213,7 +1213,7 @@ Public Class DwgConnect
             End If
 
         End Sub
-        Public Overrides Function createGisBaseEnt(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef ModSP As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord, ByRef Layout As ValisLayout, ByRef RowData As System.Data.DataRow, ByRef RowGraphic As System.Data.DataRow) As Autodesk.AutoCAD.DatabaseServices.ObjectId
+        Public Overrides Function createGisBaseEnt(ByRef AcadDocDB As Teigha.DatabaseServices.Database, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef ModSP As Teigha.DatabaseServices.BlockTableRecord, ByRef Layout As ValisLayout, ByRef RowData As System.Data.DataRow, ByRef RowGraphic As System.Data.DataRow) As Teigha.DatabaseServices.ObjectId
             Dim resObjId As ObjectId = ObjectId.Null
         End Function
 
@@ -1248,9 +1248,9 @@ Public Class DwgConnect
     End Class
 
     Public Class vGisPolygon : Inherits vGisGeomBase
-        Public Sub New(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                       ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                       ByRef ModSp As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
+        Public Sub New(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                       ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                       ByRef ModSp As Teigha.DatabaseServices.BlockTableRecord,
                        ByRef Layout As ValisLayout,
                        ByRef RowData As DataRow,
                        ByVal Index As Integer,
@@ -1275,11 +1275,11 @@ Public Class DwgConnect
                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error creating base geometry")
             End If
         End Sub
-        Public Overrides Function createGisBaseEnt(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef ModSP As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord, ByRef Layout As ValisLayout, ByRef RowData As System.Data.DataRow, ByRef RowGraphic As System.Data.DataRow) As Autodesk.AutoCAD.DatabaseServices.ObjectId
+        Public Overrides Function createGisBaseEnt(ByRef AcadDocDB As Teigha.DatabaseServices.Database, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef ModSP As Teigha.DatabaseServices.BlockTableRecord, ByRef Layout As ValisLayout, ByRef RowData As System.Data.DataRow, ByRef RowGraphic As System.Data.DataRow) As Teigha.DatabaseServices.ObjectId
             Dim resObjId As ObjectId = ObjectId.Null
         End Function
 
-        Private Function getVertexCollectionFromVerbindung(ByRef VerbindungRows() As DataRow, ByVal TablePrefix As String) As Autodesk.AutoCAD.Geometry.Point2dCollection
+        Private Function getVertexCollectionFromVerbindung(ByRef VerbindungRows() As DataRow, ByVal TablePrefix As String) As Teigha.Geometry.Point2dCollection
         End Function
 
         Public Overrides Function createDispRepEnts(ByRef AcadDocDB As Database,

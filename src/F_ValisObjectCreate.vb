@@ -1,6 +1,6 @@
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
 
 Public Class F_ValisObjectCreate
 
@@ -35,7 +35,7 @@ Public Class F_ValisObjectCreate
         Dim dlgMode As Boolean = pShowModal
         Dim dia As Form = pFormShared
         ' Shown modeless through AutoCAD, so the drawing stays usable while the form is open.
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(dia)
+        Bricscad.ApplicationServices.Application.ShowModelessDialog(dia)
       Else
         pFormShared.BringToFront()
       End If
@@ -70,28 +70,28 @@ Public Class F_ValisObjectCreate
         Dim scale As Double = AppGlobal.getDwgScale
         Dim btr As BlockTableRecord = TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite)
 
-        Dim createdObjects As New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+        Dim createdObjects As New Teigha.DatabaseServices.ObjectIdCollection
 
         ' The creation type is chosen by the full type name of the property grid's object. The
         ' transaction is committed only when the matching doAction returns a collection.
         Dim vTypeName As String = UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject.GetType.FullName
         If vTypeName = GetType(HMapValis2.HMapValis_GisPoint.creationProperties).FullName Then
           Dim mySelection As HMapValis2.HMapValis_GisPoint.creationProperties = UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject
-          Dim rv As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
+          Dim rv As Teigha.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
           If rv IsNot Nothing Then
             createdObjects = rv
             errorInWork = True
           End If
         ElseIf vTypeName = GetType(HMapValis2.HMapValis_GisLine.creationProperties).FullName Then
           Dim mySelection As HMapValis2.HMapValis_GisLine.creationProperties = UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject
-          Dim rv As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
+          Dim rv As Teigha.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
           If rv IsNot Nothing Then
             createdObjects = rv
             errorInWork = True
           End If
         ElseIf vTypeName = GetType(HMapValis2.HMapValis_GisBeschriftung.creationProperties).FullName Then
           Dim mySelection As HMapValis2.HMapValis_GisBeschriftung.creationProperties = UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject
-          Dim rv As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
+          Dim rv As Teigha.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
           If rv IsNot Nothing Then
             createdObjects = rv
             errorInWork = True

@@ -16,7 +16,7 @@ Public Class F_ValisObjectTypeSelect
 
     '' Modaler Dialog:
       Dim vDialogResult As System.Windows.Forms.DialogResult
-    vDialogResult = Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(myBox)
+    vDialogResult = Bricscad.ApplicationServices.Application.ShowModalDialog(myBox)
 
     If vDialogResult = System.Windows.Forms.DialogResult.OK Then
       If myBox.LSTBox.SelectedItem IsNot Nothing Then

@@ -7,15 +7,15 @@ Imports TORTERIO.TORTERIOTypeDescriptor
 Imports TORTERIO.HMap.HMapObjects
 Imports TORTERIO.HMap.HMapSymbols
 
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Geometry = Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Geometry = Teigha.Geometry
 Imports Oracle.DataAccess.Client
-Imports Autodesk.AutoCAD.Colors
+Imports Teigha.Colors
 Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports System.IO
 
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports Bricscad.ApplicationServices
 
 Partial Public Class HMapClassesAG
 
@@ -82,7 +82,7 @@ Partial Public Class HMapClassesAG
             Dim basePoint As Geometry.Point3d
 
             Try
-                AcDocument = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                AcDocument = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                 Call TORTERIOAcConn.AcSetFocus()
 
                 If TORTERIOAcTools.getPoint(AcDocument.Editor, vbCr & "Punkt 1 zeigen: ", Punkt1) Then
@@ -388,7 +388,7 @@ Partial Public Class HMapClassesAG
             Dim AcDocumentLock As DocumentLock = Nothing
             Dim Trans As Transaction = Nothing
             Try
-                AcDocument = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                AcDocument = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                 If AcDocument.Database IsNot Nothing Then
                     AcDocumentLock = AcDocument.LockDocument
                     Trans = AcDocument.Database.TransactionManager.StartTransaction

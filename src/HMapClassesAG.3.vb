@@ -1,16 +1,16 @@
 Imports System.ComponentModel
 Imports System.IO
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Runtime
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Runtime
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports TORTERIO.TORTERIOTools.TORTERIODateTimeTools
 
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcConn
-Imports ACAD = Autodesk.AutoCAD.ApplicationServices.Core.Application
+Imports ACAD = Bricscad.ApplicationServices.Application
 Imports System.Windows.Forms
 Imports TORTERIO.HMap.HMapLoad
 Imports System.ComponentModel.TypeConverter
@@ -481,7 +481,7 @@ Partial Public Class HMapClassesAG
 
 
                 End If
-            Catch AcEx As Autodesk.AutoCAD.Runtime.Exception
+            Catch AcEx As Teigha.Runtime.Exception
                 MessageAdd2("AutoCAD-Fehler aufgetreten:", AcEx)
             Catch ex As System.Exception
                 MessageAdd2("Unbekannter Fehler aufgetreten:", ex)

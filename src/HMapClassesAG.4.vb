@@ -1,8 +1,7 @@
-Imports Autodesk.AutoCAD.ApplicationServices.Core
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Bricscad.EditorInput
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.HMap.HMapObjects
 Imports TORTERIO.HMap.HMapSymbols
@@ -134,7 +133,7 @@ Partial Public Class HMapClassesAG
                 Dim allPntSelRes As PromptSelectionResult       '--> result of preselection
                 Dim allPntSelSet As SelectionSet                '--> list pf all points selected
                 Try
-                    doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                    doc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                     If doc.Database Is Nothing Then Exit Try
 
                     '--> first try to use preselected objects (implies selection)
@@ -362,7 +361,7 @@ Partial Public Class HMapClassesAG
             Dim doclock As DocumentLock = Nothing
             Dim trans As Transaction = Nothing
             Try
-                doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                doc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                 If doc.Database Is Nothing Then Exit Try
 
                 Dim yesNo As Boolean = False

@@ -4,10 +4,10 @@ Option Infer Off
 Imports System.ComponentModel
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOAcadConn
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
 
 
 Partial Public Class HMapClassesAG
@@ -26,11 +26,11 @@ Partial Public Class HMapClassesAG
             ' Remembers the last message ID so that only messages raised by this command are shown
             ' at the end.
             Dim StartMsg As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
-            Dim apDoc As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
+            Dim apDoc As Bricscad.ApplicationServices.Document = Nothing
             Dim lock As DocumentLock = Nothing
             Dim acTransi As Transaction = Nothing
             Try
-                apDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                apDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                 AppGlobal.setHMapSymbDrawOrder()
 
                 apDoc.Editor.UpdateScreen()
@@ -129,7 +129,7 @@ Partial Public Class HMapClassesAG
             ' Remembers the last message ID so that only messages raised by this command are shown
             ' at the end.
             Dim StartMsg As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
-            Dim apDoc As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
+            Dim apDoc As Bricscad.ApplicationServices.Document = Nothing
             Dim lock As DocumentLock = Nothing
             Dim acTransi As Transaction = Nothing
             Try
@@ -138,7 +138,7 @@ Partial Public Class HMapClassesAG
 
                 ' The settings were saved just above, so the chosen action is kept even if the
                 ' command fails after this point.
-                apDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                apDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
                 ' Only the exact string "PointToZ" selects point height. "PointTo0", an empty
                 ' setting or any unknown stored value all set the CAD Z to 0.
                 Dim moveToFilename As Boolean = pToElevAction = "PointToZ"
@@ -299,7 +299,7 @@ Partial Public Class HMapClassesAG
         End Property
 
         Function startCommand() As Boolean
-            Dim apDoc As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
+            Dim apDoc As Bricscad.ApplicationServices.Document = Nothing
             Try
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd2("Unbekannter Fehler aufgetreten:", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
@@ -454,7 +454,7 @@ Partial Public Class HMapClassesAG
             ' Remembers the last message ID so that only messages raised by this command are shown
             ' at the end.
             Dim StartMsg As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
-            Dim apDoc As Autodesk.AutoCAD.ApplicationServices.Document = Nothing
+            Dim apDoc As Bricscad.ApplicationServices.Document = Nothing
             Dim lock As DocumentLock = Nothing
             Dim acTransi As Transaction = Nothing
             Dim blnOK As Boolean = True
@@ -462,7 +462,7 @@ Partial Public Class HMapClassesAG
                 'Defaults speichern
                 saveAsDefaults()
 
-                apDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                apDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 
                 'Transaktion starten
                 acTransi = apDoc.Database.TransactionManager.StartTransaction

@@ -2,10 +2,10 @@ Option Strict On
 Option Explicit On
 Option Infer Off
 
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.EditorInput
+Imports Teigha.Geometry
+Imports Teigha.DatabaseServices
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
 
 Imports TORTERIO.TORTERIOAcadTools.TORTERIOAcAnonymousBlock
 
@@ -45,7 +45,7 @@ Partial Public Class HMapClassesAG
       Dim acDocLocked As DocumentLock = Nothing
       Dim acTransact As Transaction = Nothing
       Try
-        acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        acDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         interpolatePoints()
         acDoc.Editor.UpdateScreen()
       Catch ex As Exception
@@ -278,7 +278,7 @@ Partial Public Class HMapClassesAG
       Dim counter As Integer = 0
       Dim counterError As Integer = 0
       Try
-        acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        acDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         If acDoc.Database IsNot Nothing Then
           Dim objectIDs As New ObjectIdCollection
           'Get DBTEXT/MTEXT already selected...
@@ -448,7 +448,7 @@ Partial Public Class HMapClassesAG
         ' Defaults are saved before anything else, so the chosen underline option is kept even if
         ' the command later fails or is cancelled.
         saveAsDefaults()
-        acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        acDoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         If acDoc.Database IsNot Nothing Then
           acDocLocked = acDoc.LockDocument
           acTransact = acDoc.Database.TransactionManager.StartTransaction

@@ -4,8 +4,8 @@ Option Explicit On
 Imports System.ComponentModel
 Imports System.Diagnostics
 Imports System.Runtime.InteropServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports Microsoft.VisualBasic.Collection
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports TORTERIO.TORTERIOTools
@@ -21,9 +21,9 @@ Imports TORTERIO.TORTERIOAcadConn
 Imports TORTERIO.SketchGrid
 Imports TORTERIO.HMap.AppGlobal
 Imports TORTERIO.HMap.HMapClassesAG
-Imports Autodesk.AutoCAD.ApplicationServices.Core
-Imports Document = Autodesk.AutoCAD.ApplicationServices.Document
-Imports DocumentLock = Autodesk.AutoCAD.ApplicationServices.DocumentLock
+Imports Bricscad.ApplicationServices
+Imports Document = Bricscad.ApplicationServices.Document
+Imports DocumentLock = Bricscad.ApplicationServices.DocumentLock
 
 Partial Public Class HMapClassesAG
     Partial Public Class AGTextUnderline

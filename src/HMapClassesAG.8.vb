@@ -1,11 +1,11 @@
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD
+Imports Teigha.Runtime
+Imports Teigha
 Imports TORTERIO.TORTERIOTools
 Imports System.Windows.Forms
 

@@ -2,8 +2,8 @@ Option Explicit On
 
 Imports System.ComponentModel
 
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Teigha.Geometry
 
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 

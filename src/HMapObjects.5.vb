@@ -7,9 +7,6 @@ Imports Bricscad.EditorInput
 Imports Teigha.Runtime
 Imports Bricscad.Runtime
 #Else
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Runtime
 #End If
 
 Partial Public Class HMapObjects

@@ -3,9 +3,9 @@ Imports TORTERIO.TORTERIOAcadConn
 Imports TORTERIO.TORTERIOGisConn
 Imports TORTERIO.TORTERIODkmTools
 Imports TORTERIO.HMap.HMapValis2
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
 
 
 Partial Public Class HMapValis2

@@ -1,11 +1,11 @@
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.EditorInput
+Imports Teigha.DatabaseServices
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
 Imports Autodesk.Windows
-Imports Autodesk.AutoCAD.Runtime
+Imports Teigha.Runtime
 Imports System.Runtime.InteropServices
-Imports Autodesk.AutoCAD.Colors
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.Colors
+Imports Teigha.Geometry
 Imports TORTERIOTools = TORTERIO.TORTERIOTools
 Imports TORTERIOAcConn = TORTERIO.TORTERIOAcadConn.TORTERIOAcConn
 Imports TORTERIOAcTools = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools

@@ -1,13 +1,13 @@
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Colors
-Imports Autodesk.AutoCAD.ApplicationServices.Application
+Imports Teigha.Runtime
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.Colors
+Imports Bricscad.ApplicationServices.Application
 Imports System.Xml.Serialization
-Imports Autodesk.AutoCAD.Windows
-Imports Autodesk.AutoCAD.Internal
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.Windows
+Imports Teigha.Internal
+Imports Teigha.Geometry
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOAcadConn
 
@@ -21,8 +21,8 @@ Partial Public Class HMapValis2
         ''' Creates the drawing entities for this point in DestSpace inside TrAct, as selected by
         ''' the Mode bits. It returns False only when an exception occurred.
         ''' </summary>
-        Public Overrides Function drawDispRepObj(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                                    ByRef DestSpace As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
+        Public Overrides Function drawDispRepObj(ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                                                    ByRef DestSpace As Teigha.DatabaseServices.BlockTableRecord,
                                                     ByVal DwgScale As Double) As Boolean
 
             Dim retValue As Boolean = True
@@ -57,8 +57,8 @@ Partial Public Class HMapValis2
                         If (Mode And 4) = 4 Then
                             Dim BlkIDCol As ObjectIdCollection = CSV_PKTDEF.createCadEnt(DestSpace.Database, TrAct, Me, DwgScale.ToString)
                             If (BlkIDCol IsNot Nothing) AndAlso ((BlkIDCol.Count > 0)) Then
-                                For Each tmpBlkID As Autodesk.AutoCAD.DatabaseServices.ObjectId In BlkIDCol
-                                    Dim tmpPointObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = TrAct.GetObject(tmpBlkID, OpenMode.ForWrite)
+                                For Each tmpBlkID As Teigha.DatabaseServices.ObjectId In BlkIDCol
+                                    Dim tmpPointObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(tmpBlkID, OpenMode.ForWrite)
 
                                     ' Each entity returned by createCadEnt gets the EED, not just
                                     ' the first. That way every piece can be matched back to this
@@ -89,15 +89,15 @@ Partial Public Class HMapValis2
                     ' text codes Pnr_Code and Hoehe_Code.
                     If CSV_TYP IsNot Nothing Then
 
-                        Dim AcadDBCurrLayer As Autodesk.AutoCAD.DatabaseServices.ObjectId = DestSpace.Database.Clayer
-                        Dim ScaleVec As New Autodesk.AutoCAD.Geometry.Scale3d(1.0)
+                        Dim AcadDBCurrLayer As Teigha.DatabaseServices.ObjectId = DestSpace.Database.Clayer
+                        Dim ScaleVec As New Teigha.Geometry.Scale3d(1.0)
                         Dim tmpPointObjID As New ObjectId
                         'allfällig benötigte Texte erstellen
                         If (Mode And 1) = 1 AndAlso (Not IsDBNull(GisDbDataRow("NR"))) Then
-                            Dim tmpPointObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
+                            Dim tmpPointObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
 
                             'Nummer erstellen
-                            Dim myAttref As New Autodesk.AutoCAD.DatabaseServices.AttributeReference
+                            Dim myAttref As New Teigha.DatabaseServices.AttributeReference
                             myAttref.Position = tmpPointObj.Position
                             ' Height 1.0 remains only when no text definition exists for the code
                             ' and scale.
@@ -108,13 +108,13 @@ Partial Public Class HMapValis2
                                 ' Matrix3d.Rotation takes radians. Turning about the attribute's
                                 ' own position changes its angle without moving it, so the offset
                                 ' below still applies along X/Y.
-                                myAttref.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Rotation(RN, Autodesk.AutoCAD.Geometry.Vector3d.ZAxis, myAttref.Position))
+                                myAttref.TransformBy(Teigha.Geometry.Matrix3d.Rotation(RN, Teigha.Geometry.Vector3d.ZAxis, myAttref.Position))
                             End If
                             If XN <> 0 OrElse YN <> 0.0 Then
                                 ' Offsets are scaled by 1000, and ScaleVec is fixed at 1.0. For
                                 ' example, XN=0.5 and YN=-0.2 move the text by 500 and -200
                                 ' drawing units along the drawing axes.
-                                myAttref.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Displacement(New Autodesk.AutoCAD.Geometry.Vector3d(XN * ScaleVec.X * 1000, YN * ScaleVec.Y * 1000, 0.0)))
+                                myAttref.TransformBy(Teigha.Geometry.Matrix3d.Displacement(New Teigha.Geometry.Vector3d(XN * ScaleVec.X * 1000, YN * ScaleVec.Y * 1000, 0.0)))
                             End If
                             Dim CSV_TxtDef As ValisEnvironmentContent.EnvSettingsFileItem_TEXTTAB.Item = ValisEnvironmentContent.getTEXTDEF(CSV_TYP.Pnr_Code, DwgScale.ToString)
                             If CSV_TxtDef IsNot Nothing Then
@@ -129,18 +129,18 @@ Partial Public Class HMapValis2
 
                         'Höhenwert erstellen 
                         If (Mode And 2) = 2 AndAlso (Not IsDBNull(GisDbDataRow("Z"))) Then
-                            Dim tmpPointObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
+                            Dim tmpPointObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
 
-                            Dim myAttref As New Autodesk.AutoCAD.DatabaseServices.AttributeReference
+                            Dim myAttref As New Teigha.DatabaseServices.AttributeReference
                             myAttref.Position = tmpPointObj.Position
                             myAttref.Height = 1.0
                             myAttref.Tag = "HOEHE"
                             myAttref.TextString = GisDbDataRow("Z").ToString
                             If RH <> 0.0 Then
-                                myAttref.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Rotation(RH, Autodesk.AutoCAD.Geometry.Vector3d.ZAxis, myAttref.Position))
+                                myAttref.TransformBy(Teigha.Geometry.Matrix3d.Rotation(RH, Teigha.Geometry.Vector3d.ZAxis, myAttref.Position))
                             End If
                             If XH <> 0 OrElse YH <> 0.0 Then
-                                myAttref.TransformBy(Autodesk.AutoCAD.Geometry.Matrix3d.Displacement(New Autodesk.AutoCAD.Geometry.Vector3d(XH * ScaleVec.X * 1000, YH * ScaleVec.Y * 1000, 0.0)))
+                                myAttref.TransformBy(Teigha.Geometry.Matrix3d.Displacement(New Teigha.Geometry.Vector3d(XH * ScaleVec.X * 1000, YH * ScaleVec.Y * 1000, 0.0)))
                             End If
                             Dim CSV_TxtDef As ValisEnvironmentContent.EnvSettingsFileItem_TEXTTAB.Item = ValisEnvironmentContent.getTEXTDEF(CSV_TYP.Hoehe_Code, DwgScale.ToString)
                             If CSV_TxtDef IsNot Nothing Then
@@ -152,7 +152,7 @@ Partial Public Class HMapValis2
                         End If
 
                         If tmpPointObjID.IsValid Then
-                            Dim tmpPointObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
+                            Dim tmpPointObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
                             saveDispRepEED(TrAct, tmpPointObj, Me.GetType)
                             If ID < 0 Then
                                 'wenn neues objekt, muss Dummy ID gesetzt werden
@@ -193,22 +193,22 @@ Partial Public Class HMapValis2
         ''' Returns every drawing entity whose display-representation EED names GisTableName and
         ''' GisObjID. Erased and invalid ids are skipped.
         ''' </summary>
-        Public Shared Function findDispRepObjs(ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document,
-                                               ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
+        Public Shared Function findDispRepObjs(ByRef AcadDoc As Bricscad.ApplicationServices.Document,
+                                               ByRef TrAct As Teigha.DatabaseServices.Transaction,
                                                ByVal GisTableName As String,
                                                ByVal GisObjID As Integer,
-                                               ByVal OpenMode As Autodesk.AutoCAD.DatabaseServices.OpenMode) As Autodesk.AutoCAD.DatabaseServices.DBObjectCollection
+                                               ByVal OpenMode As Teigha.DatabaseServices.OpenMode) As Teigha.DatabaseServices.DBObjectCollection
 
 
-            Dim retColl As New Autodesk.AutoCAD.DatabaseServices.DBObjectCollection
+            Dim retColl As New Teigha.DatabaseServices.DBObjectCollection
 
             ' Every call scans all entities carrying the "ValisDispRep" application name, so the
             ' cost grows with the drawing, not with the number of matches.
-            Dim AcadObjSlt As Autodesk.AutoCAD.EditorInput.SelectionSet = TORTERIOAcTools.getSelectionSet_ByEEDAppName(AcadDoc.Editor, "ValisDispRep", False, "")
+            Dim AcadObjSlt As Bricscad.EditorInput.SelectionSet = TORTERIOAcTools.getSelectionSet_ByEEDAppName(AcadDoc.Editor, "ValisDispRep", False, "")
             If AcadObjSlt IsNot Nothing Then
-                For Each ent_id As Autodesk.AutoCAD.DatabaseServices.ObjectId In AcadObjSlt.GetObjectIds
+                For Each ent_id As Teigha.DatabaseServices.ObjectId In AcadObjSlt.GetObjectIds
                     If ent_id.IsValid AndAlso (Not ent_id.IsErased) Then
-                        Dim tmpEnt As Autodesk.AutoCAD.DatabaseServices.Entity = TrAct.GetObject(ent_id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                        Dim tmpEnt As Teigha.DatabaseServices.Entity = TrAct.GetObject(ent_id, Teigha.DatabaseServices.OpenMode.ForRead)
 
                         Dim foundGisTableName As String = ""
                         Dim foundGisTableID As Integer
@@ -220,7 +220,7 @@ Partial Public Class HMapValis2
                                 ' Only matching entities are upgraded to write. All of them are
                                 ' opened through TrAct, so the returned objects are usable only
                                 ' while that transaction is open.
-                                If OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite Then
+                                If OpenMode = Teigha.DatabaseServices.OpenMode.ForWrite Then
                                     ' The parameter named OpenMode hides the enum type, which is
                                     ' why the enum members are fully qualified in this method.
                                     tmpEnt.UpgradeOpen()
@@ -239,8 +239,8 @@ Partial Public Class HMapValis2
         ''' Copies DbData onto the drawing entities of the point with ID SegID. It returns False
         ''' only when that point's own save reports failure.
         ''' </summary>
-        Public Shared Function saveObjectDataToEntities(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database,
-                                                           ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
+        Public Shared Function saveObjectDataToEntities(ByRef AcadDocDB As Teigha.DatabaseServices.Database,
+                                                           ByRef TrAct As Teigha.DatabaseServices.Transaction,
                                                            ByRef DbData As HMapValis_DbData,
                                                            ByVal SegID As Integer,
                                                            ByVal SegType As Integer,
@@ -291,7 +291,7 @@ Partial Public Class HMapValis2
 
                 ' CType throws if Ent is not a BlockReference. The Catch below then reports it and
                 ' the method returns False.
-                Dim PointObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = CType(Ent, Autodesk.AutoCAD.DatabaseServices.BlockReference)
+                Dim PointObj As Teigha.DatabaseServices.BlockReference = CType(Ent, Teigha.DatabaseServices.BlockReference)
 
                 ' Double.ToString follows the current culture, so under a comma-decimal culture
                 ' 2600000.5 becomes "2600000,5". Replacing the comma restores the dot that SQL
@@ -651,8 +651,8 @@ Partial Public Class HMapValis2
             End Class
 
             Public Function doAction(ByRef AcadDocED As Editor,
-                                     ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                     ByRef DestSpace As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
+                                     ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                                     ByRef DestSpace As Teigha.DatabaseServices.BlockTableRecord,
                                      DwgScale As Double) As ObjectIdCollection
 
                 Dim RetIDs As New ObjectIdCollection

@@ -1,9 +1,9 @@
 Imports System.ComponentModel
 
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
 
 Imports TORTERIO.HMap.ValisEnvironmentContent
 Imports TORTERIO.HMap.AppConstants

@@ -1,8 +1,8 @@
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.EditorInput
-Imports acApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
+Imports Teigha.DatabaseServices
+Imports Bricscad.ApplicationServices
+Imports Teigha.Geometry
+Imports Bricscad.EditorInput
+Imports acApp = Bricscad.ApplicationServices.Application
 
 Partial Public Class HMapValis2
 
@@ -587,7 +587,7 @@ Partial Public Class HMapValis2
         ''' </summary>
         Public Overloads Shared Function findDispRepObjs(ByRef AcadDoc As Document, ByRef TrAct As Transaction,
                                        ByVal GisTableName As String, ByVal GisObjID As Integer,
-                                       ByVal OpenMode As OpenMode) As Autodesk.AutoCAD.DatabaseServices.DBObjectCollection
+                                       ByVal OpenMode As OpenMode) As Teigha.DatabaseServices.DBObjectCollection
             ' die zu diesem Punkt gehörenden Darstellungsobjekte finden,
             ' die Auswahl erfolgt in dem Eintrag 
             '   UID="T..., ID="..."
@@ -602,7 +602,7 @@ Partial Public Class HMapValis2
                 For tmpNr As Integer = 0 To TmpObjIDs.Length - 1
                     Dim TmpObjID As ObjectId = TmpObjIDs(tmpNr)
                     If TmpObjID.IsValid AndAlso TmpObjID.IsErased = False Then
-                        Dim tmpObj As Autodesk.AutoCAD.DatabaseServices.Entity = CType(TrAct.GetObject(TmpObjID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Entity)
+                        Dim tmpObj As Teigha.DatabaseServices.Entity = CType(TrAct.GetObject(TmpObjID, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Entity)
                         Dim DispRepAppName As String = ""
                         Dim TmpDispRepGisTab As String = ""
                         Dim tmpGisObjID As Integer
@@ -612,7 +612,7 @@ Partial Public Class HMapValis2
                             ' An object matches only if both the table name and the GIS ID match.
                             ' One ID can occur in several tables.
                             If GisTableName = TmpDispRepGisTab AndAlso GisObjID = tmpGisObjID Then
-                                If OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite Then
+                                If OpenMode = Teigha.DatabaseServices.OpenMode.ForWrite Then
                                     ' Objects are opened for read and upgraded only on request.
                                     ' Returned objects stay open in the caller's transaction.
                                     tmpObj.UpgradeOpen()

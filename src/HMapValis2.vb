@@ -1,4 +1,4 @@
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports Bricscad.ApplicationServices
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcConn
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 

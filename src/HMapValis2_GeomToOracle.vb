@@ -1,4 +1,4 @@
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.Geometry
 Imports HMapVerkDB2
 Imports HMapValisDbConnector
 
@@ -12,32 +12,32 @@ Public Class HMapValis2_GeomToOracle
   Private Const decimalSign As String = "."
 #End Region
   Public Class TORTERIOAcadElementExp
-    Public FromobjID As Autodesk.AutoCAD.DatabaseServices.ObjectId
+    Public FromobjID As Teigha.DatabaseServices.ObjectId
     Public pnts As Point3dCollection
     Public ChildPnts As List(Of Point3dCollection)
     Public acadType As String
-    Public AcadObject As Autodesk.AutoCAD.DatabaseServices.Entity
+    Public AcadObject As Teigha.DatabaseServices.Entity
     Public ID As String
     Public Area As Double = 0
     Public TYPE As String = ""
     Public rotation As Double = 0
     Public layer As String = ""
     Public Atts2Save As Specialized.NameValueCollection
-    Public Color As Autodesk.AutoCAD.Colors.Color
+    Public Color As Teigha.Colors.Color
     Public ParentBlock As TORTERIOAcadElementExp
     ''' <summary>
     ''' This constructor sets only the entity, layer and type. pnts, ChildPnts and FromobjID stay
     ''' unset, so such an element cannot go through convertCurveToOraObj.
     ''' </summary>
-    Sub New(ByVal AcadEnt As Autodesk.AutoCAD.DatabaseServices.Entity)
+    Sub New(ByVal AcadEnt As Teigha.DatabaseServices.Entity)
       Me.AcadObject = AcadEnt
       Me.layer = AcadEnt.Layer
       ' The namespace prefix is cut from the ToString text, so a full type name such as
-      ' "Autodesk.AutoCAD.DatabaseServices.Polyline" becomes "Polyline".
-      acadType = AcadEnt.ToString.Replace("Autodesk.AutoCAD.DatabaseServices.", "")
+      ' "Teigha.DatabaseServices.Polyline" becomes "Polyline".
+      acadType = AcadEnt.ToString.Replace("Teigha.DatabaseServices.", "")
     End Sub
 
-    Sub New(ByVal AcadEnt As Autodesk.AutoCAD.DatabaseServices.Entity, _
+    Sub New(ByVal AcadEnt As Teigha.DatabaseServices.Entity, _
             ByVal epnts As Point3dCollection, _
             ByVal echildPnts As List(Of Point3dCollection), _
             ByVal eID As String, _
@@ -46,12 +46,12 @@ Public Class HMapValis2_GeomToOracle
             ByVal tParentBlock As TORTERIOAcadElementExp)
 
       Me.FromobjID = AcadEnt.ObjectId
-      acadType = AcadEnt.ToString.Replace("Autodesk.AutoCAD.DatabaseServices.", "")
+      acadType = AcadEnt.ToString.Replace("Teigha.DatabaseServices.", "")
       Me.pnts = epnts
       Me.ChildPnts = echildPnts
       Me.ID = eID
       Me.AcadObject = AcadEnt
-      If TypeOf (AcadEnt) Is Autodesk.AutoCAD.DatabaseServices.Hatch Then
+      If TypeOf (AcadEnt) Is Teigha.DatabaseServices.Hatch Then
       End If
       Me.layer = elayer
       Me.Atts2Save = eatts2Save
@@ -60,7 +60,7 @@ Public Class HMapValis2_GeomToOracle
     Private Sub SetArea()
       Try
         ' Anything that is not a Hatch fails the cast and gets Area 0.
-        Area = CType(AcadObject, Autodesk.AutoCAD.DatabaseServices.Hatch).Area
+        Area = CType(AcadObject, Teigha.DatabaseServices.Hatch).Area
       Catch ex As Exception
         Area = 0
       End Try
@@ -106,17 +106,17 @@ Public Class HMapValis2_GeomToOracle
 #Enable Warning BC42016 ' Implizite Konvertierung von "Double" in "Decimal".
   End Function
 
-  Public Shared Function GeomToOraObj(ByVal TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByVal TORTERIOGeom As TORTERIOAcadElementExp) As TORTERIOSpatialItems.TORTERIOSpatialGeom
+  Public Shared Function GeomToOraObj(ByVal TrAct As Teigha.DatabaseServices.Transaction, ByVal TORTERIOGeom As TORTERIOAcadElementExp) As TORTERIOSpatialItems.TORTERIOSpatialGeom
     Dim ret As New TORTERIOSpatialItems.TORTERIOSpatialGeom
     Dim addID As Boolean = False
-    Dim acadObject As Autodesk.AutoCAD.DatabaseServices.Entity = TORTERIOGeom.AcadObject
+    Dim acadObject As Teigha.DatabaseServices.Entity = TORTERIOGeom.AcadObject
 
     ' Line must be tested before Curve. A Line is also a Curve and would otherwise take the
     ' pnts-based branch.
-    If TypeOf (acadObject) Is Autodesk.AutoCAD.DatabaseServices.Line Then
+    If TypeOf (acadObject) Is Teigha.DatabaseServices.Line Then
       ret = convertLineToOraObj(TrAct, acadObject)
 
-    ElseIf TypeOf (acadObject) Is Autodesk.AutoCAD.DatabaseServices.Polyline AndAlso addID Then
+    ElseIf TypeOf (acadObject) Is Teigha.DatabaseServices.Polyline AndAlso addID Then
       ' bei einer Linie aus einer Kartensoftware wird als ID ein Position angegeben. Dieser Punkt
       ' hat im Plan manchmal allerdings keinen Kontakt zur Geometrie.
       ' dadurch muss die Position als Ring-Punkt eingeflochten werden. Das wird an anderer Stelle
@@ -124,15 +124,15 @@ Public Class HMapValis2_GeomToOracle
 
       ret = convertPolyToOraObj(TrAct, acadObject, TORTERIOGeom.TYPE)
 #Disable Warning BC42016 ' Implizite Konvertierung von "Double" in "Decimal".
-    ElseIf TypeOf (acadObject) Is Autodesk.AutoCAD.DatabaseServices.Circle AndAlso addID Then
+    ElseIf TypeOf (acadObject) Is Teigha.DatabaseServices.Circle AndAlso addID Then
 
       ret = convertCircletoOraObj(TrAct, acadObject)
 #Enable Warning BC42016 ' Implizite Konvertierung von "Double" in "Decimal".
 
-    ElseIf TypeOf (acadObject) Is Autodesk.AutoCAD.DatabaseServices.Curve Then
+    ElseIf TypeOf (acadObject) Is Teigha.DatabaseServices.Curve Then
       ret = convertCurveToOraObj(TrAct, acadObject, TORTERIOGeom)
 
-    ElseIf TypeOf (acadObject) Is Autodesk.AutoCAD.DatabaseServices.DBPoint Then
+    ElseIf TypeOf (acadObject) Is Teigha.DatabaseServices.DBPoint Then
       ret = convertDbPointToOraObj(TrAct, acadObject)
 
 
@@ -146,8 +146,8 @@ Public Class HMapValis2_GeomToOracle
     Return ret
   End Function
 
-  Private Overloads Shared Function convertDbPointToOraObj(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                                           ByRef PointObj As Autodesk.AutoCAD.DatabaseServices.DBPoint) As TORTERIOSpatialItems.TORTERIOSpatialGeom
+  Private Overloads Shared Function convertDbPointToOraObj(ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                                                           ByRef PointObj As Teigha.DatabaseServices.DBPoint) As TORTERIOSpatialItems.TORTERIOSpatialGeom
 
     convertDbPointToOraObj = New TORTERIOSpatialItems.TORTERIOSpatialGeom
 #Disable Warning BC42016 ' Implizite Konvertierung von "Integer" in "Decimal".
@@ -166,8 +166,8 @@ Public Class HMapValis2_GeomToOracle
 
   End Function
 
-  Private Overloads Shared Function convertLineToOraObj(ByVal TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                                        ByVal LineObj As Autodesk.AutoCAD.DatabaseServices.Line) As TORTERIOSpatialItems.TORTERIOSpatialGeom
+  Private Overloads Shared Function convertLineToOraObj(ByVal TrAct As Teigha.DatabaseServices.Transaction,
+                                                        ByVal LineObj As Teigha.DatabaseServices.Line) As TORTERIOSpatialItems.TORTERIOSpatialGeom
 
     convertLineToOraObj = New TORTERIOSpatialItems.TORTERIOSpatialGeom
 
@@ -203,8 +203,8 @@ Public Class HMapValis2_GeomToOracle
   End Function
 
 
-  Private Overloads Shared Function convertPolyToOraObj(ByVal TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, _
-                                                        ByVal PLineObj As Autodesk.AutoCAD.DatabaseServices.Polyline, _
+  Private Overloads Shared Function convertPolyToOraObj(ByVal TrAct As Teigha.DatabaseServices.Transaction, _
+                                                        ByVal PLineObj As Teigha.DatabaseServices.Polyline, _
                                                         ByVal Type As String) As TORTERIOSpatialItems.TORTERIOSpatialGeom
 
     convertPolyToOraObj = New TORTERIOSpatialItems.TORTERIOSpatialGeom
@@ -237,8 +237,8 @@ Public Class HMapValis2_GeomToOracle
 
   End Function
 
-  Private Overloads Shared Function convertCircletoOraObj(ByVal TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction,
-                                                        ByVal CircleObj As Autodesk.AutoCAD.DatabaseServices.Circle) As TORTERIOSpatialItems.TORTERIOSpatialGeom
+  Private Overloads Shared Function convertCircletoOraObj(ByVal TrAct As Teigha.DatabaseServices.Transaction,
+                                                        ByVal CircleObj As Teigha.DatabaseServices.Circle) As TORTERIOSpatialItems.TORTERIOSpatialGeom
 
     convertCircletoOraObj = New TORTERIOSpatialItems.TORTERIOSpatialGeom
 
@@ -250,9 +250,9 @@ Public Class HMapValis2_GeomToOracle
 
     ' The three points are the left, bottom and top of the circle, e.g. center (10,20) with
     ' radius 5 gives (5,20), (10,15) and (10,25).
-    Dim P1 As New Autodesk.AutoCAD.Geometry.Point2d(CircleObj.Center.X - CircleObj.Radius, CircleObj.Center.Y)
-    Dim P2 As New Autodesk.AutoCAD.Geometry.Point2d(CircleObj.Center.X, CircleObj.Center.Y - CircleObj.Radius)
-    Dim P3 As New Autodesk.AutoCAD.Geometry.Point2d(CircleObj.Center.X, CircleObj.Center.Y + CircleObj.Radius)
+    Dim P1 As New Teigha.Geometry.Point2d(CircleObj.Center.X - CircleObj.Radius, CircleObj.Center.Y)
+    Dim P2 As New Teigha.Geometry.Point2d(CircleObj.Center.X, CircleObj.Center.Y - CircleObj.Radius)
+    Dim P3 As New Teigha.Geometry.Point2d(CircleObj.Center.X, CircleObj.Center.Y + CircleObj.Radius)
 
     Dim PolySdo As List(Of Double) = New List(Of Double)
     PolySdo.Add(P1.X)
@@ -272,8 +272,8 @@ Public Class HMapValis2_GeomToOracle
 
   End Function
 
-  Private Overloads Shared Function convertCurveToOraObj(ByVal TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, _
-                                                        ByVal CurveObj As Autodesk.AutoCAD.DatabaseServices.Curve,
+  Private Overloads Shared Function convertCurveToOraObj(ByVal TrAct As Teigha.DatabaseServices.Transaction, _
+                                                        ByVal CurveObj As Teigha.DatabaseServices.Curve,
                                                         TORTERIOGeom As TORTERIOAcadElementExp) As TORTERIOSpatialItems.TORTERIOSpatialGeom
     Dim ret As New TORTERIOSpatialItems.TORTERIOSpatialGeom
 
@@ -300,7 +300,7 @@ Public Class HMapValis2_GeomToOracle
     End If
 
 
-    Dim a_3dp3 As Autodesk.AutoCAD.Geometry.Point3dCollection = TORTERIOGeom.pnts
+    Dim a_3dp3 As Teigha.Geometry.Point3dCollection = TORTERIOGeom.pnts
     For i As Integer = 0 To a_3dp3.Count - 1
 
       xo.Add(a_3dp3(i).X)

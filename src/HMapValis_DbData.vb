@@ -1,14 +1,14 @@
 #If AcadVersion >= 20 Then
-Imports Autodesk.AutoCAD.Runtime
+Imports Teigha.Runtime
 #Else
-Imports Autodesk.AutoCAD.Interop
-Imports Autodesk.AutoCAD.Interop.Common
+Imports BricscadApp
+Imports BricscadDb
 #End If
 
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcConn
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging

@@ -9,7 +9,7 @@ Partial Public Class HMapValis2
         ''' Updates the label that belongs to this row's table and ID. Returns False when no such
         ''' label exists in the drawing.
         ''' </summary>
-        Public Shared Function updateGisObjProperties(ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef NewDbRow As DataRow, ByVal DwgScale As Double, ByVal sendErrMsg As Boolean) As Boolean
+        Public Shared Function updateGisObjProperties(ByRef AcadDoc As Bricscad.ApplicationServices.Document, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef NewDbRow As DataRow, ByVal DwgScale As Double, ByVal sendErrMsg As Boolean) As Boolean
             Dim ret As Boolean = False
             ' The row must have an "ID" column convertible to Integer. CInt throws on DBNull.
             Dim pGISObj As HMapValis_GisObjBase = HMapValis2.HMapValis_GisObjBase.findGisObj(AcadDoc, TrAct, NewDbRow.Table.TableName, CInt(NewDbRow.Item("ID")))
@@ -28,21 +28,21 @@ Partial Public Class HMapValis2
         ''' Prompts for one label block and returns it as a label object. Cancel, a rejected pick
         ''' and any exception all return Nothing, so the caller cannot tell them apart.
         ''' </summary>
-        Public Shared Function selectItemInModelspace(ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction) As HMapValis_GisBeschriftung
+        Public Shared Function selectItemInModelspace(ByRef AcadDoc As Bricscad.ApplicationServices.Document, ByRef TrAct As Teigha.DatabaseServices.Transaction) As HMapValis_GisBeschriftung
             Dim pGisObj As HMapValis_GisBeschriftung = Nothing
             Try
-                Dim option1 As New Autodesk.AutoCAD.EditorInput.PromptEntityOptions(ControlChars.Lf + "Valis-BESCHriftung wählen: ")
+                Dim option1 As New Bricscad.EditorInput.PromptEntityOptions(ControlChars.Lf + "Valis-BESCHriftung wählen: ")
                 option1.SetRejectMessage("Gewähltes Objekt ist keine Blockeinfügung (Valis-BESCHriftung)")
                 ' exactMatch is True, so only BlockReference itself is accepted and derived entity
                 ' types are rejected. AutoCAD requires SetRejectMessage to be called before
                 ' AddAllowedClass.
-                option1.AddAllowedClass(GetType(Autodesk.AutoCAD.DatabaseServices.BlockReference), True)
+                option1.AddAllowedClass(GetType(Teigha.DatabaseServices.BlockReference), True)
                 TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcSetFocus()
-                Dim selRes1 As Autodesk.AutoCAD.EditorInput.PromptEntityResult = AcadDoc.Editor.GetEntity(option1)
+                Dim selRes1 As Bricscad.EditorInput.PromptEntityResult = AcadDoc.Editor.GetEntity(option1)
                 ' A cancelled or empty prompt ends here without a message.
                 If Not selRes1 Is Nothing Then
-                    If (selRes1.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK) Then
-                        Dim pBlkRefObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = TrAct.GetObject(selRes1.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                    If (selRes1.Status = Bricscad.EditorInput.PromptStatus.OK) Then
+                        Dim pBlkRefObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(selRes1.ObjectId, Teigha.DatabaseServices.OpenMode.ForRead)
                         Dim pObjTypeName As String = ""
                         Dim pTabName As String = ""
                         Dim pRowID As Integer = -1
@@ -82,13 +82,13 @@ Partial Public Class HMapValis2
                                     ' prefix before CLng. For example, "2A" becomes &h2A, which is
                                     ' 42. Text that is not valid hex throws here, and the outer
                                     ' Catch handles it.
-                                    Dim pGisHandle As New Autodesk.AutoCAD.DatabaseServices.Handle(CLng("&h" + pHandleStr))
+                                    Dim pGisHandle As New Teigha.DatabaseServices.Handle(CLng("&h" + pHandleStr))
                                     ' With createIfNotFound set to False, an unknown handle yields
                                     ' an invalid ObjectId rather than a new one. An erased entity
                                     ' still has a valid id, so both checks are needed.
-                                    Dim pGisID As Autodesk.AutoCAD.DatabaseServices.ObjectId = AcadDoc.Database.GetObjectId(False, pGisHandle, 0)
+                                    Dim pGisID As Teigha.DatabaseServices.ObjectId = AcadDoc.Database.GetObjectId(False, pGisHandle, 0)
                                     If pGisID.IsValid AndAlso Not pGisID.IsErased Then
-                                        Dim pGisBlkRefObj As Autodesk.AutoCAD.DatabaseServices.BlockReference = TrAct.GetObject(pGisID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                                        Dim pGisBlkRefObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(pGisID, Teigha.DatabaseServices.OpenMode.ForRead)
                                         ' The data and the returned object come from the GIS
                                         ' entity the representation points at, not from the picked
                                         ' block.
@@ -515,8 +515,8 @@ Partial Public Class HMapValis2
                 End Set
             End Property
 
-            Public Function doAction(ByRef AcadDocED As Autodesk.AutoCAD.EditorInput.Editor, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef DestSpace As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord, ByVal DwgScale As Double) As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
-                Dim pColl As New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+            Public Function doAction(ByRef AcadDocED As Bricscad.EditorInput.Editor, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef DestSpace As Teigha.DatabaseServices.BlockTableRecord, ByVal DwgScale As Double) As Teigha.DatabaseServices.ObjectIdCollection
+                Dim pColl As New Teigha.DatabaseServices.ObjectIdCollection
                 Return pColl
             End Function
 

@@ -1,7 +1,7 @@
 Imports TORTERIO.TORTERIOTools
-Imports Autodesk.AutoCAD.ApplicationServices.Core
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports System.ComponentModel
 
 ''' <summary>

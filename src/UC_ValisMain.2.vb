@@ -1,7 +1,7 @@
 #Region "Imports"
 Imports System.Runtime.InteropServices
 
-Imports Autodesk.AutoCAD.Runtime
+Imports Teigha.Runtime
 
 Imports TORTERIO.HMap.DB2
 Imports TORTERIO.HMap.Verknuepfung

@@ -1,10 +1,10 @@
 Imports System.Linq
 Imports System.Runtime.InteropServices
 Imports System.Runtime.Remoting
-Imports Autodesk.AutoCAD.ApplicationServices.Application
+Imports Bricscad.ApplicationServices.Application
 Imports System.Windows.Forms
-Imports Autodesk.AutoCAD
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Teigha
+Imports Teigha.DatabaseServices
 Imports HMapHelper
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
@@ -16,11 +16,11 @@ Imports HMapValis2
 Imports System.ComponentModel
 Imports AsciiDb
 Imports System.IO
-Imports Acad = Autodesk.AutoCAD.Interop.AcadApplication
-Imports Autodesk.AutoCAD.Interop
+Imports Acad = BricscadApp.AcadApplication
+Imports BricscadApp
 Imports System.Collections.Generic
 Imports System.Collections.ObjectModel
-Imports Autodesk.AutoCAD.Interop.Common
+Imports BricscadDb
 Imports TORTERIO.HMap.TORTERIONonGridLib
 
 Partial Public Class UC_ValisMain

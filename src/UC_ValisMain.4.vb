@@ -1,7 +1,7 @@
 Imports TORTERIO.TORTERIOAcadConn.Core.TORTERIOAcConn
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Teigha.Runtime
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
 Imports Autodesk.Autocad.Internal
 Imports TORTERIO.TORTERIOTools
 
@@ -120,11 +120,11 @@ Partial Public Class UC_ValisMain
                 ' Catch below reports it.
                 TempFileName = Strings.Left(TempFileName, TempFileName.Length - 4) & ".dwg"
                 My.Computer.FileSystem.CopyFile(templateFilePath, TempFileName)
-                Dim actDoc = Autodesk.AutoCAD.ApplicationServices.DocumentCollectionExtension.Open(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager, TempFileName)
+                Dim actDoc = Bricscad.ApplicationServices.DocumentCollectionExtension.Open(Bricscad.ApplicationServices.Application.DocumentManager, TempFileName)
                 ' Opening a drawing does not always make it current, so it is activated
                 ' explicitly.
                 If actDoc.IsActive = False Then
-                    Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument = actDoc
+                    Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument = actDoc
                 End If
             Catch ex As Exception
                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler beim Laden der Datei", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All)

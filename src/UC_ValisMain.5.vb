@@ -1,7 +1,7 @@
 Imports System.IO
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports TORTERIO.TORTERIOAcadConn
@@ -19,8 +19,8 @@ Partial Public Class UC_ValisMain
 		HMapValis2.createValisCommandID()
 
 
-		Dim actdoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-		Dim newUndoRedoGroup As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
+		Dim actdoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+		Dim newUndoRedoGroup As Bricscad.ApplicationServices.DocumentLock = Nothing
 		Dim acTrans As Transaction = Nothing
 
 		Try
@@ -71,8 +71,8 @@ Partial Public Class UC_ValisMain
 		Dim LastMsg As Long = MessagesLastID(MsgTypes.Default)
 		HMapValis2.createValisCommandID()
 
-		Dim actdoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-		Dim newUndoRedoGroup As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
+		Dim actdoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+		Dim newUndoRedoGroup As Bricscad.ApplicationServices.DocumentLock = Nothing
 		Dim acTrans As Transaction = Nothing
 
 		Try
@@ -114,8 +114,8 @@ Partial Public Class UC_ValisMain
 	Private Sub CMD_GisLayer_OnOff_Click(sender As Object, e As EventArgs) Handles CMD_GisLayer_OnOff.Click
 		Dim LastMsg As Long = MessagesLastID(MsgTypes.Default)
 
-		Dim actdoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-		Dim newUndoRedoGroup As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
+		Dim actdoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+		Dim newUndoRedoGroup As Bricscad.ApplicationServices.DocumentLock = Nothing
 		Dim acTrans As Transaction = Nothing
 
 		Try
@@ -198,8 +198,8 @@ Partial Public Class UC_ValisMain
 	Private Sub CMD_GisDataRemoveFromGeom_Click(sender As Object, e As EventArgs) Handles CMD_GisDataRemoveFromGeom.Click
 		Dim LastMsg As Long = MessagesLastID(MsgTypes.Default)
 
-		Dim actdoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-		Dim newUndoRedoGroup As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
+		Dim actdoc = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+		Dim newUndoRedoGroup As Bricscad.ApplicationServices.DocumentLock = Nothing
 		Dim acTrans As Transaction = Nothing
 
 		Try
@@ -417,7 +417,7 @@ Partial Public Class UC_ValisMain
 		ValisApp.HMapEventsEnabled = False
 
 		Dim actdoc = TORTERIOAcConn.AcadDocument_Current
-		Dim newUndoRedoGroup As Autodesk.AutoCAD.ApplicationServices.DocumentLock = Nothing
+		Dim newUndoRedoGroup As Bricscad.ApplicationServices.DocumentLock = Nothing
 		Dim acTrans As Transaction = Nothing
 		Dim acTrans2 As Transaction = Nothing
 		Try
@@ -450,7 +450,7 @@ Partial Public Class UC_ValisMain
 					TORTERIOAcLayout.createLayoutFromTemplate(actdoc, COMB04_PlotTemplate.Text, layName, newLayoutName, False, False, True, True, False)
 					' The imported layout is made current by its new name, then zoomed to extents
 					' by a command sent to the editor.
-					Autodesk.AutoCAD.DatabaseServices.LayoutManager.Current.CurrentLayout = newLayoutName
+					Teigha.DatabaseServices.LayoutManager.Current.CurrentLayout = newLayoutName
 					TORTERIOAcConn.AcSendCommand("_ZOOM _EXTENTS ")
 				Else
 					MessageAdd2("Kein Quell-Layoutname angegeben.", Nothing, MsgTypes.Default, False, Nothing)

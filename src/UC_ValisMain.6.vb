@@ -7,13 +7,13 @@ Imports System.Math
 Imports System.IO.Path
 Imports System.Xml.XPath
 
-Imports Acad = Autodesk.AutoCAD.ApplicationServices.Application
-Imports ADB = Autodesk.AutoCAD.DatabaseServices
-Imports AcadApp = Autodesk.AutoCAD.ApplicationServices
-Imports AcColor = Autodesk.AutoCAD.Colors
-Imports AcLayout = Autodesk.AutoCAD.DatabaseServices.LayoutManager
-Imports AcWindows = Autodesk.AutoCAD.Windows
-Imports AcRx = Autodesk.AutoCAD.Runtime
+Imports Acad = Bricscad.ApplicationServices.Application
+Imports ADB = Teigha.DatabaseServices
+Imports AcadApp = Bricscad.ApplicationServices
+Imports AcColor = Teigha.Colors
+Imports AcLayout = Teigha.DatabaseServices.LayoutManager
+Imports AcWindows = Bricscad.Windows
+Imports AcRx = Teigha.Runtime
 
 Imports TORTERIO.TORTERIOAcadConn
 

@@ -1,8 +1,8 @@
-Imports Autodesk.AutoCAD.ApplicationServices.Application
+Imports Bricscad.ApplicationServices.Application
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports System
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Bricscad.ApplicationServices
 
 Public Class ValisApp
 #Region "Constants and variables"
@@ -52,7 +52,7 @@ Public Class ValisApp
 
     refreshValisDocColl = True
     Try
-      tappVersion = Autodesk.AutoCAD.ApplicationServices.Core.Application.Version.ToString
+      tappVersion = Bricscad.ApplicationServices.Application.Version.ToString
     Catch ex As Exception
       refreshValisDocColl = False
     End Try
@@ -60,7 +60,7 @@ Public Class ValisApp
     If refreshValisDocColl Then
 
       Try
-        Dim tDocColl As DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+        Dim tDocColl As DocumentCollection = Bricscad.ApplicationServices.Application.DocumentManager
         ' First every open document with a database gets an entry, then entries whose document is
         ' no longer open are dropped, then the current document is set again.
         For Each tAcadDoc As Document In tDocColl
@@ -75,7 +75,7 @@ Public Class ValisApp
           ' Walking backwards means a removal cannot shift entries that are still to be visited.
           Dim chkValisDoc As ValisDoc = pValisDocColl(zPos)
           Dim isContained As Boolean = False
-          For Each tAcadDoc As Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+          For Each tAcadDoc As Document In Bricscad.ApplicationServices.Application.DocumentManager
             ' Documents are matched by Name, here and in getValisDoc.
             If tAcadDoc.Name = chkValisDoc.AcadDoc.Name Then
               isContained = True
@@ -214,7 +214,7 @@ Public Class ValisApp
   Public Shared Function getValisDocCurrent(ByVal SendErrMsg As Boolean) As ValisDoc
     Dim tValisDoc As ValisDoc = Nothing
 
-    Dim tDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+    Dim tDoc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     If Not tDoc Is Nothing AndAlso Not tDoc.Database Is Nothing Then
       Dim tnewValisDoc As ValisDoc = getValisDoc(tDoc, SendErrMsg)
       If Not tnewValisDoc Is Nothing Then
@@ -240,7 +240,7 @@ Public Class ValisApp
 
   Public Shared Function getListOfActiveDWG() As List(Of String)
     Dim tStrList As New List(Of String)
-    For Each DwgDoc As Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+    For Each DwgDoc As Document In Bricscad.ApplicationServices.Application.DocumentManager
       ' These ValisDoc objects are built only for the check and are never added to the shared
       ' collection.
       Dim tValidaoest As New ValisDoc(DwgDoc)

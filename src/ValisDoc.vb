@@ -1,14 +1,14 @@
-Imports Autodesk.AutoCAD.DatabaseServices.TextHorizontalMode
-Imports Autodesk.AutoCAD.DatabaseServices.TextVerticalMode
+Imports Teigha.DatabaseServices.TextHorizontalMode
+Imports Teigha.DatabaseServices.TextVerticalMode
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.EditorInput
-Imports STP = Autodesk.AutoCAD.Interop.Common
-Imports ACAD = Autodesk.AutoCAD.Interop
-Imports Autodesk.AutoCAD.Colors
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Bricscad.EditorInput
+Imports STP = BricscadDb
+Imports ACAD = BricscadApp
+Imports Teigha.Colors
 Imports System.Xml.Serialization
 Imports System.IO
 Imports TORTERIO.TORTERIOTools
@@ -301,9 +301,9 @@ Partial Public Class ValisDoc
                 Dim PP_PromptResult As PromptPointResult
                 If TrActIsOpen = True Then
 
-                    PP_PromptOption = New Autodesk.AutoCAD.EditorInput.PromptPointOptions("Punkt 1 für Fensterauswahl zeigen: ")
+                    PP_PromptOption = New Bricscad.EditorInput.PromptPointOptions("Punkt 1 für Fensterauswahl zeigen: ")
                     PP_PromptResult = AcadDoc.Editor.GetPoint(PP_PromptOption)
-                    If PP_PromptResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+                    If PP_PromptResult.Status = Bricscad.EditorInput.PromptStatus.OK Then
                         tmpPnt1Wcs = PP_PromptResult.Value
                     Else
                         TrActIsOpen = False
@@ -339,19 +339,19 @@ Partial Public Class ValisDoc
             ElseIf AskForPointAndDist Then
                 TrActIsOpen = False
 
-                Dim PP_PromptResult As Autodesk.AutoCAD.EditorInput.PromptPointResult
+                Dim PP_PromptResult As Bricscad.EditorInput.PromptPointResult
                 Dim PD_PromptResult As PromptDoubleResult
                 PP_PromptResult = AcadDoc.Editor.GetPoint("Punkt zeigen: ")
                 If PP_PromptResult IsNot Nothing Then
-                    If PP_PromptResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
-                        Dim PD_PromptOption = New Autodesk.AutoCAD.EditorInput.PromptDistanceOptions("Abstand: ")
+                    If PP_PromptResult.Status = Bricscad.EditorInput.PromptStatus.OK Then
+                        Dim PD_PromptOption = New Bricscad.EditorInput.PromptDistanceOptions("Abstand: ")
                         PD_PromptOption.AllowZero = False
                         PD_PromptOption.AllowNegative = False
                         PD_PromptOption.AllowNone = False
 
                         PD_PromptResult = AcadDoc.Editor.GetDistance(PD_PromptOption)
                         If PD_PromptResult IsNot Nothing Then
-                            If PD_PromptResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+                            If PD_PromptResult.Status = Bricscad.EditorInput.PromptStatus.OK Then
                                 ReDim dbWindowCoords_Point2d(3)
 
                                 dbWindowCoords_Point2d(0) = PP_PromptResult.Value.X - PD_PromptResult.Value

@@ -1,6 +1,6 @@
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports System.ComponentModel
 Imports System.Xml.Serialization
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
@@ -119,16 +119,16 @@ Partial Public Class ValisDoc
             selectItemInModelspace = Nothing
 
             Try
-                Dim PE_PromptOption As New Autodesk.AutoCAD.EditorInput.PromptEntityOptions(vbCrLf & "Valis-PUNKT wählen: ")
+                Dim PE_PromptOption As New Bricscad.EditorInput.PromptEntityOptions(vbCrLf & "Valis-PUNKT wählen: ")
                 PE_PromptOption.SetRejectMessage("Gewähltes Objekt ist keine Blockeinfügung (Valis-PUNKT)")
                 PE_PromptOption.AddAllowedClass(GetType(BlockReference), True)
                 TORTERIOAcadConn.TORTERIOAcConn.AcSetFocus()
 
-                Dim PE_PromptResult As Autodesk.AutoCAD.EditorInput.PromptEntityResult = AcadDoc.Editor.GetEntity(PE_PromptOption)
+                Dim PE_PromptResult As Bricscad.EditorInput.PromptEntityResult = AcadDoc.Editor.GetEntity(PE_PromptOption)
 
                 If PE_PromptResult IsNot Nothing Then
 
-                    If PE_PromptResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+                    If PE_PromptResult.Status = Bricscad.EditorInput.PromptStatus.OK Then
 
 
                         Dim tmpBlockRef As BlockReference = TrAct.GetObject(PE_PromptResult.ObjectId, OpenMode.ForRead)

@@ -1,5 +1,5 @@
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports DwgConnect
 Imports System.ComponentModel
 Imports TORTERIO.TORTERIOTools

@@ -3,9 +3,9 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 Imports TORTERIO.TORTERIOAcadConn.Constants
 Imports System.ComponentModel
 Imports OraDataTypes.OraConstants
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Runtime
+Imports Teigha.Geometry
 
 Partial Public Class ValisEnvironmentContent
     'Enthält die Konfiguration die sich auf eine Valis-Umgebung bezieht, z.B. Einstellung in .env Datei 

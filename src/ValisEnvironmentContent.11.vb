@@ -5,12 +5,12 @@ Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports TORTERIO.TORTERIOTools
 
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.LayerManager
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.EditorInput
-Imports AcadAppl = Autodesk.AutoCAD.ApplicationServices.Application
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Teigha.LayerManager
+Imports Teigha.Runtime
+Imports Bricscad.EditorInput
+Imports AcadAppl = Bricscad.ApplicationServices.Application
 
 
 Partial Public Class ValisEnvironmentContent
@@ -73,9 +73,9 @@ Partial Public Class ValisEnvironmentContent
                         Case "GOTHIC"
                             pTSR.FileName = "gothice.shx"
                         Case "HELV"
-                            pTSR.Font = New Autodesk.AutoCAD.GraphicsInterface.FontDescriptor("SansSerif", False, False, 0, 0)
+                            pTSR.Font = New Teigha.GraphicsInterface.FontDescriptor("SansSerif", False, False, 0, 0)
                         Case Else
-                            pTSR.Font = New Autodesk.AutoCAD.GraphicsInterface.FontDescriptor("simplex8.shx", False, False, 0, 0)
+                            pTSR.Font = New Teigha.GraphicsInterface.FontDescriptor("simplex8.shx", False, False, 0, 0)
                             TORTERIOMessaging.MessageAdd2("Unsupported font '" & pFontName & "'", Nothing, TORTERIOMessaging.MsgTypes.Errors, False, Nothing)
                     End Select
                 End If

@@ -1,12 +1,12 @@
 #Region "Imports"
 Imports System.ComponentModel
 
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports _acApp = Autodesk.AutoCAD.ApplicationServices.Application
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.EditorInput
+Imports Teigha.Runtime
+Imports Bricscad.ApplicationServices
+Imports _acApp = Bricscad.ApplicationServices.Application
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports Bricscad.EditorInput
 
 Imports HmapGeneralFunctions = TORTERIO.GeneralFunctions
 Imports TORTERIOTools = TORTERIO.TORTERIOTools

@@ -1,12 +1,12 @@
 Imports System.IO
 Imports System.Reflection
-Imports Autodesk.AutoCAD.Colors
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.Colors
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 
-Imports Cad = Autodesk.AutoCAD.DatabaseServices   'Alias: Kurzform von Acad
+Imports Cad = Teigha.DatabaseServices   'Alias: Kurzform von Acad
 
 Partial Public Class ValisEnvironmentContent
 
@@ -290,10 +290,10 @@ Partial Public Class ValisEnvironmentContent
         Return ValisRot
     End Function
 
-    Friend Shared Function ValisRGB_to_CadColor(ByVal R As Integer, ByVal G As Integer, ByVal B As Integer) As Autodesk.AutoCAD.Colors.Color
+    Friend Shared Function ValisRGB_to_CadColor(ByVal R As Integer, ByVal G As Integer, ByVal B As Integer) As Teigha.Colors.Color
         ' Each channel is inverted, so (0,0,0) becomes white (255,255,255) and (255,0,0)
         ' becomes (0,255,255). A value outside 0..255 makes CByte throw OverflowException.
-        Return Autodesk.AutoCAD.Colors.Color.FromRgb(CByte(255 - R), CByte(255 - G), CByte(255 - B))
+        Return Teigha.Colors.Color.FromRgb(CByte(255 - R), CByte(255 - G), CByte(255 - B))
     End Function
 
     Friend Shared Function ValisLW_to_CadLW(ByVal ValisLW As Double) As LineWeight

@@ -1,4 +1,4 @@
-Imports Autodesk.AutoCAD.Colors
+Imports Teigha.Colors
 Imports TORTERIO.TORTERIOTools
 Imports System.ComponentModel
 
@@ -677,10 +677,10 @@ Partial Public Class ValisEnvironmentContent
                 End Get
             End Property
 
-            Public Function getAsCadColor() As Autodesk.AutoCAD.Colors.Color
+            Public Function getAsCadColor() As Teigha.Colors.Color
                 ' Colour index 256 with ByLayer is AutoCAD's ByLayer colour. It is returned when
                 ' the colour number yields no colour-table entry.
-                Dim returnValue As Autodesk.AutoCAD.Colors.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 256)
+                Dim returnValue As Teigha.Colors.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByLayer, 256)
                 Dim col As EnvSettingsFileItem_FARBENTAB.Item = getFARBE(pColor)
                 If col IsNot Nothing Then returnValue = col.getAsCadColor
                 ' Logged on every call for a missing colour. The caller still receives the ByLayer

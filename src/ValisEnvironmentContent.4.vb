@@ -108,13 +108,13 @@ Partial Public Class ValisEnvironmentContent
                     Color = System.Drawing.Color.FromArgb(R, G, B)
                 End Get
             End Property
-            Public Function getAsCadColor() As Autodesk.AutoCAD.Colors.Color
+            Public Function getAsCadColor() As Teigha.Colors.Color
 
-                getAsCadColor = Autodesk.AutoCAD.Colors.Color.FromColor(Color)
+                getAsCadColor = Teigha.Colors.Color.FromColor(Color)
                 ' Pure white (255,255,255) is returned as black; every other colour is returned
                 ' unchanged.
-                If getAsCadColor = Autodesk.AutoCAD.Colors.Color.FromRgb(255, 255, 255) Then
-                    getAsCadColor = Autodesk.AutoCAD.Colors.Color.FromRgb(0, 0, 0)
+                If getAsCadColor = Teigha.Colors.Color.FromRgb(255, 255, 255) Then
+                    getAsCadColor = Teigha.Colors.Color.FromRgb(0, 0, 0)
                 End If
             End Function
 
@@ -428,15 +428,15 @@ Partial Public Class ValisEnvironmentContent
                 End Get
             End Property
 
-            Public Function createCadEnt(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef Space As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord,
-                                    ByRef BaseGeom As Autodesk.AutoCAD.DatabaseServices.Curve, ByVal LayID As Autodesk.AutoCAD.DatabaseServices.ObjectId) As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+            Public Function createCadEnt(ByRef AcadDocDB As Teigha.DatabaseServices.Database, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef Space As Teigha.DatabaseServices.BlockTableRecord,
+                                    ByRef BaseGeom As Teigha.DatabaseServices.Curve, ByVal LayID As Teigha.DatabaseServices.ObjectId) As Teigha.DatabaseServices.ObjectIdCollection
 
-                createCadEnt = New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+                createCadEnt = New Teigha.DatabaseServices.ObjectIdCollection
 
 
                 'Linienkopie erzeugen, Line-Typ und Layer zuweisen
 
-                Dim tLineTypID_New As Autodesk.AutoCAD.DatabaseServices.ObjectId = createLinetype(AcadDocDB, TrAct)
+                Dim tLineTypID_New As Teigha.DatabaseServices.ObjectId = createLinetype(AcadDocDB, TrAct)
 
                 ' If no usable linetype came back, the database's current linetype is assigned
                 ' instead.
@@ -449,10 +449,10 @@ Partial Public Class ValisEnvironmentContent
 
                     ' The clone is not in the database yet; it is appended to Space and registered
                     ' with TrAct below.
-                    Dim tNewLine As Autodesk.AutoCAD.DatabaseServices.Curve = DirectCast(BaseGeom.Clone, Autodesk.AutoCAD.DatabaseServices.Curve)
+                    Dim tNewLine As Teigha.DatabaseServices.Curve = DirectCast(BaseGeom.Clone, Teigha.DatabaseServices.Curve)
 
                     'Objekte schon in Transaction? "clone" nicht, Behandlung wie Neueinfügung
-                    HMapValis2.HMapValis_GisObjBase.clearGisBaseEED(TrAct, DirectCast(tNewLine, Autodesk.AutoCAD.DatabaseServices.Entity))
+                    HMapValis2.HMapValis_GisObjBase.clearGisBaseEED(TrAct, DirectCast(tNewLine, Teigha.DatabaseServices.Entity))
 
                     tNewLine.LinetypeId = tLineTypID_New
                     ' Without a valid layer id the entity goes to layer "0".
@@ -463,22 +463,22 @@ Partial Public Class ValisEnvironmentContent
                     End If
 
                     'Linie der Oberfläche anfügen
-                    Dim nlayer As Autodesk.AutoCAD.DatabaseServices.ObjectId = Space.AppendEntity(tNewLine)
+                    Dim nlayer As Teigha.DatabaseServices.ObjectId = Space.AppendEntity(tNewLine)
                     ' Registering with the transaction makes the new entity part of its commit or
                     ' abort.
                     TrAct.AddNewlyCreatedDBObject(tNewLine, True)
                     createCadEnt.Add(tNewLine.ObjectId)
                 Else
 
-                    Dim tStretchPoints As New Autodesk.AutoCAD.Geometry.Point3dCollection()
+                    Dim tStretchPoints As New Teigha.Geometry.Point3dCollection()
                     ' Only straight pieces between consecutive stretch points are drawn, so bulges
                     ' or arcs of the base curve are not followed, and fewer than two stretch
                     ' points yield nothing.
                     BaseGeom.GetStretchPoints(tStretchPoints)
                     For i As Integer = 0 To tStretchPoints.Count - 2
 
-                        Dim tPt1 As Autodesk.AutoCAD.Geometry.Point3d = tStretchPoints(i)
-                        Dim tPt2 As Autodesk.AutoCAD.Geometry.Point3d = tStretchPoints(i + 1)
+                        Dim tPt1 As Teigha.Geometry.Point3d = tStretchPoints(i)
+                        Dim tPt2 As Teigha.Geometry.Point3d = tStretchPoints(i + 1)
                         Dim tL As Double = tPt1.DistanceTo(tPt2)
                         ' Segments not longer than DistStart + DistEnd are skipped entirely.
                         ' Example: length 10 with DistStart 2 and DistEnd 3 gives a piece from 2
@@ -487,7 +487,7 @@ Partial Public Class ValisEnvironmentContent
                             'Zwischenübernahme der Geometrie nicht erforderlich
                             'wird zwar zweimal erzeugt, aber die einzelnen Linien können auch nach dem Erzeugen
                             ' mit Fangpunkten verknüpft sein
-                            Dim tLineSeg As New Autodesk.AutoCAD.DatabaseServices.Line(tPt1, tPt2)
+                            Dim tLineSeg As New Teigha.DatabaseServices.Line(tPt1, tPt2)
                             'Linie kürzen
                             If pDistStart > 0 Then
                                 tPt1 = tLineSeg.GetPointAtDist(pDistStart)
@@ -499,11 +499,11 @@ Partial Public Class ValisEnvironmentContent
                             End If
 
                             'erstes Liniensegment
-                            Dim newPoli As New Autodesk.AutoCAD.DatabaseServices.Polyline(2)
+                            Dim newPoli As New Teigha.DatabaseServices.Polyline(2)
 
                             ' Only X and Y are taken; the Z values of the points are dropped.
-                            newPoli.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(tPt1.X, tPt1.Y), 0, 0, 0)
-                            newPoli.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(tPt2.X, tPt2.Y), 0, 0, 0)
+                            newPoli.AddVertexAt(0, New Teigha.Geometry.Point2d(tPt1.X, tPt1.Y), 0, 0, 0)
+                            newPoli.AddVertexAt(1, New Teigha.Geometry.Point2d(tPt2.X, tPt2.Y), 0, 0, 0)
 
                             newPoli.LinetypeId = tLineTypID_New
                             If LayID.IsValid Then
@@ -512,7 +512,7 @@ Partial Public Class ValisEnvironmentContent
                                 newPoli.Layer = "0"
                             End If
 
-                            Dim newlineId As Autodesk.AutoCAD.DatabaseServices.ObjectId = Space.AppendEntity(newPoli)
+                            Dim newlineId As Teigha.DatabaseServices.ObjectId = Space.AppendEntity(newPoli)
                             TrAct.AddNewlyCreatedDBObject(newPoli, True)
 
                             ' The helper Line was never added to the database, so it is disposed
@@ -532,14 +532,14 @@ Partial Public Class ValisEnvironmentContent
                 End If
 
             End Function
-            Private Function createLinetype(ByRef AcadDocDB As Autodesk.AutoCAD.DatabaseServices.Database, ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction) As Autodesk.AutoCAD.DatabaseServices.ObjectId
-                createLinetype = Autodesk.AutoCAD.DatabaseServices.ObjectId.Null
+            Private Function createLinetype(ByRef AcadDocDB As Teigha.DatabaseServices.Database, ByRef TrAct As Teigha.DatabaseServices.Transaction) As Teigha.DatabaseServices.ObjectId
+                createLinetype = Teigha.DatabaseServices.ObjectId.Null
 
                 Dim tLTName As String = getLinetypeName()
 
-                Dim tLineTypId As Autodesk.AutoCAD.DatabaseServices.ObjectId = Autodesk.AutoCAD.DatabaseServices.ObjectId.Null
+                Dim tLineTypId As Teigha.DatabaseServices.ObjectId = Teigha.DatabaseServices.ObjectId.Null
 
-                Dim tLinTypTable As Autodesk.AutoCAD.DatabaseServices.LinetypeTable = DirectCast(TrAct.GetObject(AcadDocDB.LinetypeTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.LinetypeTable)
+                Dim tLinTypTable As Teigha.DatabaseServices.LinetypeTable = DirectCast(TrAct.GetObject(AcadDocDB.LinetypeTableId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.LinetypeTable)
                 If tLinTypTable.Has(tLTName) Then
                     tLineTypId = tLinTypTable(tLTName)
                 End If
@@ -550,7 +550,7 @@ Partial Public Class ValisEnvironmentContent
                 If tLineTypId.IsValid AndAlso Not tLineTypId.IsErased Then
                     createLinetype = tLineTypId
                 Else
-                    Dim tLtr As New Autodesk.AutoCAD.DatabaseServices.LinetypeTableRecord()
+                    Dim tLtr As New Teigha.DatabaseServices.LinetypeTableRecord()
                     tLtr.Name = tLTName
                     tLtr.AsciiDescription = tLTName
 
@@ -569,7 +569,7 @@ Partial Public Class ValisEnvironmentContent
 
                     ' The table is reopened for write only when a new record has to be added.
                     If Not tLinTypTable.IsWriteEnabled Then
-                        tLinTypTable = DirectCast(TrAct.GetObject(AcadDocDB.LinetypeTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.LinetypeTable)
+                        tLinTypTable = DirectCast(TrAct.GetObject(AcadDocDB.LinetypeTableId, Teigha.DatabaseServices.OpenMode.ForWrite), Teigha.DatabaseServices.LinetypeTable)
                     End If
                     tLineTypId = tLinTypTable.Add(tLtr)
                     TrAct.AddNewlyCreatedDBObject(tLtr, True)

@@ -3,8 +3,8 @@ Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 Imports System.ComponentModel
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports TORTERIO.HMap.ValisEnvironmentContent.EnvSettingsFileItem_TEXTSTILTAB.Item
 Imports TORTERIO.HMap.ValisEnvironmentContent.EnvSettingsFileItem_SYMBELEMENTTAB.Item
 Imports TORTERIO.HMap.ValisEnvironmentContent.EnvSettingsFileItem_PUNKTSYMBOLTAB.Item

@@ -1,11 +1,11 @@
 #Region "Imports"
 Imports System.IO
 Imports HMapValis2
-Imports Autodesk.AutoCAD.ApplicationServices
-Imports Autodesk.AutoCAD.Runtime
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Geometry
+Imports Bricscad.ApplicationServices
+Imports Teigha.Runtime
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 Imports System.Data.OleDb
 Imports ISHETA_TextLine
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools

@@ -1,12 +1,12 @@
 Imports System.Collections.Generic
 Imports System.ComponentModel
 
-Imports Autodesk.AutoCAD.Runtime
-Imports IAcad = Autodesk.AutoCAD.Interop
+Imports Teigha.Runtime
+Imports IAcad = BricscadApp
 Imports Acad = Autodesk.AutoCAD
-Imports AcadDb = Autodesk.AutoCAD.DatabaseServices
-Imports AcadGeo = Autodesk.AutoCAD.Geometry
-Imports AcadInterop = Autodesk.AutoCAD.Interop.Common
+Imports AcadDb = Teigha.DatabaseServices
+Imports AcadGeo = Teigha.Geometry
+Imports AcadInterop = BricscadDb
 
 Imports TORTERIO.HMap.AppConstants
 Imports TORTERIO.TORTERIOAcadConn
@@ -162,7 +162,7 @@ Partial Public Class ValisEnvironmentContent
               Dim wipeout As New AcadDb.Hatch
               wipeout.AppendLoop(AcadDb.HatchLoopTypes.Outermost Or AcadDb.HatchLoopTypes.Polyline, Vertex, BoldValue)
               wipeout.SetHatchPattern(AcadDb.HatchPatternType.PreDefined, "SOLID")
-              wipeout.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(254, 254, 254)
+              wipeout.Color = Teigha.Colors.Color.FromRgb(254, 254, 254)
               wipeout.Layer = "0"
               blkTabRec.AppendEntity(wipeout)
               TrAct.AddNewlyCreatedDBObject(wipeout, True)

@@ -1,8 +1,8 @@
-Imports Autodesk.AutoCAD.DatabaseServices
-Imports Autodesk.AutoCAD.Runtime.DisposableWrapper
-Imports Autodesk.AutoCAD.EditorInput
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.Runtime
+Imports Teigha.DatabaseServices
+Imports Teigha.Runtime.DisposableWrapper
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
+Imports Teigha.Runtime
 Imports TORTERIO.TORTERIOAcadConn
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 Imports Microsoft.VisualBasic.FileIO
@@ -551,7 +551,7 @@ Partial Public Class ValisEnvironmentContent
 
                 ' Colour index 256 means ByLayer. It stays in use when neither the pen table nor
                 ' the colour table has an entry for pFeder.
-                Dim textColor As Autodesk.AutoCAD.Colors.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByLayer, 256)
+                Dim textColor As Teigha.Colors.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByLayer, 256)
                 Dim federItem As EnvSettingsFileItem_FEDERNTAB.Item = getFEDER(pFeder)
                 Dim insertPoint As Point3d
                 If federItem IsNot Nothing Then

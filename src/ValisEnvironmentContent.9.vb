@@ -1,11 +1,11 @@
 Option Explicit On
 Option Strict On
-Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.DatabaseServices
+Imports Teigha.Geometry
+Imports Teigha.DatabaseServices
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOAcadConn
 Imports System.ComponentModel
-Imports Autodesk.AutoCAD.Colors
+Imports Teigha.Colors
 
 Partial Public Class ValisEnvironmentContent
 
@@ -402,7 +402,7 @@ Partial Public Class ValisEnvironmentContent
                                                  Color As Color, LineWeight As LineWeight) As ObjectIdCollection
                 ' An empty collection is returned when OverallHeight <= 0 or there are no source
                 ' ids.
-                createTextObj_TYPE6 = New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+                createTextObj_TYPE6 = New Teigha.DatabaseServices.ObjectIdCollection
 
                 'TYP 6 "RELATIV, RECHTECK, ZEICHNEN"
                 If OverallHeight > 0 AndAlso SourceTextObjIDs IsNot Nothing AndAlso SourceTextObjIDs.Count > 0 Then
@@ -476,7 +476,7 @@ Partial Public Class ValisEnvironmentContent
                                                  Color As Color, LineWeight As LineWeight) As ObjectIdCollection
                 ' An empty collection is returned when OverallHeight <= 0 or there are no source
                 ' ids.
-                createTextObj_TYPE7 = New Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection
+                createTextObj_TYPE7 = New Teigha.DatabaseServices.ObjectIdCollection
 
                 'TYP 7 "RELATIV, KREIS, ZEICHNEN"
                 If OverallHeight > 0 AndAlso SourceTextObjIDs IsNot Nothing AndAlso SourceTextObjIDs.Count > 0 Then
@@ -545,7 +545,7 @@ Partial Public Class ValisEnvironmentContent
                     End If
 
                     'STYLE
-                    Dim tmpStyleObjID As Autodesk.AutoCAD.DatabaseServices.ObjectId
+                    Dim tmpStyleObjID As Teigha.DatabaseServices.ObjectId
                     tmpStyleObjID = createTextStyle(AcadDocDB, TrAct, True)
 
                     'TXTSIZE

@@ -1,0 +1,52 @@
+#!/usr/bin/env bash
+# One entry for the project:
+#   ./build.sh          build every project (plug-in, libraries, stand-ins, host, tests)
+#   ./build.sh test     build, then run all tests under Mono (Xvfb for WinForms) and print "N passed, N failed"
+#   ./build.sh start    build, then start the BricsCAD stand-in's command line with the plug-in loaded (under Xvfb);
+#                       commands are read from standard input
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+OUT=${HMAP_BUILD_DIR:-$PWD/out}
+export HMAP_BUILD_DIR=$OUT
+
+build() {
+  dotnet build tests/Tests.vbproj -nologo -v q -clp:ErrorsOnly "$@"
+  dotnet build stubs/BricsCAD/Host/BricsCADHost.vbproj -nologo -v q -clp:ErrorsOnly "$@"
+}
+
+with_display() {
+  if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi
+}
+
+case "${1:-build}" in
+  build) build ;;
+  test)
+    build
+    runner=$(find "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')" -path '*xunit.runner.console/2.9.3/tools/net452/xunit.console.exe' | head -1)
+    rm -f "$OUT/test-results.xml"
+    set +e
+    with_display mono "$runner" "$OUT/bin/Tests/Debug/TORTERIOHMap.Tests.dll" -noappdomain -parallel none -xml "$OUT/test-results.xml"
+    rc=$?
+    set -e
+    python3 - "$OUT/test-results.xml" <<'PY'
+import sys, xml.etree.ElementTree as ET
+try:
+    r = ET.parse(sys.argv[1]).getroot()
+    p = f = 0
+    for a in r.iter('assembly'):
+        p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0))
+except Exception:
+    p, f = 0, 1
+print(f"{p} passed, {f} failed")
+sys.exit(1 if f or p == 0 else 0)
+PY
+    exit $rc
+    ;;
+  start)
+    build
+    shift
+    with_display mono "$OUT/bin/BricsCADHost/Debug/BricsCADHost.exe" "$OUT/bin/TORTERIOHMap/Debug/TORTERIOHMap.dll" "$@"
+    ;;
+  *) echo "usage: $0 [build|test|start]" >&2; exit 2 ;;
+esac

@@ -1,0 +1,13 @@
+#!/usr/bin/env bash
+# Starts the local PostgreSQL server (Debian's cluster) on 127.0.0.1:5432 and lets the user "hmap"
+# (password "hmap") log in over TCP. The databases and schemas are created by the scripts beside this file.
+set -euo pipefail
+ver=$(ls /usr/lib/postgresql | sort -V | tail -1)
+if ! pg_lsclusters -h | grep -q online; then
+  pg_lsclusters -h | grep -q . || pg_createcluster "$ver" main >/dev/null
+  pg_ctlcluster "$ver" main start
+fi
+psql_su() { su postgres -c "psql -v ON_ERROR_STOP=1 -qAt $*"; }
+for i in $(seq 1 30); do psql_su "-c 'select 1'" >/dev/null 2>&1 && break; sleep 1; done
+psql_su "-c \"DO \\\$\\\$BEGIN IF NOT EXISTS (SELECT FROM pg_roles WHERE rolname='hmap') THEN CREATE ROLE hmap LOGIN SUPERUSER PASSWORD 'hmap'; END IF; END\\\$\\\$\""
+echo "PostgreSQL running on 127.0.0.1:5432 (user hmap)"
