@@ -21,7 +21,7 @@ Partial Public Class AppGlobal
             docLock = doc.LockDocument
             trans = doc.Database.TransactionManager.StartTransaction
 
-            Dim HMSig As HMapObjects.HMapSig = HMapObjects.HMapSigMauer.createSig(trans, doc, twoK)
+            Dim HMSig As HMapObjects.HMapSigBase = HMapObjects.HMapSigMauer.createSig(trans, doc, twoK)
 
             ' Commit only when a signature was returned. A Nothing result or an exception leaves
             ' the transaction uncommitted, and disposing it discards all changes.
@@ -88,7 +88,7 @@ Partial Public Class AppGlobal
             docLock = doc.LockDocument
             trans = doc.Database.TransactionManager.StartTransaction
 
-            Dim HMSig As HMapObjects.HMapSig = HMapObjects.HMapSigZaun.createSig(trans, doc, CalcType)
+            Dim HMSig As HMapObjects.HMapSigBase = HMapObjects.HMapSigZaun.createSig(trans, doc, CalcType)
 
             If HMSig IsNot Nothing Then
                 trans.Commit()
@@ -125,7 +125,7 @@ Partial Public Class AppGlobal
             docLock = doc.LockDocument
             trans = doc.Database.TransactionManager.StartTransaction
 
-            Dim HMSig As HMapObjects.HMapSig = HMapObjects.HMapSigTreppe.createSig(trans, doc, True)
+            Dim HMSig As HMapObjects.HMapSigBase = HMapObjects.HMapSigTreppe.createSig(trans, doc, True)
 
             If HMSig IsNot Nothing Then
                 trans.Commit()

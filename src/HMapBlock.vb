@@ -30,9 +30,9 @@ Partial Public Class HMapObjects
 
         Protected pPntX As Double
         Protected pPntY As Double
-        Protected pBlock As HMapSymbols.Type2Block
+        Protected pBlock As Type2Block
         Protected pScale As Double
-        Protected pGroup As HMapSymbols.Type2PointGroup
+        Protected pGroup As Type2BlockGroups
         Protected pSymbScaleToPlanscale As Boolean
 
         Overloads Function getCacheData(ByRef TrAct As Transaction) As Boolean
@@ -73,7 +73,7 @@ Partial Public Class HMapObjects
                                     ' Extended data is looked up by the property name as defined,
                                     ' while the grid property is registered under the upper-case
                                     ' name.
-                                    For Each actBlockProps As HMapSymbols.Type2BlockProperties In pBlock.Properties
+                                    For Each actBlockProps As Type2BlockProperties In pBlock.Properties
                                         Dim AttFoundValue As Boolean = False
                                         ' HOEHE never sets AttFoundValue here, so its value always
                                         ' comes from the attribute loop below, where the Z

@@ -259,6 +259,10 @@ Public Class HMapLoad
 
                         pHMapPaletteSet.Add("Einstellungen", pHMapConfigUI)
                         pHMapPaletteSet.Add("DevEnv", pHMapDevEnvUI)
+                        If My.Settings.ModuleUse_Valis Then
+                            ValisApp.pUIValisControl = New UC_ValisMain
+                            pHMapPaletteSet.Add("VALIS", ValisApp.pUIValisControl)
+                        End If
 
                         AppGlobal.HMapMainUI = pHMapMainUI
 

@@ -14,7 +14,7 @@ Partial Public Class HMapObjects
     ''' the properties and written back by saveCacheData, both in a transaction supplied by the
     ''' caller.
     ''' </summary>
-    Public Class HMapObjectBase
+    Partial Public Class HMapObjectBase
         Inherits TORTERIOTools.TORTERIOTypeDescriptor.TORTERIOTypeDesc
 
 

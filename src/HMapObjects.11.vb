@@ -452,7 +452,7 @@ Partial Public Class HMapObjects
     End Class
 
     ''' <summary>Klasse, für Verkehr</summary>
-    Public Class HMapVerkParkplatzFlaeche
+    Partial Public Class HMapVerkParkplatzFlaeche
         Inherits HMapVerkBase
 
         Public Overloads Sub myFinalize()

@@ -594,7 +594,7 @@ Partial Public Class HMapObjects
     End Class
 #End Region
 
-    Public Class HMapObjectBase
+    Partial Public Class HMapObjectBase
         Inherits TORTERIO.TORTERIOTools.TORTERIOTypeDescriptor.TORTERIOTypeDesc
         Friend Class LayerNameConverter
             Inherits StringConverter

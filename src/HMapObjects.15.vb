@@ -10,7 +10,7 @@ Partial Public Class HMapObjects
         ''' Maps line type IDs in pID to their names in pArr by index, so both arrays must stay
         ''' parallel and pArr must be at least as long as pID.
         ''' </summary>
-        Private Class CalcTypeConverter
+        Partial Private Class CalcTypeConverter
             Inherits StringConverter
 
             Public Overrides Function ConvertFrom(context As ITypeDescriptorContext, culture As CultureInfo, value As Object) As Object

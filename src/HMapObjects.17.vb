@@ -13,7 +13,7 @@ Partial Public Class HMapObjects
     ''' <summary>
     ''' Display settings of a terrain model, with defaults kept in the application settings.
     ''' </summary>
-    Public Class HMapDGM : Inherits HMapObjectBase
+    Partial Public Class HMapDGM : Inherits HMapObjectBase
 
 #Region "static/shared functions"
 
@@ -79,7 +79,7 @@ Partial Public Class HMapObjects
     ''' Property-grid wrapper for terrain model display settings. The values are read and written
     ''' through the shared functions of Global.TORTERIO.HMap.HMapDGM.
     ''' </summary>
-    Public Class HMapBCDGM : Inherits HMapObjectBase
+    Partial Public Class HMapBCDGM : Inherits HMapObjectBase
 
 
 #Region "Properties"
@@ -295,7 +295,7 @@ Partial Public Class HMapObjects
     ''' Property-grid wrapper for a raster terrain model. Its values are copied from and to a
     ''' TORTERIODgmRaster opened on ObjID.
     ''' </summary>
-    Public Class HMapRasterDGM : Inherits HMapObjectBase
+    Partial Public Class HMapRasterDGM : Inherits HMapObjectBase
 
 #Region "Properties"
 

@@ -246,13 +246,13 @@ Partial Public Class HMapObjects
         Friend Function calcAttributes(ByRef TrAct As Transaction,
                                        ByRef AcadDoc As Bricscad.ApplicationServices.Document,
                                        ByRef BlRefID As ObjectId,
-                                       ByVal Station As Double,
-                                       ByVal Elevation As Double,
-                                       ByVal PNr As String,
-                                       ByVal ProfBezA As String,
-                                       ByVal ProfBezB As String,
-                                       ByRef ProfPnt As HMapProfilePoint,
-                                       ByRef projectedGeoms As Dictionary(Of Integer, HMapProfile.projectedGeomPoints)) As Boolean
+                                       Optional ByVal Station As Double = 0,
+                                       Optional ByVal Elevation As Double = Double.MinValue,
+                                       Optional ByVal PNr As String = "",
+                                       Optional ByVal ProfBezA As String = "",
+                                       Optional ByVal ProfBezB As String = "",
+                                       Optional ByRef ProfPnt As HMapProfilePoint = Nothing,
+                                       Optional ByRef projectedGeoms As Dictionary(Of Integer, HMapProfile.projectedGeomPoints) = Nothing) As Boolean
 
             Dim ReturnValue As Boolean = True
             Try

@@ -313,7 +313,7 @@ Partial Public Class HMapObjects
                                                ByVal Station As Double, _
                                                ByVal Hoehe As Double, _
                                                ByRef RetPnt As Point3d, _
-                                               ByVal BandOffsetY As Double) As Boolean
+                                               Optional ByVal BandOffsetY As Double = 0) As Boolean
                 getCADCoord = False
                 Try
                     ' Profile to drawing conversion: subtract the bases, scale, then shift by
@@ -717,7 +717,7 @@ Partial Public Class HMapObjects
         ''' Offers the band label choices as a drop-down list of strings. GetStandardValuesExclusive
         ''' is not overridden, so other text can still be typed.
         ''' </summary>
-        Private Class TypeConv_BandLabelTypes
+        Partial Private Class TypeConv_BandLabelTypes
             Inherits System.ComponentModel.StringConverter
             ''' <summary>
             ''' The values are bit flags matching pArr by position: DGM 1, LTG 2, Interval 4, and

@@ -426,7 +426,7 @@ Partial Public Class HMapObjects
                                             ' of the line has parsed. A line that throws therefore
                                             ' leaves the lists untouched, and both arrays stay
                                             ' parallel by index.
-                                            ReDim Preserve pVerkTypeDefIDsF(UBound(HMapVerkTypes.pVerkTypeDefIDsF) + 1) : HMapVerkTypes.pVerkTypeDefIDsF(UBound(HMapVerkTypes.pVerkTypeDefIDsF)) = lDef.ID
+                                            ReDim Preserve HMapVerkTypes.pVerkTypeDefIDsF(UBound(HMapVerkTypes.pVerkTypeDefIDsF) + 1) : HMapVerkTypes.pVerkTypeDefIDsF(UBound(HMapVerkTypes.pVerkTypeDefIDsF)) = lDef.ID
                                             ReDim Preserve HMapVerkTypes.pVerkTypeDefNamesF(UBound(HMapVerkTypes.pVerkTypeDefNamesF) + 1) : HMapVerkTypes.pVerkTypeDefNamesF(UBound(HMapVerkTypes.pVerkTypeDefNamesF)) = lDef.Name
                                         Case "L", "PPL"
                                             lDef.LDistA = CDbl(Val(TBuffTypeLineArr(4).Trim.Replace(",", ".")))
@@ -514,7 +514,7 @@ Partial Public Class HMapObjects
         ''' Offers the L and LS type names as dropdown entries. GetStandardValuesExclusive is not
         ''' overridden, so free text can still be typed.
         ''' </summary>
-        Private Class CalcTypeConverter
+        Partial Private Class CalcTypeConverter
             Inherits System.ComponentModel.StringConverter
 
             Private pID() As Integer

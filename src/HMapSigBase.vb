@@ -1,6 +1,6 @@
 Partial Public Class HMapObjects
 
-    Public MustInherit Class HMapSigBase
+    Partial Public MustInherit Class HMapSigBase
         Inherits HMapObjectBase
 
         Public Sub New(ByRef ParentClassType As Type)

@@ -1,7 +1,7 @@
 Imports Teigha.DatabaseServices
 Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
-Imports Autodesk.Windows
+Imports Bricscad.Windows
 Imports Teigha.Runtime
 Imports System.Runtime.InteropServices
 Imports Teigha.Colors

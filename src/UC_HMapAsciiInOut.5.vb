@@ -24,9 +24,6 @@ Partial Public Class UC_HMapAsciiInOut
 #Region "Classes"
 
     Partial Friend Class AsciiPnt
-        Private pX As Double = 0.0
-        Private pY As Double = 0.0
-        Private pZ As Double = 0.0
 
         ''' <summary> liest eine Punktzeile der Ascii-Datei ein 
         ''' </summary>

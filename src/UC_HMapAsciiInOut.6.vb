@@ -16,7 +16,7 @@ Partial Public Class UC_HMapAsciiInOut
             ' returns an empty string.
             Dim RetVal As String = Space(LineLength)
             If HMapSymbols.HMapBlockInfos.Contains("TORTERIOKey_" & HMapBl.Name.Trim.ToUpper) Then
-                Dim BlInfo As HMapConfiguration.Type2Params.Type2Block = HMapSymbols.HMapBlockInfos.Item("TORTERIOKey_" & HMapBl.Name.Trim.ToUpper)
+                Dim BlInfo As Type2Block = HMapSymbols.HMapBlockInfos.Item("TORTERIOKey_" & HMapBl.Name.Trim.ToUpper)
                 If BlInfo.OutputToAscii = 1 Then
                     ' A block without a PNR is exported only when ExportIncludeNoPNR is set.
                     If My.Settings.HMapAsciiInOut_ExportIncludeNoPNR OrElse (HMapBl("PNR") IsNot Nothing AndAlso HMapBl("PNR").ToString.Trim.Length > 0) Then
@@ -34,10 +34,10 @@ Partial Public Class UC_HMapAsciiInOut
                             ' example, 1234.567 with divisor 1000 and 2 places gives 1.23, in the
                             ' culture's separator and then DecSep.
                             RetVal = setFieldToLine(RetVal, HMapBl.PntX, UC.TXT_XFrom, UC.TXT_XTo, UC.TXT_AsciiInOut_DecSepX.Text, CInt(Val(UC.TXT_AsciiInOut_DecPlacesCoordiantes.Text)), UC.TXT_AsciiInOut_MultiplikatorX)
-                            RetVal = setFieldToLine(RetVal, HMapBl.PntY, UC.TXT_YFrom, UC.TXT_YTo, UC.TXT_AsciiInOut_DecSepY.Text, CInt(Val(UC.TXT_AsciiInOut_DecPlacesCoordiantes.Text)), UC.TXT_AsciiInOut_MultiplikatorX)
+                            RetVal = setFieldToLine(RetVal, HMapBl.PntY, UC.TXT_YFrom, UC.TXT_YTo, UC.TXT_AsciiInOut_DecSepY.Text, CInt(Val(UC.TXT_AsciiInOut_DecPlacesCoordiantes.Text)), UC.TXT_AsciiInOut_MultiplikatorY)
                             ' A height of exactly 0 leaves the columns blank unless ExportH0as0 is
                             ' set.
-                            If HMapBl.PntZ <> 0 OrElse My.Settings.HMapAsciiInOut_ExportH0as0 Then RetVal = setFieldToLine(RetVal, HMapBl.PntZ, UC.TXT_ZFrom, UC.TXT_ZTo, UC.TXT_AsciiInOut_DecSepZ.Text, CInt(Val(UC.TXT_AsciiInOut_DecPlacesHeight.Text)), UC.TXT_AsciiInOut_MultiplikatorX)
+                            If HMapBl.PntZ <> 0 OrElse My.Settings.HMapAsciiInOut_ExportH0as0 Then RetVal = setFieldToLine(RetVal, HMapBl.PntZ, UC.TXT_ZFrom, UC.TXT_ZTo, UC.TXT_AsciiInOut_DecSepZ.Text, CInt(Val(UC.TXT_AsciiInOut_DecPlacesHeight.Text)), UC.TXT_AsciiInOut_MultiplikatorZ)
                             ' A value reading KGNR in any case is skipped, as are empty ones. The
                             ' next two fields use the same test.
                             If HMapBl("KGNR") IsNot Nothing AndAlso CStr(HMapBl("KGNR")).Length > 0 AndAlso CStr(HMapBl("KGNR")).ToUpper <> "KGNR" Then RetVal = setFieldToLine(RetVal, CStr(HMapBl("KGNR")), UC.TXT_KGNrFrom, UC.TXT_KGNrTo, "", 0, Nothing)

@@ -38,7 +38,7 @@ Partial Public Class UC_HMapMainUI
         Else
             PAN_HMapMain_DGM.Tag = PAN_HMapDGM.Top + PAN_HMapDGM.Height + 4
         End If
-        PAN_HMapMain_DGM.Tag = PAN_HMapDGM_Flaechen.Top + PAN_HMapDGM_Flaechen.Height + 4
+        PAN_HMapMain_DGM.Tag = PAN_HMapDGM2009.Top + PAN_HMapDGM2009.Height + 4
 
         PAN_HMapMain_Verkehr.Tag = PAN_HMapMain_Verkehr.Height
         PAN_HMapMain_VerkehrDB.Tag = PAN_HMapMain_VerkehrDB.Height

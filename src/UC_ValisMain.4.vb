@@ -2,7 +2,7 @@ Imports TORTERIO.TORTERIOAcadConn.Core.TORTERIOAcConn
 Imports Teigha.Runtime
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
-Imports Autodesk.Autocad.Internal
+Imports Teigha.Internal
 Imports TORTERIO.TORTERIOTools
 
 

@@ -8,7 +8,7 @@ Public Class ValisApp
 #Region "Constants and variables"
   Private Const AppName = "HMap-Valis Interface"
   Private pIsValid As Boolean = True
-  Private Shared pUIValisControl As UC_ValisMain = Nothing
+  Friend Shared pUIValisControl As UC_ValisMain = Nothing
   Private Shared pValisDocColl As List(Of ValisDoc) = New List(Of ValisDoc)
   Private Shared pValisDocCurrent As ValisDoc = Nothing
 

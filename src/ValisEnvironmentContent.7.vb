@@ -3,7 +3,7 @@ Imports System.ComponentModel
 
 Imports Teigha.Runtime
 Imports IAcad = BricscadApp
-Imports Acad = Autodesk.AutoCAD
+Imports Acad = Teigha
 Imports AcadDb = Teigha.DatabaseServices
 Imports AcadGeo = Teigha.Geometry
 Imports AcadInterop = BricscadDb

@@ -3563,6 +3563,18 @@ Namespace My
                 Me("HMapDGM_ShowGrid") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+        Public Property HMapAGSettingsNoSaveAsDefault() As Boolean
+            Get
+                Return CType(Me("HMapAGSettingsNoSaveAsDefault"),Boolean)
+            End Get
+            Set
+                Me("HMapAGSettingsNoSaveAsDefault") = value
+            End Set
+        End Property
     End Class
 End Namespace
 

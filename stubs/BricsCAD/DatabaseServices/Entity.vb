@@ -1,0 +1,269 @@
+' Stand-in for the BricsCAD .NET API (Teigha.DatabaseServices): Entity, the base of every object of
+' the in-memory drawing that has a place in a block: layer, colour, linetype, lineweight, visibility,
+' transform, extents, explode and intersections.
+Imports Teigha.Geometry
+Imports Teigha.Colors
+Imports Teigha.Runtime
+
+Namespace Teigha.DatabaseServices
+
+    Public MustInherit Class Entity
+        Inherits DBObject
+
+        Friend mLayer As String = "0"
+        Friend mColor As Color = Color.FromColorIndex(ColorMethod.ByLayer, 256)
+        Friend mLinetype As String = "ByLayer"
+        Friend mLinetypeScale As Double = 1.0
+        Friend mLineWeight As LineWeight = LineWeight.ByLayer
+        Friend mVisible As Boolean = True
+        Friend mAnnotative As AnnotativeStates = AnnotativeStates.NotApplicable
+
+        ''' <summary>The drawing that names layers and linetypes for this entity.</summary>
+        Private ReadOnly Property NamingDb As Database
+            Get
+                Return If(mDb, HostApplicationServices.WorkingDatabase)
+            End Get
+        End Property
+
+        Public Property Layer As String
+            Get
+                Return mLayer
+            End Get
+            Set(value As String)
+                Dim db = NamingDb
+                If db IsNot Nothing Then
+                    Dim id = db.LayerTableRecordId(value)
+                    If id.IsNull Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "layer not found: " & value)
+                    mLayer = DirectCast(id.Target, SymbolTableRecord).Name
+                Else
+                    mLayer = value
+                End If
+            End Set
+        End Property
+
+        Public Property LayerId As ObjectId
+            Get
+                Dim db = NamingDb
+                If db Is Nothing Then Return ObjectId.Null
+                Return db.LayerTableRecordId(mLayer)
+            End Get
+            Set(value As ObjectId)
+                Dim r = TryCast(value.Target, LayerTableRecord)
+                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a layer")
+                mLayer = r.Name
+            End Set
+        End Property
+
+        Public Property Color As Color
+            Get
+                Return mColor
+            End Get
+            Set(value As Color)
+                mColor = value
+            End Set
+        End Property
+
+        Public Property ColorIndex As Integer
+            Get
+                If mColor Is Nothing OrElse mColor.ColorMethod = ColorMethod.ByLayer Then Return 256
+                If mColor.ColorMethod = ColorMethod.ByBlock Then Return 0
+                Return mColor.ColorIndex
+            End Get
+            Set(value As Integer)
+                If value = 256 Then
+                    mColor = Color.FromColorIndex(ColorMethod.ByLayer, 256)
+                ElseIf value = 0 Then
+                    mColor = Color.FromColorIndex(ColorMethod.ByBlock, 0)
+                Else
+                    mColor = Color.FromColorIndex(ColorMethod.ByAci, CShort(value))
+                End If
+            End Set
+        End Property
+
+        Public Property Linetype As String
+            Get
+                Return mLinetype
+            End Get
+            Set(value As String)
+                Dim db = NamingDb
+                If db IsNot Nothing Then
+                    Dim id = db.SymbolId(db.LinetypeTableId, value)
+                    If id.IsNull Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "linetype not found: " & value)
+                    mLinetype = DirectCast(id.Target, SymbolTableRecord).Name
+                Else
+                    mLinetype = value
+                End If
+            End Set
+        End Property
+
+        Public Property LinetypeId As ObjectId
+            Get
+                Dim db = NamingDb
+                If db Is Nothing Then Return ObjectId.Null
+                Return db.SymbolId(db.LinetypeTableId, mLinetype)
+            End Get
+            Set(value As ObjectId)
+                Dim r = TryCast(value.Target, LinetypeTableRecord)
+                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a linetype")
+                mLinetype = r.Name
+            End Set
+        End Property
+
+        Public Property LinetypeScale As Double
+            Get
+                Return mLinetypeScale
+            End Get
+            Set(value As Double)
+                mLinetypeScale = value
+            End Set
+        End Property
+
+        Public Property LineWeight As LineWeight
+            Get
+                Return mLineWeight
+            End Get
+            Set(value As LineWeight)
+                mLineWeight = value
+            End Set
+        End Property
+
+        Public Property Visible As Boolean
+            Get
+                Return mVisible
+            End Get
+            Set(value As Boolean)
+                mVisible = value
+            End Set
+        End Property
+
+        Public Property Annotative As AnnotativeStates
+            Get
+                Return mAnnotative
+            End Get
+            Set(value As AnnotativeStates)
+                mAnnotative = value
+            End Set
+        End Property
+
+        ''' <summary>The block that holds the entity.</summary>
+        Public ReadOnly Property BlockId As ObjectId
+            Get
+                Return mOwnerId
+            End Get
+        End Property
+
+        Public ReadOnly Property BlockName As String
+            Get
+                Dim b = TryCast(mOwnerId.Target, BlockTableRecord)
+                Return If(b Is Nothing, "", b.Name)
+            End Get
+        End Property
+
+        ''' <summary>Takes the drawing's current layer, colour, linetype and lineweight.</summary>
+        Public Sub SetDatabaseDefaults()
+            SetDatabaseDefaults(NamingDb)
+        End Sub
+
+        Public Sub SetDatabaseDefaults(db As Database)
+            If db Is Nothing Then Return
+            Dim lay = TryCast(db.Clayer.Target, SymbolTableRecord)
+            If lay IsNot Nothing Then mLayer = lay.Name
+            mColor = db.Cecolor
+            Dim lt = TryCast(db.Celtype.Target, SymbolTableRecord)
+            If lt IsNot Nothing Then mLinetype = lt.Name
+            mLinetypeScale = db.Celtscale
+            mLineWeight = db.Celweight
+        End Sub
+
+        Public Sub SetPropertiesFrom(source As Entity)
+            mLayer = source.mLayer
+            mColor = source.mColor
+            mLinetype = source.mLinetype
+            mLinetypeScale = source.mLinetypeScale
+            mLineWeight = source.mLineWeight
+            mVisible = source.mVisible
+        End Sub
+
+        '--- geometry ---------------------------------------------------------------------------------
+
+        Public Overridable Sub TransformBy(transform As Matrix3d)
+            Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "this entity can't be transformed")
+        End Sub
+
+        Public Function GetTransformedCopy(transform As Matrix3d) As Entity
+            Dim c = DirectCast(Clone(), Entity)
+            c.TransformBy(transform)
+            Return c
+        End Function
+
+        ''' <summary>The points whose box is the entity's extents (empty: no extents).</summary>
+        Friend Overridable Function ExtentPoints() As IEnumerable(Of V3)
+            Return New V3() {}
+        End Function
+
+        Public ReadOnly Property Bounds As Extents3d?
+            Get
+                Dim first = True
+                Dim e As Extents3d = Nothing
+                For Each p In ExtentPoints()
+                    If first Then
+                        e = New Extents3d(p.P(), p.P())
+                        first = False
+                    Else
+                        e.AddPoint(p.P())
+                    End If
+                Next
+                If first Then Return Nothing
+                Return e
+            End Get
+        End Property
+
+        Public ReadOnly Property GeometricExtents As Extents3d
+            Get
+                Dim b = Bounds
+                If Not b.HasValue Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "entity has no extents")
+                Return b.Value
+            End Get
+        End Property
+
+        Public Overridable Sub GetStretchPoints(stretchPoints As Point3dCollection)
+        End Sub
+
+        ''' <summary>The simpler entities that the entity is made of.</summary>
+        Public Overridable Sub Explode(entitySet As DBObjectCollection)
+            Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "this entity can't be exploded")
+        End Sub
+
+        ''' <summary>The pieces the entity is drawn with, for intersections (none for a text, a point ...).</summary>
+        Friend Overridable Function CurveSegs() As List(Of Seg)
+            Return New List(Of Seg)
+        End Function
+
+        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, points As Point3dCollection, thisGraphicSystemMarker As IntPtr, otherGraphicSystemMarker As IntPtr)
+            For Each p In Intersections.Find(Me, entityPointer, intersectType, Nothing)
+                points.Add(p.P())
+            Next
+        End Sub
+
+        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, points As Point3dCollection, thisGraphicSystemMarker As Long, otherGraphicSystemMarker As Long)
+            IntersectWith(entityPointer, intersectType, points, New IntPtr(thisGraphicSystemMarker), New IntPtr(otherGraphicSystemMarker))
+        End Sub
+
+        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, projectionPlane As Plane, points As Point3dCollection, thisGraphicSystemMarker As IntPtr, otherGraphicSystemMarker As IntPtr)
+            For Each p In Intersections.Find(Me, entityPointer, intersectType, projectionPlane)
+                points.Add(p.P())
+            Next
+        End Sub
+
+        '--- display (this host has no screen: nothing to draw or highlight) --------------------------
+
+        Public Sub Draw()
+        End Sub
+
+        Public Sub Highlight()
+        End Sub
+
+        Public Sub Unhighlight()
+        End Sub
+    End Class
+End Namespace

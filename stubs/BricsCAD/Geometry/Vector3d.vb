@@ -1,0 +1,183 @@
+' Stand-in for the BricsCAD .NET API (Teigha.Geometry.Vector3d): the host can't be had here.
+Namespace Teigha.Geometry
+
+    ''' <summary>A direction and length in 3D space.</summary>
+    Public Structure Vector3d
+        Private ReadOnly pX As Double
+        Private ReadOnly pY As Double
+        Private ReadOnly pZ As Double
+
+        Public Sub New(x As Double, y As Double, z As Double)
+            pX = x
+            pY = y
+            pZ = z
+        End Sub
+
+        Public ReadOnly Property X As Double
+            Get
+                Return pX
+            End Get
+        End Property
+
+        Public ReadOnly Property Y As Double
+            Get
+                Return pY
+            End Get
+        End Property
+
+        Public ReadOnly Property Z As Double
+            Get
+                Return pZ
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property XAxis As Vector3d
+            Get
+                Return New Vector3d(1, 0, 0)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property YAxis As Vector3d
+            Get
+                Return New Vector3d(0, 1, 0)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ZAxis As Vector3d
+            Get
+                Return New Vector3d(0, 0, 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return Math.Sqrt(pX * pX + pY * pY + pZ * pZ)
+            End Get
+        End Property
+
+        Public Function IsZeroLength() As Boolean
+            Return Length <= Tolerance.Global.EqualVector
+        End Function
+
+        ''' <summary>The unit vector of the same direction (the zero vector stays zero).</summary>
+        Public Function GetNormal() As Vector3d
+            Dim len As Double = Length
+            If len = 0 Then Return Me
+            Return New Vector3d(pX / len, pY / len, pZ / len)
+        End Function
+
+        Public Function MultiplyBy(factor As Double) As Vector3d
+            Return Me * factor
+        End Function
+
+        Public Function Negate() As Vector3d
+            Return New Vector3d(-pX, -pY, -pZ)
+        End Function
+
+        Public Function DotProduct(v As Vector3d) As Double
+            Return pX * v.X + pY * v.Y + pZ * v.Z
+        End Function
+
+        Public Function CrossProduct(v As Vector3d) As Vector3d
+            Return New Vector3d(pY * v.Z - pZ * v.Y, pZ * v.X - pX * v.Z, pX * v.Y - pY * v.X)
+        End Function
+
+        ''' <summary>The angle (0..PI) between this vector and v.</summary>
+        Public Function GetAngleTo(v As Vector3d) As Double
+            Dim l As Double = Length * v.Length
+            If l = 0 Then Return 0
+            Dim c As Double = DotProduct(v) / l
+            Return Math.Acos(Math.Max(-1.0, Math.Min(1.0, c)))
+        End Function
+
+        ''' <summary>The angle (0..2PI) of the vector projected into the plane, counted from the plane's
+        ''' X axis counterclockwise about its normal.</summary>
+        Public Function AngleOnPlane(plane As Plane) As Double
+            Dim cs As CoordinateSystem3d = plane.GetCoordinateSystem()
+            Dim a As Double = Math.Atan2(DotProduct(cs.Yaxis), DotProduct(cs.Xaxis))
+            If a < 0 Then a += 2 * Math.PI
+            Return a
+        End Function
+
+        Public Function TransformBy(leftSide As Matrix3d) As Vector3d
+            Return leftSide * Me
+        End Function
+
+        ''' <summary>Turns the vector by angle (radians) about axis (right-hand rule).</summary>
+        Public Function RotateBy(angle As Double, axis As Vector3d) As Vector3d
+            Return Matrix3d.Rotation(angle, axis, Point3d.Origin) * Me
+        End Function
+
+        Public Function IsParallelTo(v As Vector3d) As Boolean
+            Return IsParallelTo(v, Tolerance.Global)
+        End Function
+
+        Public Function IsParallelTo(v As Vector3d, tol As Tolerance) As Boolean
+            Dim a As Vector3d = GetNormal(), b As Vector3d = v.GetNormal()
+            Return a.CrossProduct(b).Length <= tol.EqualVector
+        End Function
+
+        ''' <summary>The point that this vector leads to from the origin.</summary>
+        Friend Function AsPoint() As Point3d
+            Return New Point3d(pX, pY, pZ)
+        End Function
+
+        Public Function IsEqualTo(v As Vector3d) As Boolean
+            Return IsEqualTo(v, Tolerance.Global)
+        End Function
+
+        Public Function IsEqualTo(v As Vector3d, tol As Tolerance) As Boolean
+            Return (Me - v).Length <= tol.EqualVector
+        End Function
+
+        Public Function Convert2d(plane As Plane) As Vector2d
+            Dim cs As CoordinateSystem3d = plane.GetCoordinateSystem()
+            Return New Vector2d(DotProduct(cs.Xaxis), DotProduct(cs.Yaxis))
+        End Function
+
+        Public Shared Operator +(a As Vector3d, b As Vector3d) As Vector3d
+            Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
+        End Operator
+
+        Public Shared Operator -(a As Vector3d, b As Vector3d) As Vector3d
+            Return New Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z)
+        End Operator
+
+        Public Shared Operator -(a As Vector3d) As Vector3d
+            Return a.Negate()
+        End Operator
+
+        Public Shared Operator *(a As Vector3d, f As Double) As Vector3d
+            Return New Vector3d(a.X * f, a.Y * f, a.Z * f)
+        End Operator
+
+        Public Shared Operator *(f As Double, a As Vector3d) As Vector3d
+            Return New Vector3d(a.X * f, a.Y * f, a.Z * f)
+        End Operator
+
+        Public Shared Operator /(a As Vector3d, f As Double) As Vector3d
+            Return New Vector3d(a.X / f, a.Y / f, a.Z / f)
+        End Operator
+
+        Public Shared Operator =(a As Vector3d, b As Vector3d) As Boolean
+            Return a.IsEqualTo(b)
+        End Operator
+
+        Public Shared Operator <>(a As Vector3d, b As Vector3d) As Boolean
+            Return Not a.IsEqualTo(b)
+        End Operator
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Return TypeOf obj Is Vector3d AndAlso CType(obj, Vector3d).IsEqualTo(Me)
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return pX.GetHashCode() Xor (pY.GetHashCode() << 7) Xor (pZ.GetHashCode() << 13)
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return Point3d.FormatCoordinates(pX, pY, pZ)
+        End Function
+    End Structure
+
+End Namespace
