@@ -6,7 +6,7 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOTools.TORTERIOTools
 Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
-Imports TORTERIO.HMapObjects
+Imports TORTERIO.HMap.HMapObjects
 Imports TORTERIO.TORTERIOStringLib.TORTERIOStringLib
 
 Partial Public Class AppGlobal

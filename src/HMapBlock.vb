@@ -30,7 +30,7 @@ Partial Public Class HMapObjects
 
         Protected pPntX As Double
         Protected pPntY As Double
-        Protected pBlock As Type2Block
+        Protected Friend pBlock As Type2Block
         Protected pScale As Double
         Protected pGroup As Type2BlockGroups
         Protected pSymbScaleToPlanscale As Boolean

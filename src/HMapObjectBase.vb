@@ -57,7 +57,7 @@ Partial Public Class HMapObjects
             End Get
         End Property
         <Browsable(False), [ReadOnly](True)> _
-        Private pObjID As ObjectId
+        Protected pObjID As ObjectId
 
         Public Function getCacheData(ByRef TrAct As Transaction) As Entity
             ' Runs only while the cache is not valid and a transaction is given; otherwise the

@@ -715,7 +715,7 @@ Partial Public Class HMapObjects
                     Else
                         oResult = New TypeConverter.StandardValuesCollection(DirectCast(context.Instance, HMapBlock).pGroup.BlockNameList)
                     End If
-                Catch ex As Exception
+                Catch ex As System.Exception
                     'nichts
                 End Try
                 Return oResult

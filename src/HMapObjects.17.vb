@@ -240,7 +240,7 @@ Partial Public Class HMapObjects
             Dim hClrA As Teigha.Colors.Color = Nothing
             Dim hClrB As Teigha.Colors.Color = Nothing
 
-            hResult = Global.TORTERIO.HMap.HMapDGM.getCacheData(ObjID, _
+            hResult = HMapDGMDisplay.getCacheData(ObjID, _
                                            pContourShow, _
                                            pContourADist, pContourBDist, _
                                            hClrA, hClrB, _
@@ -261,7 +261,7 @@ Partial Public Class HMapObjects
 
             Dim hClrA As Teigha.Colors.Color = ColorStrToColor(pContourAColor)
             Dim hClrB As Teigha.Colors.Color = ColorStrToColor(pContourBColor)
-            Dim hResult As Boolean = Global.TORTERIO.HMap.HMapDGM.saveCacheData(TrAct, ObjID, _
+            Dim hResult As Boolean = HMapDGMDisplay.saveCacheData(TrAct, ObjID, _
                                                            pContourShow, _
                                                            pContourADist, pContourBDist, _
                                                            hClrA, hClrB, _

@@ -4,7 +4,6 @@ Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports Bricscad.EditorInput
-Imports BricscadApp = Bricscad.ApplicationServices
 Imports Teigha.Runtime
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 Imports TORTERIO.TORTERIOAcadConn

@@ -96,7 +96,7 @@ Partial Public Class HMapObjects
 
                     Case GetType(DBText).Name
                         Dim ent As DBText = entx
-                        Dim pnt As Point2d = getTextPositionPoint2(ent)
+                        Dim pnt As Point2d = New Point2d(getTextPositionPoint2(ent).X, getTextPositionPoint2(ent).Y)
                         Dim pntProj As projectedGeomPoint = projectedGeomPoint.getStaElev(pnt, profile)
                         pGeomPoints.Add(pntProj.Sta, pntProj)
 
@@ -701,7 +701,7 @@ Partial Public Class HMapObjects
             End Property
 
 
-            Private pHMapBlock As HMapBlock
+            Friend pHMapBlock As HMapBlock
             Private pDist0, pHeight As Double
 
             Private pIsValid As Boolean = False

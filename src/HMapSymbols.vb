@@ -374,4 +374,31 @@ Public Class HMapSymbols
         End Get
     End Property
 
+    ''' <summary>
+    ''' Symbol display for choosing symbols in advance: init checks that the configured symbol folders
+    ''' (preferred and standard) can be read. Each missing folder is reported; the result is True when at
+    ''' least one of them exists.
+    ''' </summary>
+    Public Class TORTERIO_HMapBlockSymbolenAnzeigen
+        Public Shared Function init() As Boolean
+            Dim Result As Boolean = False
+            Dim Configured As Boolean = False
+            For Each SettingDir As String In New String() {My.Settings.HMapSymbolDirPreferred, My.Settings.HMapSymbolDir}
+                If SettingDir IsNot Nothing AndAlso SettingDir.Trim.Length > 0 Then
+                    Configured = True
+                    Dim SymbolDir As String = Replace(SettingDir.Trim, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)
+                    If My.Computer.FileSystem.DirectoryExists(SymbolDir) Then
+                        Result = True
+                    Else
+                        TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Symbolverzeichnis existiert nicht ('" & SymbolDir & "')", "TORTERIO.HMap.HMapSymbols.TORTERIO_HMapBlockSymbolenAnzeigen.init", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
+                    End If
+                End If
+            Next
+            If Not Configured Then
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("kein Symbolverzeichnis definiert", "TORTERIO.HMap.HMapSymbols.TORTERIO_HMapBlockSymbolenAnzeigen.init", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
+            End If
+            Return Result
+        End Function
+    End Class
+
     End Class

@@ -245,7 +245,7 @@ Partial Public Class UC_HMapAsciiInOut
         ''' <param name="CodeListColl">Referenz auf Sortedlist &lt;Code, HMap..Item></param>
         ''' <returns>>0= ok</returns>
         ''' <remarks></remarks>
-        Friend Function AddPntToDWG(ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef AcadDoc As Bricscad.ApplicationServices.Document, ByRef ModSp As BlockTableRecord, ByVal LayerSourceType As Integer, ByVal FieldName As String, ByRef CodeListColl As SortedList(Of String, HMapCodeTypeItemBase)) As Integer
+        Friend Function AddPntToDWG(ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef AcadDoc As Bricscad.ApplicationServices.Document, ByRef ModSp As BlockTableRecord, ByVal LayerSourceType As Integer, ByVal FieldName As String, Optional ByRef CodeListColl As SortedList(Of String, HMapCodeTypeItemBase) = Nothing) As Integer
             Dim ReturnVal As Integer = 0
             Dim CodeListItem As HMapCodeTypeItemBase = HMapCodeTypeItemBase.getCodeItem(CodeListColl, pCode, "EQUALS")
             Dim BlockItem As Type2Block = Nothing

@@ -7,29 +7,6 @@ Imports TORTERIO.TORTERIOTools
 Partial Public Class UC_HMapMainUI
     Inherits UserControl
 
-    ''' <summary>
-    ''' Shared, so all panel instances use one value. The break-line click handler sets it just
-    ''' before calling createBreakLines. A click on a button it does not match leaves the previous
-    ''' value in place.
-    ''' </summary>
-    Friend Shared BreakLineTypeStr As String
-
-    Friend WithEvents TXT_Point_VorgabePNr As System.Windows.Forms.TextBox
-    Friend WithEvents TXT_SkatInt_DBgetVZ_Date As System.Windows.Forms.TextBox
-    Friend WithEvents CHK_SkatInt_DBgetVZ_DateCheck As System.Windows.Forms.CheckBox
-    ''' <summary>
-    ''' WithEvents is needed for the SelectedObjectsChanged handler at the end of the class.
-    ''' </summary>
-    Friend WithEvents PG_HMapMain As System.Windows.Forms.PropertyGrid
-    Friend WithEvents CMD_DGMBruchkanteDraw_2D As System.Windows.Forms.Button
-    Friend WithEvents CMD_DGMBruchkanteDraw_3DHLKnick As System.Windows.Forms.Button
-    Friend WithEvents CMD_DGMBruchkanteDraw_3D As System.Windows.Forms.Button
-    ''' <summary>
-    ''' Declared WithEvents because the Handles clauses below need it. Removing WithEvents breaks
-    ''' the SelectedIndexChanged handlers.
-    ''' </summary>
-    Friend WithEvents COMB_SurveyCodingFileName As System.Windows.Forms.ComboBox
-    Friend WithEvents COMB_AcadBemStil As System.Windows.Forms.ComboBox
 
     ' Bem ## BEGIN ################################################################
     Private Sub CMD_AcadBem_Laufmass_Click(sender As Object, e As EventArgs) Handles CMD_AcadBem_Laufmass.Click

@@ -346,7 +346,7 @@ Namespace TORTERIO.TORTERIOAcadConn
             For Each attId As ObjectId In BlRef.AttributeCollection
                 If attId.IsErased Then Continue For
                 Dim ar As AttributeReference = CType(TrAct.GetObject(attId, OpenMode.ForWrite), AttributeReference)
-                Dim isLeft As Boolean = ar.Justify = AttachmentPoint.BaseLeft
+                Dim isLeft As Boolean = isBaseLeft(ar)
                 ar.Position = ar.Position + v
                 If Not isLeft Then ar.AlignmentPoint = ar.AlignmentPoint + v
             Next
@@ -435,7 +435,7 @@ Namespace TORTERIO.TORTERIOAcadConn
                 If Not hit Then Continue For
                 ensureWrite(ar)
                 ar.TextString = If(Value, "")
-                If Not ar.IsMTextAttribute AndAlso ar.Justify <> AttachmentPoint.BaseLeft Then ar.AdjustAlignment(ar.Database)
+                If Not ar.IsMTextAttribute AndAlso Not isBaseLeft(ar) Then ar.AdjustAlignment(ar.Database)
                 done = True
                 If Not UseLike Then Exit For
             Next
@@ -459,9 +459,14 @@ Namespace TORTERIO.TORTERIOAcadConn
             Return Nothing
         End Function
 
+        ''' <summary>True for a text aligned left on its base line (placed by Position alone).</summary>
+        Private Function isBaseLeft(Txt As DBText) As Boolean
+            Return Txt.HorizontalMode = TextHorizontalMode.TextLeft AndAlso Txt.VerticalMode = TextVerticalMode.TextBase
+        End Function
+
         ''' <summary>The point that places a text: the insertion point when left aligned, else the alignment point.</summary>
         Public Function getTextPositionPoint2(Txt As DBText) As Point3d
-            If Txt.Justify = AttachmentPoint.BaseLeft Then Return Txt.Position
+            If isBaseLeft(Txt) Then Return Txt.Position
             Return Txt.AlignmentPoint
         End Function
 
@@ -472,7 +477,7 @@ Namespace TORTERIO.TORTERIOAcadConn
         ''' <summary>Places a text or attribute at Pnt, by the point its alignment uses.</summary>
         Public Sub setPositionPoint(Txt As DBText, Pnt As Point3d)
             ensureWrite(Txt)
-            If Txt.Justify = AttachmentPoint.BaseLeft Then
+            If isBaseLeft(Txt) Then
                 Txt.Position = Pnt
             Else
                 Txt.AlignmentPoint = Pnt

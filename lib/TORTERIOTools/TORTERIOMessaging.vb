@@ -146,8 +146,8 @@ Namespace TORTERIO.TORTERIOTools
         Private pShowDialogs As Boolean = Not IsTrue(Environment.GetEnvironmentVariable("HMAP_NO_DIALOGS"))
 
         ''' <summary>
-        ''' False keeps every message out of windows and message boxes: they go to the console and
-        ''' the editor instead. The host's command line and the tests set it to False; the
+        ''' False keeps every message out of windows and message boxes: they go to the command line
+        ''' of the active drawing (or the console) instead. The host's command line and the tests set it to False; the
         ''' environment variable HMAP_NO_DIALOGS=1 sets it at start. Dialogs also need an
         ''' interactive session (see DialogsAllowed).
         ''' </summary>

@@ -1,6 +1,6 @@
 ' Stand-in for the host's own commands that the plug-in sends to the command line (directly, through
 ' LISP (command ...) or through the automation SendCommand), carried out on the in-memory drawing:
-' INSERT, LAYER, ZOOM, MOVE, ATTSYNC, LINE, PLINE, CIRCLE, ARC, DIMORDINATE, SOLID, DXFIN, UNDO, REGEN.
+' INSERT, LAYER, ZOOM, MOVE, ATTSYNC, LINE, PLINE, CIRCLE, ARC, DIMORDINATE, DXFIN, UNDO, REGEN.
 ' Each asks its prompts through the editor, as the host's command-line versions do.
 Imports System.Globalization
 Imports Bricscad.EditorInput
@@ -17,7 +17,7 @@ Namespace Bricscad.ApplicationServices
         Friend Shared ReadOnly Commands As New Dictionary(Of String, Action(Of Document))(StringComparer.OrdinalIgnoreCase) From {
             {"INSERT", AddressOf Insert}, {"LAYER", AddressOf Layer}, {"ZOOM", AddressOf Zoom}, {"MOVE", AddressOf Move},
             {"ATTSYNC", AddressOf AttSync}, {"LINE", AddressOf Line}, {"PLINE", AddressOf PLine}, {"CIRCLE", AddressOf Circle},
-            {"ARC", AddressOf Arc}, {"DIMORDINATE", AddressOf DimOrdinate}, {"SOLID", AddressOf Solid}, {"DXFIN", AddressOf DxfIn},
+            {"ARC", AddressOf Arc}, {"DIMORDINATE", AddressOf DimOrdinate}, {"DXFIN", AddressOf DxfIn},
             {"UNDO", AddressOf Undo}, {"REGEN", Sub(d) d.Editor.Regen()}}
 
         ' ------------------------------------------------------------ helpers
@@ -581,28 +581,7 @@ Namespace Bricscad.ApplicationServices
             Dim db As Database = doc.Database
             Dim dimEnt As New OrdinateDimension(useX.Value, Wcs(doc, fp.Value), Wcs(doc, leader), "", db.Dimstyle)
             dimEnt.Origin = Point3d.Origin.TransformBy(ucs)
-            dimEnt.HorizontalRotation = -Vector3d.XAxis.TransformBy(ucs).AngleOnPlane(New Plane())
             AddEntity(doc, dimEnt)
-        End Sub
-
-        ''' <summary>SOLID: first, second, third, fourth point (Enter at the fourth: triangle); further third/fourth pairs continue.</summary>
-        Public Shared Sub Solid(doc As Document)
-            Dim ed As Editor = doc.Editor
-            Dim p1 As PromptPointResult = ed.GetPoint("Specify first point: ")
-            If p1.Status <> PromptStatus.OK Then Return
-            Dim p2 As PromptPointResult = ed.GetPoint("Specify second point: ")
-            If p2.Status <> PromptStatus.OK Then Return
-            Dim a As Point3d = p1.Value, b As Point3d = p2.Value
-            Do
-                Dim p3 As PromptPointResult = ed.GetPoint(New PromptPointOptions("Specify third point: ") With {.AllowNone = True})
-                If p3.Status <> PromptStatus.OK Then Return
-                Dim p4 As PromptPointResult = ed.GetPoint(New PromptPointOptions("Specify fourth point or <exit>: ") With {.AllowNone = True})
-                Dim d As Point3d = If(p4.Status = PromptStatus.OK, p4.Value, p3.Value)
-                If p4.Status = PromptStatus.Cancel Then Return
-                AddEntity(doc, New Teigha.DatabaseServices.Solid(Wcs(doc, a), Wcs(doc, b), Wcs(doc, p3.Value), Wcs(doc, d)))
-                If p4.Status <> PromptStatus.OK Then Return
-                a = p3.Value : b = d
-            Loop
         End Sub
 
         ''' <summary>DXFIN: reads a drawing exchange file (the stand-in's text form) into model space.</summary>

@@ -46,6 +46,13 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The properties of a dynamic block (this host has no dynamic blocks: none).</summary>
+        Public ReadOnly Property DynamicBlockReferencePropertyCollection As DynamicBlockReferencePropertyCollection
+            Get
+                Return New DynamicBlockReferencePropertyCollection()
+            End Get
+        End Property
+
         Public ReadOnly Property Name As String
             Get
                 Dim b = TryCast(mBlockId.Target, BlockTableRecord)
@@ -139,8 +146,8 @@ Namespace Teigha.DatabaseServices
 
         Friend Function Attributes() As List(Of AttributeReference)
             Dim res As New List(Of AttributeReference)
-            For Each id In mAttIds
-                Dim a = TryCast(id.Target, AttributeReference)
+            For Each oid In mAttIds
+                Dim a = TryCast(oid.Target, AttributeReference)
                 If a IsNot Nothing AndAlso Not a.IsErased Then res.Add(a)
             Next
             Return res
@@ -195,8 +202,8 @@ Namespace Teigha.DatabaseServices
 
         Friend Overrides Sub OnErased(erasing As Boolean)
             MyBase.OnErased(erasing)
-            For Each id In mAttIds
-                Dim a = id.Target
+            For Each oid In mAttIds
+                Dim a = oid.Target
                 If a IsNot Nothing AndAlso a.mErased <> erasing Then a.Erase(erasing)
             Next
         End Sub
@@ -218,6 +225,36 @@ Namespace Teigha.DatabaseServices
             mBlockId = map(mBlockId)
             mAttIds = mAttIds.Select(map).ToList()
         End Sub
+    End Class
+
+    Public Class DynamicBlockReferenceProperty
+        Private mName As String = ""
+        Private mValue As Object
+
+        Public ReadOnly Property PropertyName As String
+            Get
+                Return mName
+            End Get
+        End Property
+
+        Public Property Value As Object
+            Get
+                Return mValue
+            End Get
+            Set(value As Object)
+                mValue = value
+            End Set
+        End Property
+
+        Public ReadOnly Property [ReadOnly] As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+    End Class
+
+    Public Class DynamicBlockReferencePropertyCollection
+        Inherits System.Collections.ObjectModel.Collection(Of DynamicBlockReferenceProperty)
     End Class
 
     ''' <summary>The attributes of a block reference, as ObjectIds.</summary>

@@ -20,7 +20,7 @@ Namespace Teigha.DatabaseServices
             Return Segs()
         End Function
 
-        Protected Function NonEmptySegs() As List(Of Seg)
+        Friend Function NonEmptySegs() As List(Of Seg)
             Dim s = Segs()
             If s.Count = 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.DegenerateGeometry, "curve has no geometry")
             Return s
@@ -112,7 +112,11 @@ Namespace Teigha.DatabaseServices
         '--- parameters, points, distances -------------------------------------------------------------
 
         Private Function SegOfParam(p As Double, ByRef frac As Double) As Seg
-            Dim s = NonEmptySegs()
+            Return SegOfParam(NonEmptySegs(), p, frac)
+        End Function
+
+        Private Shared Function SegOfParam(s As List(Of Seg), p As Double, ByRef frac As Double) As Seg
+            If s.Count = 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.DegenerateGeometry, "curve has no geometry")
             Dim tol = 0.0000000001 * Math.Max(1, Math.Abs(p))
             If p < s(0).P0 - tol OrElse p > s(s.Count - 1).P1 + tol Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "parameter out of range")
             For Each sg In s
@@ -152,9 +156,10 @@ Namespace Teigha.DatabaseServices
 
         Public Function GetDistanceAtParameter(value As Double) As Double
             Dim f As Double
-            Dim target = SegOfParam(value, f)
+            Dim s = NonEmptySegs()
+            Dim target = SegOfParam(s, value, f)
             Dim d = 0.0
-            For Each sg In Segs()
+            For Each sg In s
                 If sg Is target Then Return d + sg.Length * f
                 d += sg.Length
             Next
@@ -396,22 +401,7 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Friend Overrides Function ExtentPoints() As IEnumerable(Of V3)
-            Dim pts As New List(Of V3)
-            For Each sg In Segs()
-                pts.Add(sg.At(0)) : pts.Add(sg.At(1))
-                If sg.IsArc Then
-                    Dim ux = OcsX(sg.N), uy = OcsY(sg.N)
-                    For Each comp In {New V3(ux.X, uy.X, 0), New V3(ux.Y, uy.Y, 0), New V3(ux.Z, uy.Z, 0)}
-                        If Math.Abs(comp.X) + Math.Abs(comp.Y) < 1.0E-15 Then Continue For
-                        Dim a = Math.Atan2(comp.Y, comp.X)
-                        For Each ang In {a, a + Math.PI}
-                            Dim rel = NormAngle((ang - sg.A0) * Math.Sign(sg.Sweep))
-                            If rel <= Math.Abs(sg.Sweep) Then pts.Add(sg.At(rel / Math.Abs(sg.Sweep)))
-                        Next
-                    Next
-                End If
-            Next
-            Return pts
+            Return SegExtents(Segs())
         End Function
 
         Public Overrides Sub GetStretchPoints(stretchPoints As Point3dCollection)

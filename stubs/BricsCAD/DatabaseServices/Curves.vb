@@ -63,12 +63,6 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property Delta As Vector3d
-            Get
-                Return (mEnd - mStart).V()
-            End Get
-        End Property
-
         ''' <summary>Angle of the line in the plan (from the X axis, counter-clockwise, 0..2pi).</summary>
         Public ReadOnly Property Angle As Double
             Get
@@ -143,12 +137,6 @@ Namespace Teigha.DatabaseServices
             Set(value As Vector3d)
                 mNormal = V3.Of(value).Unit()
             End Set
-        End Property
-
-        Public ReadOnly Property Circumference As Double
-            Get
-                Return TwoPi * mRadius
-            End Get
         End Property
 
         Public Overrides ReadOnly Property Closed As Boolean
@@ -254,15 +242,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property EndAngle As Double
-            Get
-                Return mEndAngle
-            End Get
-            Set(value As Double)
-                mEndAngle = NormAngle(value)
-            End Set
-        End Property
-
         Public ReadOnly Property TotalAngle As Double
             Get
                 Dim sw = NormAngle(mEndAngle - mStartAngle)
@@ -340,6 +319,28 @@ Namespace Teigha.DatabaseServices
             Return pl
         End Function
 
+        Friend mPlinegen As Boolean
+        Friend mThickness As Double
+
+        ''' <summary>Linetype pattern generated along the whole polyline (not per segment).</summary>
+        Public Property Plinegen As Boolean
+            Get
+                Return mPlinegen
+            End Get
+            Set(value As Boolean)
+                mPlinegen = value
+            End Set
+        End Property
+
+        Public Property Thickness As Double
+            Get
+                Return mThickness
+            End Get
+            Set(value As Double)
+                mThickness = value
+            End Set
+        End Property
+
         Public ReadOnly Property NumberOfVertices As Integer
             Get
                 Return mVerts.Count
@@ -388,11 +389,6 @@ Namespace Teigha.DatabaseServices
             mVerts.Insert(index, New PolyVertex With {.X = pt.X, .Y = pt.Y, .Bulge = bulge, .StartWidth = startWidth, .EndWidth = endWidth})
         End Sub
 
-        Public Sub RemoveVertexAt(index As Integer)
-            CheckIndex(index, mVerts.Count)
-            mVerts.RemoveAt(index)
-        End Sub
-
         Public Function GetPoint2dAt(index As Integer) As Point2d
             CheckIndex(index, mVerts.Count)
             Return New Point2d(mVerts(index).X, mVerts(index).Y)
@@ -414,13 +410,6 @@ Namespace Teigha.DatabaseServices
             CheckIndex(index, mVerts.Count)
             Return mVerts(index).Bulge
         End Function
-
-        Public Sub SetBulgeAt(index As Integer, bulge As Double)
-            CheckIndex(index, mVerts.Count)
-            Dim v = mVerts(index)
-            v.Bulge = bulge
-            mVerts(index) = v
-        End Sub
 
         Friend Function VertexWcs(i As Integer) As V3
             Return FromOcs(mNormal, mVerts(i).X, mVerts(i).Y, mElevation)

@@ -93,21 +93,16 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property IsNewObject As Boolean
-            Get
-                Return mDb IsNot Nothing AndAlso mDb.TransactionManager.IsNewInOpenTransaction(Me)
-            End Get
-        End Property
-
         Public ReadOnly Property IsWriteEnabled As Boolean
             Get
                 Return mDb Is Nothing OrElse mWriteOpens > 0
             End Get
         End Property
 
-        Public ReadOnly Property IsReadEnabled As Boolean
+        ''' <summary>This host knows every class of its drawings: there are no proxy objects.</summary>
+        Public ReadOnly Property IsAProxy As Boolean
             Get
-                Return True
+                Return False
             End Get
         End Property
 
@@ -194,18 +189,10 @@ Namespace Teigha.DatabaseServices
         End Property
 
         Public Sub CreateExtensionDictionary()
-            If Not mExtDictId.IsNull AndAlso Not mExtDictId.IsErased Then Return
+            If mExtDictId.IsLive Then Return
             If mDb Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotInDatabase)
             Dim d As New DBDictionary()
             mExtDictId = mDb.AddObject(d, ObjectId)
-        End Sub
-
-        Public Sub ReleaseExtensionDictionary()
-            If mExtDictId.IsNull Then Return
-            Dim d = TryCast(mExtDictId.Target, DBDictionary)
-            If d IsNot Nothing AndAlso d.Count > 0 Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "extension dictionary not empty")
-            If d IsNot Nothing Then d.Erase()
-            mExtDictId = ObjectId.Null
         End Sub
 
         '--- annotation scales ----------------------------------------------------------------------
@@ -242,7 +229,10 @@ Namespace Teigha.DatabaseServices
         Public Sub Close()
             If mWriteOpens > 0 Then
                 mWriteOpens -= 1
-                mDb?.NotifyModified(Me)
+                If mDb IsNot Nothing Then
+                    mDb.TransactionManager.CloseDirectOpen(Me)
+                    mDb.NotifyModified(Me)
+                End If
             End If
         End Sub
 
@@ -279,7 +269,7 @@ Namespace Teigha.DatabaseServices
         ''' <summary>A copy of the object that no drawing holds.</summary>
         Public Overridable Function Clone() As Object Implements ICloneable.Clone
             Dim c = DirectCast(MemberwiseClone(), DBObject)
-            For Each f In StateFields(GetType())
+            For Each f In StateFields(Me.GetType())
                 f.SetValue(c, CopyValue(f.GetValue(Me)))
             Next
             c.mDb = Nothing
@@ -355,7 +345,7 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Friend Function SaveState() As Object()
-            Dim fs = StateFields(GetType())
+            Dim fs = StateFields(Me.GetType())
             Dim vals(fs.Length - 1) As Object
             For i = 0 To fs.Length - 1
                 vals(i) = CopyValue(fs(i).GetValue(Me))
@@ -364,7 +354,7 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Friend Sub RestoreState(vals As Object())
-            Dim fs = StateFields(GetType())
+            Dim fs = StateFields(Me.GetType())
             For i = 0 To fs.Length - 1
                 fs(i).SetValue(Me, CopyValue(vals(i)))
             Next

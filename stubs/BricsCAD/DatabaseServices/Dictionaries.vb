@@ -78,7 +78,7 @@ Namespace Teigha.DatabaseServices
         Friend mEntries As New Dictionary(Of String, ObjectId)(StringComparer.OrdinalIgnoreCase)
 
         Private Function Live() As List(Of DBDictionaryEntry)
-            Return mEntries.Where(Function(kv) Not kv.Value.IsErased).OrderBy(Function(kv) kv.Key, StringComparer.OrdinalIgnoreCase).Select(Function(kv) New DBDictionaryEntry(kv.Key, kv.Value)).ToList()
+            Return mEntries.Where(Function(kv) kv.Value.IsLive).OrderBy(Function(kv) kv.Key, StringComparer.OrdinalIgnoreCase).Select(Function(kv) New DBDictionaryEntry(kv.Key, kv.Value)).ToList()
         End Function
 
         Public ReadOnly Property Count As Integer
@@ -89,16 +89,16 @@ Namespace Teigha.DatabaseServices
 
         Public Function Contains(searchKey As String) As Boolean
             Dim id As ObjectId
-            Return mEntries.TryGetValue(searchKey, id) AndAlso Not id.IsErased
+            Return mEntries.TryGetValue(searchKey, id) AndAlso id.IsLive
         End Function
 
         Public Function Contains(id As ObjectId) As Boolean
-            Return mEntries.ContainsValue(id) AndAlso Not id.IsErased
+            Return mEntries.ContainsValue(id) AndAlso id.IsLive
         End Function
 
         Public Function GetAt(entryName As String) As ObjectId
             Dim id As ObjectId
-            If Not mEntries.TryGetValue(entryName, id) OrElse id.IsErased Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "no entry: " & entryName)
+            If Not mEntries.TryGetValue(entryName, id) OrElse Not id.IsLive Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "no entry: " & entryName)
             Return id
         End Function
 
@@ -147,8 +147,8 @@ Namespace Teigha.DatabaseServices
 
         Friend Overrides Sub OnErased(erasing As Boolean)
             MyBase.OnErased(erasing)
-            For Each id In mEntries.Values.ToList()
-                Dim o = id.Target
+            For Each oid In mEntries.Values.ToList()
+                Dim o = oid.Target
                 If o IsNot Nothing AndAlso o.mOwnerId = ObjectId AndAlso o.mErased <> erasing Then o.Erase(erasing)
             Next
         End Sub
@@ -243,13 +243,13 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         Public Sub Append(ids As ObjectIdCollection)
-            For Each id In ids
-                Append(id)
+            For Each oid In ids
+                Append(oid)
             Next
         End Sub
 
         Public Function GetAllEntityIds() As ObjectId()
-            Return mIds.Where(Function(i) Not i.IsErased).ToArray()
+            Return mIds.Where(Function(i) i.IsLive).ToArray()
         End Function
 
         Public Function Has(entity As Entity) As Boolean

@@ -190,12 +190,6 @@ Namespace Teigha.DatabaseServices
             Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "this entity can't be transformed")
         End Sub
 
-        Public Function GetTransformedCopy(transform As Matrix3d) As Entity
-            Dim c = DirectCast(Clone(), Entity)
-            c.TransformBy(transform)
-            Return c
-        End Function
-
         ''' <summary>The points whose box is the entity's extents (empty: no extents).</summary>
         Friend Overridable Function ExtentPoints() As IEnumerable(Of V3)
             Return New V3() {}
@@ -223,6 +217,33 @@ Namespace Teigha.DatabaseServices
                 Dim b = Bounds
                 If Not b.HasValue Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "entity has no extents")
                 Return b.Value
+            End Get
+        End Property
+
+        ''' <summary>Whether all of the entity lies in one plane.</summary>
+        Public ReadOnly Property IsPlanar As Boolean
+            Get
+                Dim pts As New List(Of V3)
+                Dim normals As New List(Of V3)
+                For Each sg In CurveSegs()
+                    pts.Add(sg.A) : pts.Add(sg.B)
+                    If sg.IsArc Then pts.Add(sg.C) : normals.Add(sg.N)
+                Next
+                If pts.Count = 0 Then pts.AddRange(ExtentPoints())
+                Dim n = If(normals.Count > 0, normals(0), V3.Zero)
+                If n.Length() = 0 Then
+                    For i = 1 To pts.Count - 1
+                        For j = i + 1 To pts.Count - 1
+                            Dim c = (pts(i) - pts(0)).Cross(pts(j) - pts(0))
+                            If c.Length() > 0.000000001 * Math.Max(1, (pts(i) - pts(0)).Length() * (pts(j) - pts(0)).Length()) Then n = c.Unit() : Exit For
+                        Next
+                        If n.Length() > 0 Then Exit For
+                    Next
+                End If
+                If n.Length() = 0 Then Return True
+                Dim tol = 0.00000001 * Math.Max(1, pts.Max(Function(p) p.Length()))
+                If normals.Any(Function(m) m.Cross(n).Length() > 0.000000001) Then Return False
+                Return pts.All(Function(p) Math.Abs((p - pts(0)).Dot(n)) <= tol)
             End Get
         End Property
 

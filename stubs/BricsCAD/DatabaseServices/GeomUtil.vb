@@ -131,6 +131,26 @@ Namespace Teigha.DatabaseServices
             Return New Matrix3d(New Double() {ex.X, ey.X, ez.X, o.X, ex.Y, ey.Y, ez.Y, o.Y, ex.Z, ey.Z, ez.Z, o.Z, 0, 0, 0, 1})
         End Function
 
+        ''' <summary>Points whose box is the box of the pieces (ends and the outermost points of arcs).</summary>
+        Public Function SegExtents(segs As List(Of Seg)) As List(Of V3)
+            Dim pts As New List(Of V3)
+            For Each sg In segs
+                pts.Add(sg.At(0)) : pts.Add(sg.At(1))
+                If sg.IsArc Then
+                    Dim ux = OcsX(sg.N), uy = OcsY(sg.N)
+                    For Each comp In {New V3(ux.X, uy.X, 0), New V3(ux.Y, uy.Y, 0), New V3(ux.Z, uy.Z, 0)}
+                        If Math.Abs(comp.X) + Math.Abs(comp.Y) < 1.0E-15 Then Continue For
+                        Dim a = Math.Atan2(comp.Y, comp.X)
+                        For Each ang In {a, a + Math.PI}
+                            Dim rel = NormAngle((ang - sg.A0) * Math.Sign(sg.Sweep))
+                            If rel <= Math.Abs(sg.Sweep) Then pts.Add(sg.At(rel / Math.Abs(sg.Sweep)))
+                        Next
+                    Next
+                End If
+            Next
+            Return pts
+        End Function
+
         Public Function Determinant(ex As V3, ey As V3, ez As V3) As Double
             Return ex.Dot(ey.Cross(ez))
         End Function
@@ -219,11 +239,6 @@ Namespace Teigha.DatabaseServices
             Dim f = rel / sw
             If extend OrElse f <= 1 Then Return f
             Return If(rel - sw < TwoPi - rel, 1, 0)
-        End Function
-
-        Public Function OnSeg(p As V3, tol As Double, ByRef frac As Double) As Boolean
-            frac = ClosestFrac(p, False)
-            Return At(frac).Dist(p) <= tol
         End Function
 
         Public Function Transformed(m As Matrix3d) As Seg

@@ -19,24 +19,6 @@ Namespace Teigha.DatabaseServices
         Friend Sub New()
         End Sub
 
-        Public ReadOnly Property ModelType As Boolean
-            Get
-                Return mModelType
-            End Get
-        End Property
-
-        Public ReadOnly Property PlotConfigurationName As String
-            Get
-                Return mPlotConfig
-            End Get
-        End Property
-
-        Public ReadOnly Property CanonicalMediaName As String
-            Get
-                Return mMedia
-            End Get
-        End Property
-
         Public Sub CopyFrom(otherObject As PlotSettings)
             mModelType = otherObject.mModelType
             mPlotConfig = otherObject.mPlotConfig
@@ -85,30 +67,11 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Property TabOrder As Integer
-            Get
-                Return mTabOrder
-            End Get
-            Set(value As Integer)
-                mTabOrder = value
-            End Set
-        End Property
-
         Public ReadOnly Property TabSelected As Boolean
             Get
                 Return mDb IsNot Nothing AndAlso String.Equals(mDb.mCurrentLayout, mLayoutName, StringComparison.OrdinalIgnoreCase)
             End Get
         End Property
-
-        Public Function GetViewports() As ObjectIdCollection
-            Dim res As New ObjectIdCollection
-            Dim b = TryCast(mBlockId.Target, BlockTableRecord)
-            If b Is Nothing Then Return res
-            For Each e In b.Entities()
-                If TypeOf e Is Viewport Then res.Add(e.ObjectId)
-            Next
-            Return res
-        End Function
 
         Friend Overrides Sub MapIds(map As Func(Of ObjectId, ObjectId))
             MyBase.MapIds(map)
@@ -151,9 +114,19 @@ Namespace Teigha.DatabaseServices
             Return ObjectId.Null
         End Function
 
-        Public Function LayoutExists(name As String) As Boolean
-            Return Not GetLayoutId(name).IsNull
-        End Function
+        ''' <summary>Erases a paper space layout with its block (the model layout can't be deleted).</summary>
+        Public Sub DeleteLayout(name As String)
+            Dim id = GetLayoutId(name)
+            If id.IsNull Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "no layout: " & name)
+            Dim lay = DirectCast(id.Target, Layout)
+            If lay.mModelType Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "the model layout can't be deleted")
+            Dim d = DirectCast(Db.LayoutDictionaryId.Target, DBDictionary)
+            Dim blk = lay.mBlockId.Target
+            d.Remove(name)
+            lay.Erase()
+            If blk IsNot Nothing Then blk.Erase()
+            If String.Equals(Db.mCurrentLayout, name, StringComparison.OrdinalIgnoreCase) Then Db.mCurrentLayout = "Model"
+        End Sub
 
         ''' <summary>A new paper space layout with a block of its own.</summary>
         Public Function CreateLayout(newLayoutName As String) As ObjectId
@@ -191,35 +164,12 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Property PaperUnits As Double
-            Get
-                Return mPaperUnits
-            End Get
-            Set(value As Double)
-                mPaperUnits = value
-            End Set
-        End Property
-
-        Public Property DrawingUnits As Double
-            Get
-                Return mDrawingUnits
-            End Get
-            Set(value As Double)
-                mDrawingUnits = value
-            End Set
-        End Property
-
         Public ReadOnly Property Scale As Double
             Get
                 Return mPaperUnits / mDrawingUnits
             End Get
         End Property
 
-        Public ReadOnly Property IsTemporaryScale As Boolean
-            Get
-                Return False
-            End Get
-        End Property
     End Class
 
     ''' <summary>The contexts of one kind that a drawing knows (here: its annotation scales).</summary>
@@ -241,18 +191,8 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property CurrentContext As ObjectContext
-            Get
-                Return mDb.Cannoscale
-            End Get
-        End Property
-
         Public Function HasContext(contextName As String) As Boolean
             Return mDb.mScales.Exists(Function(s) String.Equals(s.mName, contextName, StringComparison.OrdinalIgnoreCase))
-        End Function
-
-        Public Function GetContext(contextName As String) As ObjectContext
-            Return mDb.mScales.FirstOrDefault(Function(s) String.Equals(s.mName, contextName, StringComparison.OrdinalIgnoreCase))
         End Function
 
         Public Sub AddContext(context As ObjectContext)

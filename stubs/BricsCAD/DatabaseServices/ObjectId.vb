@@ -8,7 +8,6 @@ Namespace Teigha.DatabaseServices
     Public Enum OpenMode
         ForRead = 0
         ForWrite = 1
-        ForNotify = 2
     End Enum
 
     ''' <summary>The number that names an object inside its drawing file.</summary>
@@ -143,6 +142,14 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>Names an object that the drawing holds and that is not erased.</summary>
+        Friend ReadOnly Property IsLive As Boolean
+            Get
+                Dim o = Target
+                Return o IsNot Nothing AndAlso Not o.IsErased
+            End Get
+        End Property
+
         Friend ReadOnly Property HandleValue As Long
             Get
                 Return mHandle
@@ -179,12 +186,21 @@ Namespace Teigha.DatabaseServices
         End Sub
 
         Public Sub New(ids As ObjectId())
-            For Each id In ids
-                Add(id)
+            For Each oid In ids
+                Add(oid)
             Next
         End Sub
 
+        Private mDisposed As Boolean
+
+        Public ReadOnly Property IsDisposed As Boolean
+            Get
+                Return mDisposed
+            End Get
+        End Property
+
         Public Sub Dispose() Implements IDisposable.Dispose
+            mDisposed = True
         End Sub
     End Class
 
@@ -239,7 +255,8 @@ Namespace Teigha.DatabaseServices
                     Next
                 Next
             Next
-            Me = b
+            mMin = b.mMin
+            mMax = b.mMax
         End Sub
 
         Public Overrides Function ToString() As String
@@ -257,30 +274,6 @@ Namespace Teigha.DatabaseServices
         ByLineWeightDefault = -3
         ByBlock = -2
         ByLayer = -1
-        LineWeight000 = 0
-        LineWeight005 = 5
-        LineWeight009 = 9
-        LineWeight013 = 13
-        LineWeight015 = 15
-        LineWeight018 = 18
-        LineWeight020 = 20
-        LineWeight025 = 25
-        LineWeight030 = 30
-        LineWeight035 = 35
-        LineWeight040 = 40
-        LineWeight050 = 50
-        LineWeight053 = 53
-        LineWeight060 = 60
-        LineWeight070 = 70
-        LineWeight080 = 80
-        LineWeight090 = 90
-        LineWeight100 = 100
-        LineWeight106 = 106
-        LineWeight120 = 120
-        LineWeight140 = 140
-        LineWeight158 = 158
-        LineWeight200 = 200
-        LineWeight211 = 211
     End Enum
 
     Public Enum Intersect
@@ -292,32 +285,17 @@ Namespace Teigha.DatabaseServices
 
     Public Enum FileOpenMode
         OpenForReadAndReadShare = 1
-        OpenForReadAndWriteNoShare = 2
         OpenForReadAndAllShare = 3
-        OpenTryForReadShare = 4
     End Enum
 
     Public Enum DwgVersion
-        AC1009 = 16
-        AC1015 = 23
-        AC1018 = 25
-        AC1021 = 27
-        AC1024 = 29
         AC1027 = 31
-        AC1032 = 33
         Current = 33
-        Newest = 33
     End Enum
 
     Public Enum UnitsValue
         Undefined = 0
-        Inches = 1
-        Feet = 2
-        Miles = 3
-        Millimeters = 4
-        Centimeters = 5
         Meters = 6
-        Kilometers = 7
     End Enum
 
     Public Enum TextHorizontalMode
@@ -336,35 +314,16 @@ Namespace Teigha.DatabaseServices
         TextTop = 3
     End Enum
 
-    Public Enum AttachmentPoint
-        TopLeft = 1
-        TopCenter = 2
-        TopRight = 3
-        MiddleLeft = 4
-        MiddleCenter = 5
-        MiddleRight = 6
-        BottomLeft = 7
-        BottomCenter = 8
-        BottomRight = 9
-    End Enum
-
     Public Enum Poly2dType
         SimplePoly = 0
-        FitCurvePoly = 1
-        QuadSplinePoly = 2
-        CubicSplinePoly = 3
     End Enum
 
     Public Enum Poly3dType
         SimplePoly = 0
-        QuadSplinePoly = 1
-        CubicSplinePoly = 2
     End Enum
 
     Public Enum DuplicateRecordCloning
-        NotApplicable = 0
         Ignore = 1
         Replace = 2
-        MangleName = 5
     End Enum
 End Namespace

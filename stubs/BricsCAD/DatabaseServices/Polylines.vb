@@ -77,22 +77,11 @@ Namespace Teigha.DatabaseServices
         Friend Function Vertices() As List(Of Vertex)
             If mDb Is Nothing Then Return New List(Of Vertex)(mPending)
             Dim res As New List(Of Vertex)
-            For Each id In mVertexIds
-                Dim v = TryCast(id.Target, Vertex)
+            For Each oid In mVertexIds
+                Dim v = TryCast(oid.Target, Vertex)
                 If v IsNot Nothing AndAlso Not v.IsErased Then res.Add(v)
             Next
             Return res
-        End Function
-
-        Public Function AppendVertex(vertexToAppend As Vertex) As ObjectId
-            If mDb Is Nothing Then
-                mPending.Add(vertexToAppend)
-                Return ObjectId.Null
-            End If
-            mDb.TransactionManager.RecordWrite(Me)
-            Dim id = mDb.AddObject(vertexToAppend, ObjectId)
-            mVertexIds.Add(id)
-            Return id
         End Function
 
         Friend Overrides Sub OnAddedToDatabase()
@@ -110,8 +99,8 @@ Namespace Teigha.DatabaseServices
 
         Friend Overrides Sub OnErased(erasing As Boolean)
             MyBase.OnErased(erasing)
-            For Each id In mVertexIds
-                Dim v = id.Target
+            For Each oid In mVertexIds
+                Dim v = oid.Target
                 If v IsNot Nothing AndAlso v.mErased <> erasing Then v.Erase(erasing)
             Next
         End Sub
@@ -178,6 +167,17 @@ Namespace Teigha.DatabaseServices
                 i += 1
             Next
         End Sub
+
+        Friend mLinetypeGeneration As Boolean
+
+        Public Property LinetypeGenerationOn As Boolean
+            Get
+                Return mLinetypeGeneration
+            End Get
+            Set(value As Boolean)
+                mLinetypeGeneration = value
+            End Set
+        End Property
 
         Public Property Elevation As Double
             Get

@@ -3,64 +3,20 @@
 Namespace Teigha.DatabaseServices
 
     Public Enum DxfCode
-        Invalid = -9999
         Start = 0
         Text = 1
         XTextString = 1
         BlockName = 2
-        AttributeTag = 2
-        ShapeName = 2
-        SymbolTableName = 2
-        MlineStyleName = 2
-        SymbolTableRecordName = 2
-        AttributePrompt = 3
-        DimStyleName = 3
-        LinetypeProse = 3
-        TextFontFile = 3
-        Description = 3
-        DimPostString = 3
-        TextBigFontFile = 4
-        LinetypeName = 6
-        TextStyleName = 7
         LayerName = 8
-        CLShapeText = 9
-        XCoordinate = 10
-        YCoordinate = 20
-        ZCoordinate = 30
-        Elevation = 38
-        Thickness = 39
         Real = 40
-        TxtSize = 40
-        TxtStyleXScale = 41
-        ViewWidth = 41
-        Angle = 50
-        LinetypePdc = 74
-        Visibility = 60
-        ColorName = 62
-        Color = 62
-        HasSubentities = 66
-        ViewportVisibility = 67
-        ViewportActive = 68
-        Int16 = 70
         Int32 = 90
         LayoutName = 410
         ExtendedDataAsciiString = 1000
         ExtendedDataRegAppName = 1001
-        ExtendedDataControlString = 1002
-        ExtendedDataLayerName = 1003
-        ExtendedDataBinaryChunk = 1004
         ExtendedDataHandle = 1005
-        ExtendedDataXCoordinate = 1010
-        ExtendedDataWorldXCoordinate = 1011
-        ExtendedDataWorldXDisp = 1012
-        ExtendedDataWorldXDir = 1013
         ExtendedDataReal = 1040
-        ExtendedDataDist = 1041
-        ExtendedDataScale = 1042
         ExtendedDataInteger16 = 1070
         ExtendedDataInteger32 = 1071
-        Operator = -4
-        [End] = -1
     End Enum
 
     ''' <summary>One group code with its value.</summary>

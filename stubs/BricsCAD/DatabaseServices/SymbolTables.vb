@@ -24,9 +24,9 @@ Namespace Teigha.DatabaseServices
 
         Friend Function Find(key As String) As ObjectId
             If key Is Nothing Then Return ObjectId.Null
-            For Each id In mIds
-                Dim r = TryCast(id.Target, SymbolTableRecord)
-                If r IsNot Nothing AndAlso Not r.IsErased AndAlso String.Equals(r.mName, key, StringComparison.OrdinalIgnoreCase) Then Return id
+            For Each oid In mIds
+                Dim r = TryCast(oid.Target, SymbolTableRecord)
+                If r IsNot Nothing AndAlso Not r.IsErased AndAlso String.Equals(r.mName, key, StringComparison.OrdinalIgnoreCase) Then Return oid
             Next
             Return ObjectId.Null
         End Function
@@ -36,7 +36,7 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Public Function Has(id As ObjectId) As Boolean
-            Return mIds.Contains(id) AndAlso Not id.IsErased
+            Return mIds.Contains(id) AndAlso id.IsLive
         End Function
 
         ''' <summary>Adds a record (names "*U", "*D", "*X" ... get a number, as anonymous blocks do).</summary>
@@ -63,7 +63,7 @@ Namespace Teigha.DatabaseServices
 
         ''' <summary>The ids of the records that are not erased.</summary>
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mIds.Where(Function(i) Not i.IsErased).ToList().GetEnumerator()
+            Return mIds.Where(Function(i) i.IsLive).ToList().GetEnumerator()
         End Function
 
         Friend Overrides Sub ForgetOwned(id As ObjectId)
@@ -101,11 +101,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property IsDependent As Boolean
-            Get
-                Return mName.Contains("|")
-            End Get
-        End Property
     End Class
 
     Public Class BlockTable
@@ -153,6 +148,17 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Color)
                 mColor = value
+            End Set
+        End Property
+
+        Friend mTransparency As Transparency = New Transparency(255)
+
+        Public Property Transparency As Transparency
+            Get
+                Return mTransparency
+            End Get
+            Set(value As Transparency)
+                mTransparency = value
             End Set
         End Property
 
@@ -261,22 +267,20 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property PatternLength As Double
-            Get
-                Return mDashes.Sum(Function(d) Math.Abs(d))
-            End Get
-        End Property
+        Public Sub SetDashLengthAt(index As Integer, value As Double)
+            If index < 0 OrElse index >= mDashes.Count Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidIndex)
+            mDashes(index) = value
+        End Sub
+
     End Class
 
     Public Class TextStyleTableRecord
         Inherits SymbolTableRecord
 
         Friend mFileName As String = "txt"
-        Friend mBigFont As String = ""
         Friend mTypeface As String = ""
         Friend mBold As Boolean, mItalic As Boolean
         Friend mTextSize As Double
-        Friend mXScale As Double = 1.0
         Friend mOblique As Double
         Friend mAnnotative As AnnotativeStates = AnnotativeStates.False
 
@@ -286,15 +290,6 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As String)
                 mFileName = value
-            End Set
-        End Property
-
-        Public Property BigFontFileName As String
-            Get
-                Return mBigFont
-            End Get
-            Set(value As String)
-                mBigFont = value
             End Set
         End Property
 
@@ -326,24 +321,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property XScale As Double
-            Get
-                Return mXScale
-            End Get
-            Set(value As Double)
-                mXScale = value
-            End Set
-        End Property
-
-        Public Property ObliquingAngle As Double
-            Get
-                Return mOblique
-            End Get
-            Set(value As Double)
-                mOblique = value
-            End Set
-        End Property
-
         Public Property Annotative As AnnotativeStates
             Get
                 Return mAnnotative
@@ -358,8 +335,6 @@ Namespace Teigha.DatabaseServices
         Inherits SymbolTableRecord
 
         Friend mDimscale As Double = 1.0
-        Friend mDimtxt As Double = 2.5
-        Friend mDimasz As Double = 2.5
         Friend mAnnotative As AnnotativeStates = AnnotativeStates.False
 
         Public Property Dimscale As Double
@@ -371,30 +346,79 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Dimtxt As Double
-            Get
-                Return mDimtxt
-            End Get
-            Set(value As Double)
-                mDimtxt = value
-            End Set
-        End Property
-
-        Public Property Dimasz As Double
-            Get
-                Return mDimasz
-            End Get
-            Set(value As Double)
-                mDimasz = value
-            End Set
-        End Property
-
         Public Property Annotative As AnnotativeStates
             Get
                 Return mAnnotative
             End Get
             Set(value As AnnotativeStates)
                 mAnnotative = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>A view: the part of the drawing that a window shows.</summary>
+    Public Class ViewTableRecord
+        Inherits SymbolTableRecord
+
+        Friend mCenter As V3
+        Friend mHeight As Double = 1
+        Friend mWidth As Double = 1
+        Friend mDirection As V3 = V3.ZAxis
+
+        Public Property CenterPoint As Point2d
+            Get
+                Return New Point2d(mCenter.X, mCenter.Y)
+            End Get
+            Set(value As Point2d)
+                mCenter = New V3(value.X, value.Y, 0)
+            End Set
+        End Property
+
+        Public Property Height As Double
+            Get
+                Return mHeight
+            End Get
+            Set(value As Double)
+                mHeight = value
+            End Set
+        End Property
+
+        Public Property Width As Double
+            Get
+                Return mWidth
+            End Get
+            Set(value As Double)
+                mWidth = value
+            End Set
+        End Property
+
+        Friend mTarget As V3
+        Friend mTwist As Double
+
+        Public Property Target As Point3d
+            Get
+                Return mTarget.P()
+            End Get
+            Set(value As Point3d)
+                mTarget = V3.Of(value)
+            End Set
+        End Property
+
+        Public Property ViewTwist As Double
+            Get
+                Return mTwist
+            End Get
+            Set(value As Double)
+                mTwist = value
+            End Set
+        End Property
+
+        Public Property ViewDirection As Vector3d
+            Get
+                Return mDirection.V()
+            End Get
+            Set(value As Vector3d)
+                mDirection = V3.Of(value)
             End Set
         End Property
     End Class
@@ -409,9 +433,7 @@ Namespace Teigha.DatabaseServices
         Friend mLayoutId As ObjectId
         Friend mUnits As UnitsValue = UnitsValue.Undefined
         Friend mAnnotative As AnnotativeStates = AnnotativeStates.False
-        Friend mExplodable As Boolean = True
         Friend mComments As String = ""
-        Friend mPathName As String = ""
         <NoState> Friend mPending As New List(Of Entity)
 
         Public Const ModelSpace As String = "*Model_Space"
@@ -442,23 +464,21 @@ Namespace Teigha.DatabaseServices
         Friend Function Entities() As List(Of Entity)
             If mDb Is Nothing Then Return New List(Of Entity)(mPending)
             Dim res As New List(Of Entity)
-            For Each id In mEntIds
-                Dim e = TryCast(id.Target, Entity)
+            For Each oid In mEntIds
+                Dim e = TryCast(oid.Target, Entity)
                 If e IsNot Nothing AndAlso Not e.IsErased Then res.Add(e)
             Next
             Return res
         End Function
 
         ''' <summary>The ids of the block's entities that are not erased.</summary>
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mEntIds.Where(Function(i) Not i.IsErased).ToList().GetEnumerator()
+        Public Function GetEnumerator() As BlockTableRecordEnumerator
+            Return New BlockTableRecordEnumerator(mEntIds.Where(Function(i) i.IsLive).ToList())
         End Function
 
-        Public ReadOnly Property IncludingErased As IEnumerable
-            Get
-                Return mEntIds.ToList()
-            End Get
-        End Property
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
 
         Public Property Origin As Point3d
             Get
@@ -478,12 +498,6 @@ Namespace Teigha.DatabaseServices
         Public ReadOnly Property IsAnonymous As Boolean
             Get
                 Return mName.StartsWith("*") AndAlso Not IsLayout
-            End Get
-        End Property
-
-        Public ReadOnly Property IsFromExternalReference As Boolean
-            Get
-                Return mPathName.Length > 0
             End Get
         End Property
 
@@ -520,15 +534,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Explodable As Boolean
-            Get
-                Return mExplodable
-            End Get
-            Set(value As Boolean)
-                mExplodable = value
-            End Set
-        End Property
-
         Public Property Comments As String
             Get
                 Return mComments
@@ -556,7 +561,7 @@ Namespace Teigha.DatabaseServices
         Public ReadOnly Property DrawOrderTableId As ObjectId
             Get
                 If mDb Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotInDatabase)
-                If mExtDictId.IsNull OrElse mExtDictId.IsErased Then CreateExtensionDictionary()
+                If Not mExtDictId.IsLive Then CreateExtensionDictionary()
                 Dim d = DirectCast(mExtDictId.Target, DBDictionary)
                 If d.Contains("ACAD_SORTENTS") Then Return d.GetAt("ACAD_SORTENTS")
                 Dim t As New DrawOrderTable With {.mBlockId = ObjectId}
@@ -584,6 +589,42 @@ Namespace Teigha.DatabaseServices
         End Sub
     End Class
 
+    ''' <summary>Walks the ids of a block's entities.</summary>
+    Public Class BlockTableRecordEnumerator
+        Implements IEnumerator, IDisposable
+
+        Private ReadOnly mIds As List(Of ObjectId)
+        Private mIndex As Integer = -1
+
+        Friend Sub New(ids As List(Of ObjectId))
+            mIds = ids
+        End Sub
+
+        Public ReadOnly Property Current As ObjectId
+            Get
+                Return mIds(mIndex)
+            End Get
+        End Property
+
+        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
+            Get
+                Return Current
+            End Get
+        End Property
+
+        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+            mIndex += 1
+            Return mIndex < mIds.Count
+        End Function
+
+        Public Sub Reset() Implements IEnumerator.Reset
+            mIndex = -1
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
     ''' <summary>The order in which a block's entities are drawn.</summary>
     Public Class DrawOrderTable
         Inherits DBObject
@@ -594,7 +635,7 @@ Namespace Teigha.DatabaseServices
         ''' <summary>The full order: the listed ids first, then the block's other entities in their order.</summary>
         Friend Function FullOrder() As List(Of ObjectId)
             Dim b = TryCast(mBlockId.Target, BlockTableRecord)
-            Dim all = If(b Is Nothing, New List(Of ObjectId), b.mEntIds.Where(Function(i) Not i.IsErased).ToList())
+            Dim all = If(b Is Nothing, New List(Of ObjectId), b.mEntIds.Where(Function(i) i.IsLive).ToList())
             Dim res = mOrder.Where(Function(i) all.Contains(i)).ToList()
             res.AddRange(all.Where(Function(i) Not res.Contains(i)))
             Return res
@@ -602,9 +643,9 @@ Namespace Teigha.DatabaseServices
 
         Public Sub MoveToTop(objectIds As ObjectIdCollection)
             Dim o = FullOrder()
-            For Each id In objectIds
-                o.Remove(id)
-                o.Add(id)
+            For Each oid In objectIds
+                o.Remove(oid)
+                o.Add(oid)
             Next
             mOrder = o
         End Sub
@@ -612,16 +653,12 @@ Namespace Teigha.DatabaseServices
         Public Sub MoveToBottom(objectIds As ObjectIdCollection)
             Dim o = FullOrder()
             Dim ids = objectIds.ToList()
-            For Each id In ids
-                o.Remove(id)
+            For Each oid In ids
+                o.Remove(oid)
             Next
             o.InsertRange(0, ids)
             mOrder = o
         End Sub
-
-        Public Function GetFullDrawOrder(honorSortentsMask As Byte) As ObjectIdCollection
-            Return New ObjectIdCollection(FullOrder().ToArray())
-        End Function
 
         Friend Overrides Sub MapIds(map As Func(Of ObjectId, ObjectId))
             MyBase.MapIds(map)

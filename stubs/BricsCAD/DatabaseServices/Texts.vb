@@ -206,11 +206,8 @@ Namespace Teigha.DatabaseServices
                 Case Else : dy = 0
             End Select
             If mHMode = TextHorizontalMode.TextMid AndAlso mVMode = TextVerticalMode.TextBase Then dy = mHeight / 2
-            If mHMode = TextHorizontalMode.TextAlign OrElse mHMode = TextHorizontalMode.TextFit Then
-                mPos = mPos
-            Else
-                mPos = mAlign - ux * dx - uy * dy
-            End If
+            ' aligned and fitted texts run from Position to AlignmentPoint: Position stays
+            If mHMode <> TextHorizontalMode.TextAlign AndAlso mHMode <> TextHorizontalMode.TextFit Then mPos = mAlign - ux * dx - uy * dy
         End Sub
 
         Public Overrides Sub TransformBy(transform As Matrix3d)
@@ -248,7 +245,6 @@ Namespace Teigha.DatabaseServices
         Friend mHeight As Double
         Friend mWidth As Double
         Friend mRotation As Double
-        Friend mAttachment As AttachmentPoint = AttachmentPoint.TopLeft
         Friend mStyle As String = "Standard"
 
         Public Sub New()
@@ -309,15 +305,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Property Attachment As AttachmentPoint
-            Get
-                Return mAttachment
-            End Get
-            Set(value As AttachmentPoint)
-                mAttachment = value
-            End Set
-        End Property
-
         Public Property TextStyleId As ObjectId
             Get
                 Dim db = If(mDb, HostApplicationServices.WorkingDatabase)
@@ -368,9 +355,8 @@ Namespace Teigha.DatabaseServices
             Dim ux = ox * Math.Cos(mRotation) + oy * Math.Sin(mRotation)
             Dim uy = mNormal.Unit().Cross(ux)
             Dim w = ActualWidth, h = ActualHeight
-            Dim col = (CInt(mAttachment) - 1) Mod 3, row = (CInt(mAttachment) - 1) \ 3
-            Dim left = mLocation - ux * (w * col / 2)
-            Dim top = left + uy * (h * row / 2)
+            ' the stand-in's multi-line texts hang from their location (top left)
+            Dim top = mLocation
             Return {top, top + ux * w, top - uy * h, top + ux * w - uy * h}
         End Function
 
@@ -386,9 +372,6 @@ Namespace Teigha.DatabaseServices
         Friend mPrompt As String = ""
         Friend mConstant As Boolean
         Friend mInvisible As Boolean
-        Friend mPreset As Boolean
-        Friend mVerifiable As Boolean
-        Friend mLockPosition As Boolean
         Friend mMText As MText
 
         Public Sub New()
@@ -439,11 +422,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property IsMTextAttributeDefinition As Boolean
-            Get
-                Return mMText IsNot Nothing
-            End Get
-        End Property
     End Class
 
     Public Class AttributeReference

@@ -37,7 +37,10 @@ Namespace Teigha.DatabaseServices
         Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean, forceOpenOnLockedLayer As Boolean) As DBObject
             If mEnded Then Throw New Teigha.Runtime.Exception(ErrorStatus.NoActiveTransactions, "transaction has ended")
             If id.IsNull Then Throw New Teigha.Runtime.Exception(ErrorStatus.NullObjectId)
-            If id.Database IsNot mTm.Database Then Throw New Teigha.Runtime.Exception(ErrorStatus.WrongDatabase)
+            If id.Database IsNot mTm.Database Then
+                ' an object of another drawing: opened in that drawing's newest transaction (or directly)
+                Return id.GetObject(mode, openErased, forceOpenOnLockedLayer)
+            End If
             If mode = OpenMode.ForWrite AndAlso Not forceOpenOnLockedLayer Then
                 Dim e = TryCast(id.Target, Entity)
                 If e IsNot Nothing AndAlso Not TypeOf e Is Vertex Then
@@ -101,10 +104,6 @@ Namespace Teigha.DatabaseServices
             Return t
         End Function
 
-        Public Function StartOpenCloseTransaction() As Transaction
-            Return StartTransaction()
-        End Function
-
         Public ReadOnly Property TopTransaction As Transaction
             Get
                 If mStack.Count = 0 Then Return Nothing
@@ -142,12 +141,6 @@ Namespace Teigha.DatabaseServices
         Public Sub QueueForGraphicsFlush()
         End Sub
 
-        Public Sub FlushGraphics()
-        End Sub
-
-        Public Sub EnableGraphicsFlush(doEnable As Boolean)
-        End Sub
-
         '--- the stand-in's bookkeeping ---------------------------------------------------------------
 
         Friend Function IsNewInOpenTransaction(obj As DBObject) As Boolean
@@ -162,7 +155,7 @@ Namespace Teigha.DatabaseServices
             Dim t = TopTransaction
             If t IsNot Nothing Then
                 t.Record(obj)
-            ElseIf Not mDirect.ContainsKey(obj) Then
+            ElseIf obj.mWriteOpens > 0 AndAlso Not mDirect.ContainsKey(obj) Then
                 mDirect(obj) = obj.SaveState()
             End If
         End Sub
@@ -190,6 +183,11 @@ Namespace Teigha.DatabaseServices
                 obj.RestoreState(st)
                 mDirect.Remove(obj)
             End If
+        End Sub
+
+        ''' <summary>A direct open (without transaction) ends: its state copy is no longer needed.</summary>
+        Friend Sub CloseDirectOpen(obj As DBObject)
+            mDirect.Remove(obj)
         End Sub
 
         Friend Sub EndTransaction(t As Transaction, commit As Boolean)

@@ -30,7 +30,6 @@ Namespace Bricscad.EditorInput
         Private ReadOnly pDoc As Document
         Private pImplied As ObjectId() = New ObjectId() {}
         Private pPrevious As ObjectId() = New ObjectId() {}
-        Private pUcs As Matrix3d = Matrix3d.Identity
         Private pLastPoint As Point3d = Point3d.Origin
         Private pViewCenter As New Point2d(0, 0)
         Private pViewHeight As Double = 1000.0
@@ -55,13 +54,25 @@ Namespace Bricscad.EditorInput
             End Get
         End Property
 
+        ''' <summary>UCS to world; kept in the drawing (its UCSORG/UCSXDIR/UCSYDIR).</summary>
         Public Property CurrentUserCoordinateSystem As Matrix3d
             Get
-                Return pUcs
+                Dim db As Database = pDoc.Database
+                Dim x As Vector3d = db.Ucsxdir, y As Vector3d = db.Ucsydir
+                If x.Length = 0 OrElse y.Length = 0 Then Return Matrix3d.Identity
+                Return Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, db.Ucsorg, x, y, x.CrossProduct(y))
             End Get
             Set(value As Matrix3d)
-                pUcs = value
+                Dim o As Point3d = Point3d.Origin.TransformBy(value)
+                Dim x As Vector3d = Vector3d.XAxis.TransformBy(value).GetNormal(), y As Vector3d = Vector3d.YAxis.TransformBy(value).GetNormal()
+                pDoc.Database.SetUcs(V3.Of(o), V3.Of(x), V3.Of(y))
             End Set
+        End Property
+
+        Private ReadOnly Property pUcs As Matrix3d
+            Get
+                Return CurrentUserCoordinateSystem
+            End Get
         End Property
 
         ' ------------------------------------------------------------ output

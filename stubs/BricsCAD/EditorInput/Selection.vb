@@ -103,7 +103,7 @@ Namespace Bricscad.EditorInput
                     Select Case group
                         Case "AND" : Return results.All(Function(b) b)
                         Case "OR" : Return results.Any(Function(b) b)
-                        Case "XOR" : Return results.Count(Function(b) b) = 1
+                        Case "XOR" : Return results.Where(Function(b) b).Count() = 1
                         Case "NOT" : Return Not results.All(Function(b) b)
                     End Select
                     Throw New ArgumentException("Bad selection filter group " & op)

@@ -1,36 +1,63 @@
-' Stand-in for the BricsCAD .NET API (Teigha.Geometry 2D curves: Curve2d, LineSegment2d, CircularArc2d),
-' as hatch loops hand them out: the host can't be had here.
+' Stand-in for the BricsCAD .NET API (Teigha.Geometry 2D curves: Curve2d, LineSegment2d, CircularArc2d,
+' Interval), as hatch loops hand them out: the host can't be had here.
 Namespace Teigha.Geometry
 
-    ''' <summary>A bounded 2D curve, run through by a parameter from StartParameter to EndParameter.</summary>
+    ''' <summary>A bounded 2D curve, run through at constant speed by a parameter over GetInterval.</summary>
     Public MustInherit Class Curve2d
         Protected MustOverride ReadOnly Property StartParameter As Double
         Protected MustOverride ReadOnly Property EndParameter As Double
-        Protected MustOverride Function PointAt(parameter As Double) As Point2d
+        ''' <summary>Curve length per unit of parameter.</summary>
+        Protected MustOverride ReadOnly Property Speed As Double
+
+        ''' <summary>The point at a parameter value.</summary>
+        Public MustOverride Function EvaluatePoint(parameter As Double) As Point2d
+
+        Public Function GetInterval() As Interval
+            Return New Interval(StartParameter, EndParameter)
+        End Function
+
+        ''' <summary>The length of the curve between two parameter values.</summary>
+        Public Function GetLength(fromParameter As Double, toParameter As Double) As Double
+            Return Math.Abs(toParameter - fromParameter) * Speed
+        End Function
 
         Public ReadOnly Property StartPoint As Point2d
             Get
-                Return PointAt(StartParameter)
+                Return EvaluatePoint(StartParameter)
             End Get
         End Property
 
         Public ReadOnly Property EndPoint As Point2d
             Get
-                Return PointAt(EndParameter)
+                Return EvaluatePoint(EndParameter)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A parameter range.</summary>
+    Public Class Interval
+        Private ReadOnly pLower As Double
+        Private ReadOnly pUpper As Double
+
+        Public Sub New(lower As Double, upper As Double)
+            pLower = Math.Min(lower, upper)
+            pUpper = Math.Max(lower, upper)
+        End Sub
+
+        Public ReadOnly Property LowerBound As Double
+            Get
+                Return pLower
             End Get
         End Property
 
-        ''' <summary>numSample points spread evenly over the parameter range, both ends included.</summary>
-        Public Function GetSamplePoints(numSample As Integer) As Point2d()
-            If numSample < 2 Then numSample = 2
-            Dim res(numSample - 1) As Point2d
-            For i As Integer = 0 To numSample - 1
-                res(i) = PointAt(StartParameter + (EndParameter - StartParameter) * i / (numSample - 1))
-            Next
-            Return res
-        End Function
+        Public ReadOnly Property UpperBound As Double
+            Get
+                Return pUpper
+            End Get
+        End Property
     End Class
 
+    ''' <summary>A straight segment; its parameter runs from 0 (start) to 1 (end).</summary>
     Public Class LineSegment2d
         Inherits Curve2d
         Private ReadOnly pStart As Point2d
@@ -53,19 +80,19 @@ Namespace Teigha.Geometry
             End Get
         End Property
 
-        Protected Overrides Function PointAt(parameter As Double) As Point2d
-            Return pStart + pStart.GetVectorTo(pEnd) * parameter
-        End Function
-
-        Public ReadOnly Property Length As Double
+        Protected Overrides ReadOnly Property Speed As Double
             Get
                 Return pStart.GetDistanceTo(pEnd)
             End Get
         End Property
+
+        Public Overrides Function EvaluatePoint(parameter As Double) As Point2d
+            Return pStart + pStart.GetVectorTo(pEnd) * parameter
+        End Function
     End Class
 
-    ''' <summary>A circular arc: angles (radians) are counted from ReferenceVector, counterclockwise
-    ''' or, when IsClockWise, clockwise; the arc runs from StartAngle to EndAngle.</summary>
+    ''' <summary>A circular arc: its parameter is the angle (radians) counted from ReferenceVector,
+    ''' counterclockwise or, when isClockWise, clockwise; the arc runs from startAngle to endAngle.</summary>
     Public Class CircularArc2d
         Inherits Curve2d
         Private ReadOnly pCenter As Point2d
@@ -88,42 +115,6 @@ Namespace Teigha.Geometry
             End While
         End Sub
 
-        Public ReadOnly Property Center As Point2d
-            Get
-                Return pCenter
-            End Get
-        End Property
-
-        Public ReadOnly Property Radius As Double
-            Get
-                Return pRadius
-            End Get
-        End Property
-
-        Public ReadOnly Property StartAngle As Double
-            Get
-                Return pStartAngle
-            End Get
-        End Property
-
-        Public ReadOnly Property EndAngle As Double
-            Get
-                Return pEndAngle
-            End Get
-        End Property
-
-        Public ReadOnly Property IsClockWise As Boolean
-            Get
-                Return pClockWise
-            End Get
-        End Property
-
-        Public ReadOnly Property ReferenceVector As Vector2d
-            Get
-                Return pRefVec
-            End Get
-        End Property
-
         Protected Overrides ReadOnly Property StartParameter As Double
             Get
                 Return pStartAngle
@@ -136,7 +127,13 @@ Namespace Teigha.Geometry
             End Get
         End Property
 
-        Protected Overrides Function PointAt(parameter As Double) As Point2d
+        Protected Overrides ReadOnly Property Speed As Double
+            Get
+                Return pRadius
+            End Get
+        End Property
+
+        Public Overrides Function EvaluatePoint(parameter As Double) As Point2d
             Dim dirAngle As Double = pRefVec.Angle + If(pClockWise, -parameter, parameter)
             Return New Point2d(pCenter.X + pRadius * Math.Cos(dirAngle), pCenter.Y + pRadius * Math.Sin(dirAngle))
         End Function

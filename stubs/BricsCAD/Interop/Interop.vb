@@ -52,23 +52,28 @@ Namespace BricscadDb
                                                   Return True
                                               End Function)
         End Sub
+        Friend Function ModelSpaceId(db As Database) As ObjectId
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Return CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace)
+            End Using
+        End Function
         ''' <summary>The wrapper class for an object of the drawing.</summary>
         Friend Function Wrap(id As ObjectId) As AcadObject
             If id.IsNull Then Return Nothing
             Dim o As DBObject = WithObject(Of DBObject)(id, False, Function(x) x)
             If TypeOf o Is BlockReference Then Return New AcadBlockReference(id)
             If TypeOf o Is OrdinateDimension Then Return New AcadDimOrdinate(id)
+            If TypeOf o Is Polyline3d Then Return New Acad3DPolyline(id)
             If TypeOf o Is AttributeReference Then Return New AcadAttributeReference(id)
             If TypeOf o Is Entity Then Return New AcadEntity(id)
             If TypeOf o Is DimStyleTableRecord Then Return New AcadDimStyle(id)
             If TypeOf o Is LayerTableRecord Then Return New AcadLayer(id)
-            If TypeOf o Is UcsTableRecord Then Return New AcadUCS(id)
             Return New AcadObject(id)
         End Function
     End Module
 
     Public Class AcadObject
-        Protected ReadOnly pId As ObjectId
+        Protected pId As ObjectId
         Friend Sub New(id As ObjectId)
             pId = id
         End Sub
@@ -429,56 +434,95 @@ Namespace BricscadDb
         End Sub
     End Class
 
-    ''' <summary>A named UCS of the drawing.</summary>
+    ''' <summary>A named UCS (origin and axis vectors, world coordinates), kept with the document.</summary>
     Public Class AcadUCS
-        Inherits AcadObject
-        Friend Sub New(id As ObjectId)
-            MyBase.New(id)
+        Friend Sub New(name As String, origin As Point3d, xAxis As Vector3d, yAxis As Vector3d)
+            Me.Name = name
+            pOrigin = origin
+            pX = xAxis
+            pY = yAxis
         End Sub
-        Private Function U(o As DBObject) As UcsTableRecord
-            Return CType(o, UcsTableRecord)
-        End Function
-        Public ReadOnly Property Name As String
-            Get
-                Return WithObject(Of String)(pId, False, Function(o) U(o).Name)
-            End Get
-        End Property
+        Private pOrigin As Point3d
+        Private pX As Vector3d
+        Private pY As Vector3d
+        Public Property Name As String
         Public Property Origin As Object
             Get
-                Return ToArray(WithObject(Of Point3d)(pId, False, Function(o) U(o).Origin))
+                Return ToArray(pOrigin)
             End Get
             Set(value As Object)
-                Dim p As Point3d = ToPoint(value)
-                WithObject(pId, True, Sub(o) U(o).Origin = p)
+                pOrigin = ToPoint(value)
             End Set
         End Property
         Public Property XVector As Object
             Get
-                Dim v As Vector3d = WithObject(Of Vector3d)(pId, False, Function(o) U(o).XAxis)
-                Return New Double() {v.X, v.Y, v.Z}
+                Return New Double() {pX.X, pX.Y, pX.Z}
             End Get
             Set(value As Object)
-                Dim v As Vector3d = ToPoint(value).GetAsVector()
-                WithObject(pId, True, Sub(o) U(o).XAxis = v)
+                pX = ToPoint(value).GetAsVector()
             End Set
         End Property
         Public Property YVector As Object
             Get
-                Dim v As Vector3d = WithObject(Of Vector3d)(pId, False, Function(o) U(o).YAxis)
-                Return New Double() {v.X, v.Y, v.Z}
+                Return New Double() {pY.X, pY.Y, pY.Z}
             End Get
             Set(value As Object)
-                Dim v As Vector3d = ToPoint(value).GetAsVector()
-                WithObject(pId, True, Sub(o) U(o).YAxis = v)
+                pY = ToPoint(value).GetAsVector()
             End Set
         End Property
-        ''' <summary>UCS to world matrix.</summary>
+        ''' <summary>UCS to world matrix (Y made perpendicular to X in their plane).</summary>
         Friend Function ToMatrix() As Matrix3d
-            Dim o As Point3d = ToPoint(Origin)
-            Dim x As Vector3d = ToPoint(XVector).GetAsVector().GetNormal()
-            Dim y As Vector3d = ToPoint(YVector).GetAsVector().GetNormal()
-            Return Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, o, x, y, x.CrossProduct(y))
+            Dim x As Vector3d = pX.GetNormal()
+            Dim z As Vector3d = x.CrossProduct(pY).GetNormal()
+            Dim y As Vector3d = z.CrossProduct(x)
+            Return Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, pOrigin, x, y, z)
         End Function
+    End Class
+
+    ''' <summary>A 3D polyline; its coordinates are a flat array x,y,z,x,y,z...</summary>
+    Public Class Acad3DPolyline
+        Inherits AcadEntity
+        Friend Sub New(id As ObjectId)
+            MyBase.New(id)
+        End Sub
+        Friend Shared Function ToPoints(coords As Object) As Point3dCollection
+            Dim a As Double() = CType(coords, Double())
+            Dim pts As New Point3dCollection()
+            For i As Integer = 0 To a.Length - 3 Step 3
+                pts.Add(New Point3d(a(i), a(i + 1), a(i + 2)))
+            Next
+            Return pts
+        End Function
+        ''' <summary>
+        ''' The vertices. Setting them replaces the polyline by one with the new vertices (same
+        ''' layer and properties); this object then stands for the new one.
+        ''' </summary>
+        Public Property Coordinates As Object
+            Get
+                Return WithObject(Of Double())(pId, False, Function(o)
+                                                               Dim l As New List(Of Double)
+                                                               Dim pl As Polyline3d = CType(o, Polyline3d)
+                                                               For Each vid As ObjectId In pl
+                                                                   Dim p As Point3d = CType(vid.GetObject(OpenMode.ForRead), PolylineVertex3d).Position
+                                                                   l.AddRange({p.X, p.Y, p.Z})
+                                                               Next
+                                                               Return l.ToArray()
+                                                           End Function)
+            End Get
+            Set(value As Object)
+                Using tr As Transaction = pId.Database.TransactionManager.StartTransaction()
+                    Dim old As Polyline3d = CType(tr.GetObject(pId, OpenMode.ForWrite), Polyline3d)
+                    Dim pl As New Polyline3d(Poly3dType.SimplePoly, ToPoints(value), old.Closed)
+                    pl.SetPropertiesFrom(old)
+                    Dim owner As BlockTableRecord = CType(tr.GetObject(old.OwnerId, OpenMode.ForWrite), BlockTableRecord)
+                    Dim newId As ObjectId = owner.AppendEntity(pl)
+                    tr.AddNewlyCreatedDBObject(pl, True)
+                    old.Erase()
+                    tr.Commit()
+                    pId = newId
+                End Using
+            End Set
+        End Property
     End Class
 
     ''' <summary>The entities of model space in drawing order.</summary>
@@ -491,7 +535,7 @@ Namespace BricscadDb
         Private Function Ids() As List(Of ObjectId)
             Dim l As New List(Of ObjectId)
             Using tr As Transaction = pDb.TransactionManager.StartTransaction()
-                Dim ms As BlockTableRecord = CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(pDb), OpenMode.ForRead), BlockTableRecord)
+                Dim ms As BlockTableRecord = CType(tr.GetObject(ModelSpaceId(pDb), OpenMode.ForRead), BlockTableRecord)
                 For Each id As ObjectId In ms
                     If Not id.IsErased Then l.Add(id)
                 Next
@@ -508,6 +552,18 @@ Namespace BricscadDb
         End Function
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Ids().Select(Function(i) Wrap(i)).GetEnumerator()
+        End Function
+        ''' <summary>Adds a 3D polyline through the points (flat array x,y,z,...) on the current layer.</summary>
+        Public Function Add3DPoly(pointsArray As Object) As Acad3DPolyline
+            Using tr As Transaction = pDb.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = CType(tr.GetObject(ModelSpaceId(pDb), OpenMode.ForWrite), BlockTableRecord)
+                Dim pl As New Polyline3d(Poly3dType.SimplePoly, Acad3DPolyline.ToPoints(pointsArray), False)
+                pl.SetDatabaseDefaults(pDb)
+                Dim id As ObjectId = ms.AppendEntity(pl)
+                tr.AddNewlyCreatedDBObject(pl, True)
+                tr.Commit()
+                Return New Acad3DPolyline(id)
+            End Using
         End Function
     End Class
 
@@ -541,33 +597,28 @@ Namespace BricscadDb
     End Class
 
     Public Class AcadUCSs
-        Private ReadOnly pDb As Database
+        Private Shared ReadOnly sByDoc As New Dictionary(Of Database, Dictionary(Of String, AcadUCS))
+        Private ReadOnly pList As Dictionary(Of String, AcadUCS)
         Friend Sub New(db As Database)
-            pDb = db
+            If Not sByDoc.TryGetValue(db, pList) Then
+                pList = New Dictionary(Of String, AcadUCS)(StringComparer.OrdinalIgnoreCase)
+                sByDoc(db) = pList
+            End If
         End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return pList.Count
+            End Get
+        End Property
+        Public Function Item(name As String) As AcadUCS
+            Return pList(name)
+        End Function
         ''' <summary>Adds (or redefines) a named UCS by its origin and points on its X and Y axes.</summary>
         Public Function Add(origin As Object, xAxisPoint As Object, yAxisPoint As Object, name As String) As AcadUCS
             Dim o As Point3d = ToPoint(origin)
-            Dim x As Vector3d = (ToPoint(xAxisPoint) - o).GetNormal()
-            Dim y0 As Vector3d = ToPoint(yAxisPoint) - o
-            Dim z As Vector3d = x.CrossProduct(y0).GetNormal()
-            Dim y As Vector3d = z.CrossProduct(x)
-            Using tr As Transaction = pDb.TransactionManager.StartTransaction()
-                Dim ut As UcsTable = CType(tr.GetObject(pDb.UcsTableId, OpenMode.ForWrite), UcsTable)
-                Dim rec As UcsTableRecord
-                If ut.Has(name) Then
-                    rec = CType(tr.GetObject(ut(name), OpenMode.ForWrite), UcsTableRecord)
-                Else
-                    rec = New UcsTableRecord() With {.Name = name}
-                    ut.Add(rec)
-                    tr.AddNewlyCreatedDBObject(rec, True)
-                End If
-                rec.Origin = o
-                rec.XAxis = x
-                rec.YAxis = y
-                tr.Commit()
-                Return New AcadUCS(rec.ObjectId)
-            End Using
+            Dim u As New AcadUCS(name, o, ToPoint(xAxisPoint) - o, ToPoint(yAxisPoint) - o)
+            pList(name) = u
+            Return u
         End Function
     End Class
 
@@ -692,28 +743,24 @@ Namespace BricscadApp
         Public Property ActiveUCS As BricscadDb.AcadUCS
             Get
                 Dim ucs As Matrix3d = pDoc.Editor.CurrentUserCoordinateSystem
-                Dim cs As CoordinateSystem3d = ucs.CoordinateSystem3d
-                Return UserCoordinateSystems.Add(BricscadDb.ComUtil.ToArray(cs.Origin), BricscadDb.ComUtil.ToArray(cs.Origin + cs.Xaxis), BricscadDb.ComUtil.ToArray(cs.Origin + cs.Yaxis), "*ACTIVE")
+                Dim o As Point3d = Point3d.Origin.TransformBy(ucs)
+                Return New BricscadDb.AcadUCS("", o, Vector3d.XAxis.TransformBy(ucs), Vector3d.YAxis.TransformBy(ucs))
             End Get
             Set(value As BricscadDb.AcadUCS)
                 pDoc.Editor.CurrentUserCoordinateSystem = value.ToMatrix()
             End Set
         End Property
-        Public Property ActiveSpace As BricscadDb.AcActiveSpace
+        ''' <summary>Model space when the model layout is current, else paper space.</summary>
+        Public ReadOnly Property ActiveSpace As BricscadDb.AcActiveSpace
             Get
-                Return If(pDoc.Database.TileMode, BricscadDb.AcActiveSpace.acModelSpace, BricscadDb.AcActiveSpace.acPaperSpace)
+                Return If(LayoutManager.Current.CurrentLayout.Equals("Model", StringComparison.OrdinalIgnoreCase), BricscadDb.AcActiveSpace.acModelSpace, BricscadDb.AcActiveSpace.acPaperSpace)
             End Get
-            Set(value As BricscadDb.AcActiveSpace)
-                pDoc.Database.TileMode = (value = BricscadDb.AcActiveSpace.acModelSpace)
-            End Set
         End Property
-        ''' <summary>True when model space is worked in through a viewport of a layout.</summary>
-        Public Property MSpace As Boolean
+        ''' <summary>True when model space is worked in through a viewport of a paper layout.</summary>
+        Public ReadOnly Property MSpace As Boolean
             Get
-                Return Not pDoc.Database.TileMode AndAlso pDoc.Database.CurrentSpaceId = SymbolUtilityServices.GetBlockModelSpaceId(pDoc.Database)
+                Return ActiveSpace = BricscadDb.AcActiveSpace.acPaperSpace AndAlso pDoc.Database.CurrentSpaceId = BricscadDb.ComUtil.ModelSpaceId(pDoc.Database)
             End Get
-            Set(value As Boolean)
-            End Set
         End Property
         Public Function GetVariable(name As String) As Object
             Return Bricscad.ApplicationServices.Application.GetSystemVariable(name)
@@ -733,6 +780,12 @@ Namespace BricscadApp
             Dim id As ObjectId = pDoc.Database.GetObjectId(False, New Handle(Long.Parse(handle, NumberStyles.HexNumber)), 0)
             Return BricscadDb.ComUtil.Wrap(id)
         End Function
+        ''' <summary>Window handle of the document window: the stand-in has no document window (0).</summary>
+        Public ReadOnly Property HWND As Long
+            Get
+                Return 0
+            End Get
+        End Property
         Private pUndoDepth As Integer
         ''' <summary>Opens an undo group (the stand-in keeps no undo history; groups are only counted).</summary>
         Public Sub StartUndoMark()

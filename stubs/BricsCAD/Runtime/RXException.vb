@@ -3,7 +3,6 @@
 Namespace Teigha.Runtime
 
     Public Enum ErrorStatus
-        OK = 0
         NotImplementedYet = 2
         InvalidInput = 5
         InvalidIndex = 8
@@ -12,28 +11,22 @@ Namespace Teigha.Runtime
         NullObjectId = 23
         NullEntityPointer = 27
         WasErased = 81
-        NotOpenForWrite = 82
         FileNotFound = 84
         DuplicateRecordName = 98
         NotInDatabase = 100
+        UnknownHandle = 52
         OnLockedLayer = 95
         NoDatabase = 86
         WrongDatabase = 108
-        InvalidKey = 117
         AlreadyInDb = 127
-        NoTransaction = 146
         NotApplicable = 217
         NoActiveTransactions = 229
         InvalidDwgVersion = 230
         FileAccessErr = 244
         InvalidSymbolTableName = 277
-        NonCoplanarGeometry = 300
-        NotOnCurve = 301
         DegenerateGeometry = 302
         InvalidDxfCode = 313
         BadDxfSequence = 316
-        FileSystemErr = 322
-        InvalidContext = 400
     End Enum
 
     Public Class Exception

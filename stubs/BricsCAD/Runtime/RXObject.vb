@@ -28,9 +28,6 @@ Namespace Teigha.Runtime
     Public MustInherit Class RXObject
         Inherits DisposableWrapper
 
-        Public Overridable Function GetRXClass() As RXClass
-            Return RXClass.GetClass(Me.GetType())
-        End Function
     End Class
 
     ''' <summary>Describes an API class: its name and the name it has in a drawing file.</summary>
@@ -67,17 +64,6 @@ Namespace Teigha.Runtime
                 Return mDxfName
             End Get
         End Property
-
-        Public ReadOnly Property MyParent As RXClass
-            Get
-                If mType.BaseType Is Nothing OrElse Not GetType(RXObject).IsAssignableFrom(mType.BaseType) Then Return Nothing
-                Return GetClass(mType.BaseType)
-            End Get
-        End Property
-
-        Public Function IsDerivedFrom(other As RXClass) As Boolean
-            Return other IsNot Nothing AndAlso other.mType.IsAssignableFrom(mType)
-        End Function
 
         Public Overrides Function ToString() As String
             Return Name

@@ -332,6 +332,10 @@ Namespace Bricscad.Windows
                 Return If(pControl IsNot Nothing, pControl.Handle, IntPtr.Zero)
             End Get
         End Property
+        ''' <summary>Gives the keyboard focus to the window (when it is a real control).</summary>
+        Public Sub Focus()
+            If pControl IsNot Nothing Then pControl.Focus()
+        End Sub
         Public Property Text As String
             Get
                 Return If(pControl IsNot Nothing, pControl.Text, "BricsCAD")
