@@ -45,7 +45,7 @@ Public Class DwgConnect
                 AcadDocLock = AcadDocMdiActive.LockDocument()
 
                 Dim currLastMsgId As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID
-                ValisEnvironmentContent.initEnvironment()
+                ValisEnvironmentContent.initEnvironment(False, False, False)
                 ' Messages raised while loading the environment are shown now. The baseline then
                 ' moves past them, so the final display does not repeat them.
                 If outputErrMsg AndAlso currLastMsgId < TORTERIOTools.TORTERIOMessaging.MessagesLastID Then

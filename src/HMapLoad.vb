@@ -7,6 +7,7 @@ Imports Bricscad.Windows
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOAcadConn
 Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
+Imports TORTERIOAcSelect = TORTERIO.TORTERIOAcadConn.TORTERIOAcadTools_SELECTOR
 
 ''' <summary>
 ''' Holds the plug-in's shared state for the session: the palette set, its tab controls and the

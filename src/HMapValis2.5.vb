@@ -453,7 +453,7 @@ Partial Public Class HMapValis2
 
       Dim tmpTabName As String = UC_ValisMain.SharedInstance.getVersionPrefix()
 
-      Dim GisObjTB As DataTable = ValisDbConnect.getTableCached_BESCHRIFTUNG()
+      Dim GisObjTB As DataTable = ValisDbConnect.getTableCached_BESCHRIFTUNG(Nothing, True)
       If (Not (GisObjTB Is Nothing)) AndAlso (GisObjTB.Rows.Count > 0) Then
         If ModelSpaceOnly Then
           Dim GisObjTBName As String = GisObjTB.TableName

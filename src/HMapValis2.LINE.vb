@@ -168,7 +168,7 @@ Partial Public Class HMapValis2
                 ' The default LayID is ObjectId.Null, which is not valid. In that case the
                 ' "ValisGisLine" layer with colour 254 is used or created.
                 If TmpSegLay.IsValid = False Then
-                    TmpSegLay = DwgConnect.createLayer(DestSpace.Database, TrAct, "ValisGisLine", 254, True)
+                    TmpSegLay = DwgConnect.createLayer(DestSpace.Database, TrAct, "ValisGisLine", 254, True, -1, True)
                 End If
 
 
@@ -244,7 +244,7 @@ Partial Public Class HMapValis2
             ' für Versionsunterschiede oder Fällen, wo es tlw. keine Daten gibt wichtig 
             ' daher als Sicherungsmaßnahme die Liste der darzustellenden Objekte
             ' (die eine Mutterparzelle sind) abfragen
-            GisObjTB = ValisDbConnect.getTableCached_GRAFIK()
+            GisObjTB = ValisDbConnect.getTableCached_GRAFIK(Nothing, True)
 
             If GisObjTB IsNot Nothing AndAlso GisObjTB.Rows.Count > 0 Then
                 ' Tabellenname merken
@@ -288,7 +288,7 @@ Partial Public Class HMapValis2
 
             If TB IsNot Nothing AndAlso TB.Rows.Count > 0 Then
                 ' Layer
-                Dim SegLay As ObjectId = DwgConnect.createLayer(DestSpace.Database, TrAct, "ValisGisLine", 254, True)
+                Dim SegLay As ObjectId = DwgConnect.createLayer(DestSpace.Database, TrAct, "ValisGisLine", 254, True, -1, True)
 
                 For Each tmpRow As System.Data.DataRow In TB.Rows
                     ' den Gis-Punkt anlegen

@@ -219,13 +219,15 @@ Namespace HMapVerkDB2
 
         ''' <summary>
         ''' Makes sure the config holds connection, user and password. Without them, or after a
-        ''' failed login, it asks for them in a dialog. False when the dialog is cancelled.
+        ''' failed login, it asks for them in a dialog. False when the dialog is cancelled or dialogs are off.
         ''' </summary>
         Public Shared Function getLoginData() As Boolean
             If Not pLastLoginFailed AndAlso VerkehrConfig.DBConn_ConnectionString.Trim <> "" AndAlso
                     VerkehrConfig.DBConn_UserName.Trim <> "" AndAlso VerkehrConfig.DBConn_UserPWD <> "" Then
                 Return True
             End If
+            ' Without dialogs (tests, the host's command line) the login data stay missing.
+            If Not Global.TORTERIO.TORTERIOTools.TORTERIOMessaging.ShowDialogs Then Return False
             Return showLoginDialog()
         End Function
 

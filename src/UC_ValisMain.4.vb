@@ -157,7 +157,7 @@ Partial Public Class UC_ValisMain
                 ' This transaction is never committed: disposing it in Finally ends it without
                 ' writing anything. The pick only reads data.
                 tr = aDoc.Database.TransactionManager.StartTransaction()
-                Dim ValisPointObj = valisdoc.ValisPunkt.SelectItemInModelSpace(aDoc:=aDoc, tr:=tr)
+                Dim ValisPointObj = valisdoc.ValisPunkt.SelectItemInModelSpace(AcadDoc:=aDoc, TrAct:=tr)
                 If ValisPointObj IsNot Nothing Then
                     setSelectedObject(ValisPointObj)
                 End If
@@ -235,9 +235,9 @@ Partial Public Class UC_ValisMain
         If aDoc IsNot Nothing AndAlso aDoc.Database IsNot Nothing Then
             Try
                 tr = aDoc.Database.TransactionManager.StartTransaction()
-                Dim ValisGRAFIKObj = HMapValis2.HMapValis_GisLine.selectItemInModelspace(aDoc:=aDoc, tr:=tr)
+                Dim ValisGRAFIKObj = HMapValis2.HMapValis_GisLine.selectItemInModelspace(AcadDoc:=aDoc, TrAct:=tr)
                 If ValisGRAFIKObj IsNot Nothing Then
-                    Dim sysData = ValisGRAFIKObj.getObjectDataFromEntity(tr:=tr)
+                    Dim sysData = ValisGRAFIKObj.getObjectDataFromEntity(TrAct:=tr)
                     setSelectedObject(sysData, ValisGRAFIKObj)
                 End If
             Catch ex As Exception
@@ -268,9 +268,9 @@ Partial Public Class UC_ValisMain
         If aDoc IsNot Nothing AndAlso aDoc.Database IsNot Nothing Then
             Try
                 tr = aDoc.Database.TransactionManager.StartTransaction()
-                Dim ValisBeschriftungObj = HMapValis2.HMapValis_GisBeschriftung.selectItemInModelspace(aDoc:=aDoc, tr:=tr)
+                Dim ValisBeschriftungObj = HMapValis2.HMapValis_GisBeschriftung.selectItemInModelspace(AcadDoc:=aDoc, TrAct:=tr)
                 If ValisBeschriftungObj IsNot Nothing Then
-                    Dim sysData = ValisBeschriftungObj.getObjectDataFromEntity(tr:=tr)
+                    Dim sysData = ValisBeschriftungObj.getObjectDataFromEntity(TrAct:=tr)
                     setSelectedObject(sysData, ValisBeschriftungObj)
                 End If
             Catch ex As Exception
@@ -385,7 +385,7 @@ Partial Public Class UC_ValisMain
 
                         ' A False result means the data did not reach the entity, so the labels
                         ' are left as they were.
-                        If ValObj.saveObjectDataToEntity(tr:=tr, gisObjData:=New HMapValis2.HMapValis_DbData(sysData)) = False Then
+                        If ValObj.saveObjectDataToEntity(TrAct:=tr, DbData:=New HMapValis2.HMapValis_DbData(sysData)) = False Then
                             TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler beim Speichern der Objektdaten an das Element", ,
                                          TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
 
@@ -393,10 +393,10 @@ Partial Public Class UC_ValisMain
                             ' Labels are refreshed only after the object data was saved to the
                             ' entity. They are found by GIS table name, object ID and the row's
                             ' "ID" value.
-                            If HMapValis2.HMapValis_GisBeschriftung.updateText(aDoc:=aDoc, tr:=tr,
-                                             gisDbTable:=ValObj.gisDbTableName, gisObjID:=ValObj.ID,
-                                             gisDbDataTableFullName:=sysData.Table.TableName,
-                                             gisDataset_SatzID:=sysData.Item("ID")) = False Then
+                            If HMapValis2.HMapValis_GisBeschriftung.updateText(AcadDoc:=aDoc, TrAct:=tr,
+                                             GisEntTableName:=ValObj.gisDbTableName, GisEntID:=ValObj.ID,
+                                             ObjDataTableName:=sysData.Table.TableName,
+                                             ObjDataID:=sysData.Item("ID")) = False Then
                                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler beim Update der Beschriftungen der Objektdaten", ,
                                              TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
                             End If
@@ -411,13 +411,13 @@ Partial Public Class UC_ValisMain
 
                         If sysData.Table.TableName.EndsWith("_PUNKT") Then
                             Dim dwgScale = AppGlobal.getDwgScale
-                            HMapValis2.HMapValis_GisPoint.updateGisObjProperties(aDoc, tr, gisObjProperties:=sysData, dwgscale:=dwgScale)
+                            HMapValis2.HMapValis_GisPoint.updateGisObjProperties(aDoc, tr, NewDbRow:=sysData, dwgscale:=dwgScale, sendErrMsg:=True)
                         ElseIf sysData.Table.TableName.EndsWith("_GRAFIK") Then
                             Dim dwgScale = AppGlobal.getDwgScale
-                            HMapValis2.HMapValis_GisLine.updateGisObjProperties(aDoc, tr, gisObjProperties:=sysData, dwgscale:=dwgScale)
+                            HMapValis2.HMapValis_GisLine.updateGisObjProperties(aDoc, tr, NewDbRow:=sysData, dwgscale:=dwgScale, sendErrMsg:=True)
                         ElseIf sysData.Table.TableName.EndsWith("_BESCH") Then
                             Dim dwgScale = AppGlobal.getDwgScale
-                            HMapValis2.HMapValis_GisBeschriftung.updateGisObjProperties(aDoc, tr, gisObjProperties:=sysData, dwgscale:=dwgScale)
+                            HMapValis2.HMapValis_GisBeschriftung.updateGisObjProperties(aDoc, tr, NewDbRow:=sysData, dwgscale:=dwgScale, sendErrMsg:=True)
                         Else
                             TORTERIOTools.TORTERIOMessaging.MessageAdd2("Tabelle '" & sysData.Table.TableName & "' noch nicht unterstützt (Eigenschaftenänderung)", ,
                                            TORTERIOTools.TORTERIOMessaging.MsgTypes.All)

@@ -305,7 +305,7 @@ Namespace TORTERIO.TORTERIOAcadConn
         End Function
 
         Public Function BlockRefInsert(TrAct As Transaction, Doc As Document, Space As BlockTableRecord, FullName As String, InsPoint As Point3d, LayerId As ObjectId,
-                                       Scale As Double, Rotation As Double, Optional WithAttributes As Boolean = True, Optional MsgType As MsgTypes = MsgTypes.Err) As ObjectId
+                                       Scale As Double, Optional Rotation As Double = 0, Optional WithAttributes As Boolean = True, Optional MsgType As MsgTypes = MsgTypes.Err) As ObjectId
             Return BlockRefInsert(TrAct, Doc, Space, FullName, InsPoint, LayerId, New Scale3d(Scale), Rotation, WithAttributes, MsgType)
         End Function
 

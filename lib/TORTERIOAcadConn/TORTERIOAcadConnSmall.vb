@@ -251,11 +251,12 @@ Namespace TORTERIO.TORTERIOAcadConn
     ''' <summary>Lisp expressions handed to the host.</summary>
     Public Class TORTERIOAcadLisp2
 
-        ''' <summary>Evaluates the expression in the current document; with ResultVar the result is kept in that Lisp variable.</summary>
+        ''' <summary>Evaluates the expression in the current document at once (the automation
+        ''' document's SendCommand); with ResultVar the result is kept in that Lisp variable.</summary>
         Public Shared Sub LispEval(Expression As String, ResultVar As String)
             Dim expr As String = Expression
             If Not String.IsNullOrWhiteSpace(ResultVar) Then expr = "(setq " & ResultVar.Trim & " " & Expression & ")"
-            TORTERIOAcConn.AcadDocument_Current.SendStringToExecute(expr & " ", True, False, False)
+            CType(TORTERIOAcConn.AcadDocument_Current.AcadDocument, BricscadApp.AcadDocument).SendCommand(expr & " ")
         End Sub
 
     End Class

@@ -185,11 +185,11 @@ Namespace TORTERIO.TORTERIOTools
 
         ''' <summary>Logs a message with the name of the routine that raised it.</summary>
         Public Sub MessageAdd(ByVal Text As String, ByVal Source As String,
-                              Optional ByVal ex As System.Exception = Nothing,
+                              Optional ByVal eException As System.Exception = Nothing,
                               Optional ByVal MsgType As MsgTypes = MsgTypes.All,
                               Optional ByVal ShowNow As Boolean = False,
                               Optional ByVal Owner As Object = Nothing)
-            AddEntry(Text, Source, ex, MsgType, ShowNow, Owner)
+            AddEntry(Text, Source, eException, MsgType, ShowNow, Owner)
         End Sub
 
         ''' <summary>Logs a message; its source is the calling routine.</summary>

@@ -3,6 +3,7 @@
 ' (CLAYER is read from and written to the active drawing); dialogs are plain WinForms dialogs.
 Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
 
 Namespace Bricscad.ApplicationServices
 
@@ -15,12 +16,10 @@ Namespace Bricscad.ApplicationServices
         Private Shared sAcadApplication As BricscadApp.AcadApplication
         Private Shared sMainWindow As Bricscad.Windows.Window
         Private Shared ReadOnly sSysVars As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {
-            {"ATTDIA", 0}, {"ATTREQ", 1}, {"AUNITS", 0}, {"AUPREC", 4}, {"INSUNITS", 6}, {"LIGHTINGUNITS", 2},
-            {"FILEDIA", 0}, {"CMDECHO", 1}, {"OSMODE", 0}, {"PICKFIRST", 1}, {"CVPORT", 2}, {"TILEMODE", 1},
-            {"CANNOSCALE", "1:1"}, {"DIMSCALE", 1.0}, {"USERS1", ""}, {"USERS2", ""}, {"USERS3", ""},
-            {"USERS4", ""}, {"USERS5", ""}, {"USERI1", 0}, {"USERR1", 0.0}, {"LUPREC", 4}, {"ANGBASE", 0.0},
-            {"ANGDIR", 0}, {"ORTHOMODE", 0}, {"SNAPMODE", 0}, {"TEXTSIZE", 2.5}, {"PDMODE", 0}, {"PDSIZE", 0.0},
-            {"CELTSCALE", 1.0}, {"LTSCALE", 1.0}, {"MEASUREMENT", 1}, {"DWGPREFIX", ""}, {"DWGNAME", ""},
+            {"ATTDIA", 0}, {"ATTREQ", 1}, {"AUNITS", 0}, {"AUPREC", 4}, {"LIGHTINGUNITS", 2},
+            {"FILEDIA", 0}, {"CMDECHO", 1}, {"OSMODE", 0}, {"PICKFIRST", 1}, {"CVPORT", 2},
+            {"VIEWTWIST", 0.0}, {"USERS1", ""}, {"USERS2", ""}, {"USERS3", ""},
+            {"USERS4", ""}, {"USERS5", ""}, {"USERI1", 0}, {"USERR1", 0.0}, {"LUPREC", 4}, {"ANGDIR", 0}, {"ORTHOMODE", 0}, {"SNAPMODE", 0}, {"MEASUREMENT", 1},
             {"PROXYNOTICE", 0}, {"EXPERT", 0}, {"QAFLAGS", 0}, {"NOMUTT", 0}, {"UNDOCTL", 5}}
 
         ''' <summary>The documents; starts with one new drawing over a new database.</summary>
@@ -82,39 +81,84 @@ Namespace Bricscad.ApplicationServices
             Dim key As String = name.ToUpperInvariant()
             Dim doc As Document = If(sDocumentManager IsNot Nothing, sDocumentManager.MdiActiveDocument, Nothing)
             Dim db As Database = If(doc IsNot Nothing, doc.Database, HostApplicationServices.WorkingDatabase)
-            Select Case key
-                Case "CLAYER"
-                    If db IsNot Nothing Then Return LayerNameOf(db, db.Clayer)
-                Case "DWGNAME"
-                    If doc IsNot Nothing Then Return IO.Path.GetFileName(doc.Name)
-                Case "DWGPREFIX"
-                    If doc IsNot Nothing Then
+            If db IsNot Nothing Then
+                Select Case key
+                    Case "CLAYER" : Return LayerNameOf(db, db.Clayer)
+                    Case "CANNOSCALE" : Return db.Cannoscale.Name
+                    Case "DIMSCALE" : Return db.Dimscale
+                    Case "LTSCALE" : Return db.Ltscale
+                    Case "CELTSCALE" : Return db.Celtscale
+                    Case "TEXTSIZE" : Return db.Textsize
+                    Case "PDMODE" : Return db.Pdmode
+                    Case "PDSIZE" : Return db.Pdsize
+                    Case "ANGBASE" : Return db.Angbase
+                    Case "INSUNITS" : Return CInt(db.Insunits)
+                End Select
+            End If
+            If doc IsNot Nothing Then
+                Dim ucs As Matrix3d = doc.Editor.CurrentUserCoordinateSystem
+                Select Case key
+                    Case "UCSORG" : Return Point3d.Origin.TransformBy(ucs)
+                    Case "UCSXDIR" : Return Vector3d.XAxis.TransformBy(ucs).GetNormal().AsPoint()
+                    Case "UCSYDIR" : Return Vector3d.YAxis.TransformBy(ucs).GetNormal().AsPoint()
+                    Case "DWGNAME" : Return IO.Path.GetFileName(doc.Name)
+                    Case "DWGPREFIX"
                         Dim dir As String = IO.Path.GetDirectoryName(doc.Name)
                         Return If(String.IsNullOrEmpty(dir), "", dir & IO.Path.DirectorySeparatorChar)
-                    End If
-                Case "CMDACTIVE"
-                    Return If(doc IsNot Nothing AndAlso doc.CommandInProgress <> "", 1, 0)
-            End Select
+                    Case "CMDACTIVE" : Return If(doc.CommandStack.Count > 0, 1, 0)
+                    Case "VIEWCTR"
+                        Dim c As Point2d = doc.Editor.GetCurrentView().CenterPoint
+                        Return New Point3d(c.X, c.Y, 0)
+                    Case "VIEWSIZE" : Return doc.Editor.GetCurrentView().Height
+                    Case "TILEMODE" : Return If(LayoutManager.Current.CurrentLayout.Equals("Model", StringComparison.OrdinalIgnoreCase), 1, 0)
+                End Select
+            End If
+            If key = "ACADVER" Then Return Version.Major.ToString & "." & Version.Minor.ToString & "s (BricsCAD)"
             Dim v As Object = Nothing
             If sSysVars.TryGetValue(key, v) Then Return v
             Throw New ArgumentException("Unknown system variable " & name)
         End Function
 
+        ''' <summary>Sets a system variable; those the drawing keeps are written to it (it reports the change).</summary>
         Public Shared Sub SetSystemVariable(name As String, value As Object)
             Dim key As String = name.ToUpperInvariant()
-            If key = "CLAYER" Then
-                Dim db As Database = ActiveDatabase()
-                Dim id As ObjectId = LayerIdOf(db, CStr(value))
-                If id.IsNull Then Throw New ArgumentException("Layer not found: " & CStr(value))
-                db.Clayer = id
-            Else
-                Dim old As Object = Nothing
-                If sSysVars.TryGetValue(key, old) AndAlso old IsNot Nothing AndAlso value IsNot Nothing AndAlso Not TypeOf old Is String Then
-                    value = Convert.ChangeType(value, old.GetType(), Globalization.CultureInfo.InvariantCulture)
-                End If
-                sSysVars(key) = value
+            Dim db As Database = ActiveDatabase()
+            Select Case key
+                Case "CLAYER"
+                    Dim id As ObjectId = LayerIdOf(db, CStr(value))
+                    If id.IsNull Then Throw New ArgumentException("Layer not found: " & CStr(value))
+                    db.Clayer = id
+                    Return
+                Case "CANNOSCALE"
+                    Dim scale As AnnotationScale = Nothing
+                    For Each s As ObjectContext In db.ObjectContextManager.GetContextCollection("ACDB_ANNOTATIONSCALES")
+                        If s.Name.Equals(CStr(value), StringComparison.OrdinalIgnoreCase) Then scale = TryCast(s, AnnotationScale)
+                    Next
+                    If scale Is Nothing Then Throw New ArgumentException("Annotation scale not found: " & CStr(value))
+                    db.Cannoscale = scale
+                    Return
+                Case "DIMSCALE" : db.Dimscale = CDbl(value) : Return
+                Case "LTSCALE" : db.Ltscale = CDbl(value) : Return
+                Case "CELTSCALE" : db.Celtscale = CDbl(value) : Return
+                Case "TEXTSIZE" : db.Textsize = CDbl(value) : Return
+                Case "PDMODE" : db.Pdmode = CInt(value) : Return
+                Case "PDSIZE" : db.Pdsize = CDbl(value) : Return
+                Case "ANGBASE" : db.Angbase = CDbl(value) : Return
+                Case "INSUNITS" : db.Insunits = CType(CInt(value), UnitsValue) : Return
+                Case "UCSORG", "UCSXDIR", "UCSYDIR", "DWGNAME", "DWGPREFIX", "CMDACTIVE", "ACADVER", "VIEWCTR", "VIEWSIZE", "TILEMODE"
+                    Throw New ArgumentException("System variable is read-only: " & name)
+            End Select
+            Dim old As Object = Nothing
+            If Not sSysVars.TryGetValue(key, old) Then Throw New ArgumentException("Unknown system variable " & name)
+            If old IsNot Nothing AndAlso value IsNot Nothing AndAlso Not TypeOf old Is String Then
+                value = Convert.ChangeType(value, old.GetType(), Globalization.CultureInfo.InvariantCulture)
             End If
-            RaiseEvent SystemVariableChanged(Nothing, New SystemVariableChangedEventArgs(key, True))
+            sSysVars(key) = value
+            OnSystemVariableChanged(key)
+        End Sub
+
+        Friend Shared Sub OnSystemVariableChanged(name As String)
+            RaiseEvent SystemVariableChanged(Nothing, New SystemVariableChangedEventArgs(name.ToUpperInvariant(), True))
         End Sub
 
         Friend Shared Function ActiveDatabase() As Database

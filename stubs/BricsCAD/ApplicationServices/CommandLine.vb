@@ -183,7 +183,9 @@ Namespace Bricscad.ApplicationServices
                     Dim s As String = TryCast(t, String)
                     If s Is Nothing OrElse t Is Pause Then Continue While
                     If s.StartsWith("(") Then
-                        Lisp.EvaluateText(doc, s)
+                        Dim v As Object = Lisp.EvaluateText(doc, s)
+                        ' at the command prompt the value is shown, as the host's LISP does
+                        If sFrames.Count = 1 AndAlso Not IsBusy Then doc.Editor.WriteMessage(Lisp.ToText(v) & vbLf)
                     ElseIf s.Trim.Length = 0 Then
                         ' Enter at the command prompt: nothing to do
                     Else

@@ -32,6 +32,7 @@ Namespace Bricscad.ApplicationServices
             pDatabase = db
             sUnnamedCount += 1
             pUnnamed = "Drawing" & sUnnamedCount.ToString & ".dwg"
+            AddHandler db.HeaderVariableChanged, Sub(sender, e) Application.OnSystemVariableChanged(e.Name)
         End Sub
 
         Public ReadOnly Property Database As Database
@@ -314,6 +315,28 @@ Namespace Bricscad.ApplicationServices
         Public Function GetAcadDocument(doc As Document) As Object
             Return doc.AcadDocument
         End Function
+    End Module
+
+    ''' <summary>Extension methods on the document collection.</summary>
+    Public Module DocumentCollectionExtension
+        <Runtime.CompilerServices.Extension>
+        Public Function Open(docs As DocumentCollection, fileName As String) As Document
+            Return docs.Open(fileName, False)
+        End Function
+        <Runtime.CompilerServices.Extension>
+        Public Function Open(docs As DocumentCollection, fileName As String, forReadOnly As Boolean, password As String) As Document
+            Return docs.Open(fileName, forReadOnly)
+        End Function
+        <Runtime.CompilerServices.Extension>
+        Public Function Add(docs As DocumentCollection, templateFileName As String) As Document
+            Return docs.Add(templateFileName)
+        End Function
+        <Runtime.CompilerServices.Extension>
+        Public Sub CloseAll(docs As DocumentCollection)
+            For Each d As Document In docs.ToList()
+                d.CloseAndDiscard()
+            Next
+        End Sub
     End Module
 
     ''' <summary>The collection of open documents (Application.DocumentManager).</summary>

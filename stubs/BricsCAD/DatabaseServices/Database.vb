@@ -65,6 +65,10 @@ Namespace Teigha.DatabaseServices
         Friend hCeltscale As Double = 1
         Friend hCelweight As LineWeight = LineWeight.ByLayer
         Friend hDimscale As Double = 1
+        Friend hLtscale As Double = 1
+        Friend hTextsize As Double = 2.5
+        Friend hPdmode As Integer
+        Friend hPdsize As Double
 
         Public Event ObjectAppended As ObjectEventHandler
         Public Event ObjectModified As ObjectEventHandler
@@ -230,6 +234,7 @@ Namespace Teigha.DatabaseServices
                 Return hClayer
             End Get
             Set(value As ObjectId)
+                mTm.RecordHeader()
                 If Not TypeOf value.Target Is LayerTableRecord Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a layer")
                 If DirectCast(value.Target, LayerTableRecord).IsFrozen Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "a frozen layer can't be current")
                 hClayer = value
@@ -242,6 +247,7 @@ Namespace Teigha.DatabaseServices
                 Return hCeltype
             End Get
             Set(value As ObjectId)
+                mTm.RecordHeader()
                 If Not TypeOf value.Target Is LinetypeTableRecord Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a linetype")
                 hCeltype = value
                 OnHeaderChanged("CELTYPE")
@@ -253,6 +259,7 @@ Namespace Teigha.DatabaseServices
                 Return hTextstyle
             End Get
             Set(value As ObjectId)
+                mTm.RecordHeader()
                 If Not TypeOf value.Target Is TextStyleTableRecord Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a text style")
                 hTextstyle = value
                 OnHeaderChanged("TEXTSTYLE")
@@ -264,6 +271,7 @@ Namespace Teigha.DatabaseServices
                 Return hDimstyle
             End Get
             Set(value As ObjectId)
+                mTm.RecordHeader()
                 If Not TypeOf value.Target Is DimStyleTableRecord Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a dimension style")
                 hDimstyle = value
                 OnHeaderChanged("DIMSTYLE")
@@ -275,6 +283,7 @@ Namespace Teigha.DatabaseServices
                 Return hCecolor
             End Get
             Set(value As Color)
+                mTm.RecordHeader()
                 hCecolor = value
                 OnHeaderChanged("CECOLOR")
             End Set
@@ -285,6 +294,7 @@ Namespace Teigha.DatabaseServices
                 Return hCeltscale
             End Get
             Set(value As Double)
+                mTm.RecordHeader()
                 hCeltscale = value
                 OnHeaderChanged("CELTSCALE")
             End Set
@@ -295,6 +305,7 @@ Namespace Teigha.DatabaseServices
                 Return hCelweight
             End Get
             Set(value As LineWeight)
+                mTm.RecordHeader()
                 hCelweight = value
                 OnHeaderChanged("CELWEIGHT")
             End Set
@@ -308,6 +319,7 @@ Namespace Teigha.DatabaseServices
                 Return s
             End Get
             Set(value As AnnotationScale)
+                mTm.RecordHeader()
                 If value Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput)
                 If Not mScales.Exists(Function(x) String.Equals(x.mName, value.Name, StringComparison.OrdinalIgnoreCase)) Then
                     Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "scale not in the drawing: " & value.Name)
@@ -322,6 +334,7 @@ Namespace Teigha.DatabaseServices
                 Return hInsunits
             End Get
             Set(value As UnitsValue)
+                mTm.RecordHeader()
                 hInsunits = value
                 OnHeaderChanged("INSUNITS")
             End Set
@@ -332,6 +345,7 @@ Namespace Teigha.DatabaseServices
                 Return hInsbase.P()
             End Get
             Set(value As Point3d)
+                mTm.RecordHeader()
                 hInsbase = V3.Of(value)
                 OnHeaderChanged("INSBASE")
             End Set
@@ -365,6 +379,7 @@ Namespace Teigha.DatabaseServices
                 Return hAngbase
             End Get
             Set(value As Double)
+                mTm.RecordHeader()
                 hAngbase = value
                 OnHeaderChanged("ANGBASE")
             End Set
@@ -375,6 +390,7 @@ Namespace Teigha.DatabaseServices
                 Return hDimscale
             End Get
             Set(value As Double)
+                mTm.RecordHeader()
                 hDimscale = value
                 OnHeaderChanged("DIMSCALE")
             End Set
@@ -386,6 +402,64 @@ Namespace Teigha.DatabaseServices
         Private Sub OnHeaderChanged(name As String)
             RaiseEvent HeaderVariableChanged(Me, New HeaderVariableChangedEventArgs(name))
         End Sub
+
+        Private Shared ReadOnly sHeaderFields As System.Reflection.FieldInfo() =
+            GetType(Database).GetFields(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic).Where(Function(f) f.Name.StartsWith("h") AndAlso Char.IsUpper(f.Name(1))).ToArray()
+
+        ''' <summary>The header variables as they are (kept by a transaction before the first change in it).</summary>
+        Friend Function SaveHeader() As Object()
+            Return sHeaderFields.Select(Function(f) f.GetValue(Me)).ToArray()
+        End Function
+
+        Friend Sub RestoreHeader(vals As Object())
+            For i = 0 To sHeaderFields.Length - 1
+                sHeaderFields(i).SetValue(Me, vals(i))
+            Next
+        End Sub
+
+        Public Property Ltscale As Double
+            Get
+                Return hLtscale
+            End Get
+            Set(value As Double)
+                mTm.RecordHeader()
+                hLtscale = value
+                OnHeaderChanged("LTSCALE")
+            End Set
+        End Property
+
+        Public Property Textsize As Double
+            Get
+                Return hTextsize
+            End Get
+            Set(value As Double)
+                mTm.RecordHeader()
+                hTextsize = value
+                OnHeaderChanged("TEXTSIZE")
+            End Set
+        End Property
+
+        Public Property Pdmode As Integer
+            Get
+                Return hPdmode
+            End Get
+            Set(value As Integer)
+                mTm.RecordHeader()
+                hPdmode = value
+                OnHeaderChanged("PDMODE")
+            End Set
+        End Property
+
+        Public Property Pdsize As Double
+            Get
+                Return hPdsize
+            End Get
+            Set(value As Double)
+                mTm.RecordHeader()
+                hPdsize = value
+                OnHeaderChanged("PDSIZE")
+            End Set
+        End Property
 
         Public Sub DisableUndoRecording(disable As Boolean)
             mUndoRecording = Not disable
@@ -423,6 +497,9 @@ Namespace Teigha.DatabaseServices
                 mNextHandle += 1
             Loop
             Dim id = AddWithHandle(obj, mNextHandle, owner)
+            ' an entity takes the drawing's current properties for those it was not given (as when appended in the host)
+            Dim ent = TryCast(obj, Entity)
+            If ent IsNot Nothing AndAlso ent.mSetMask <> 31 Then ent.ApplyDefaults(Me, ent.mSetMask)
             mTm.RecordNew(obj)
             obj.OnAddedToDatabase()
             RaiseEvent ObjectAppended(Me, New ObjectEventArgs(obj))

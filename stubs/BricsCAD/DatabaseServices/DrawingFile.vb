@@ -24,7 +24,8 @@ Namespace Teigha.DatabaseServices
         Private ReadOnly HeaderFields As String() = {
             "hBlockTable", "hLayerTable", "hLinetypeTable", "hTextStyleTable", "hDimStyleTable", "hRegAppTable", "hNamedObjects",
             "hClayer", "hCeltype", "hTextstyle", "hDimstyle", "hCecolor", "hCannoscale", "hInsunits", "hInsbase", "hUcsorg",
-            "hUcsxdir", "hUcsydir", "hAngbase", "hCeltscale", "hCelweight", "hDimscale", "mCurrentLayout"}
+            "hUcsxdir", "hUcsydir", "hAngbase", "hCeltscale", "hCelweight", "hDimscale", "hLtscale", "hTextsize", "hPdmode", "hPdsize",
+            "mCurrentLayout"}
 
         '--- writing ---------------------------------------------------------------------------------
 
@@ -342,6 +343,19 @@ Namespace Teigha.DatabaseServices
                 Dim o = Activator.CreateInstance(ot, True)
                 ParseFields(r, o, DBObject.StateFields(ot))
                 Return o
+            End If
+            If t.IsValueType Then
+                ' kept as ValueType: Visual Basic would copy a boxed structure held as Object
+                Dim box As ValueType = DirectCast(Activator.CreateInstance(t), ValueType)
+                r.Expect("<"c)
+                Do While r.Peek() <> ">"c
+                    Dim name = r.Word()
+                    r.Expect("="c)
+                    Dim f = PlainFields(t).First(Function(x) x.Name = name)
+                    f.SetValue(box, Parse(r, f.FieldType))
+                Loop
+                r.Expect(">"c)
+                Return box
             End If
             Dim obj = Activator.CreateInstance(t, True)
             ParseFields(r, obj, PlainFields(t))

@@ -17,6 +17,8 @@ Namespace Teigha.DatabaseServices
         Friend mLineWeight As LineWeight = LineWeight.ByLayer
         Friend mVisible As Boolean = True
         Friend mAnnotative As AnnotativeStates = AnnotativeStates.NotApplicable
+        ''' <summary>Which of layer (1), colour (2), linetype (4), linetype scale (8), lineweight (16) were given.</summary>
+        Friend mSetMask As Integer
 
         ''' <summary>The drawing that names layers and linetypes for this entity.</summary>
         Private ReadOnly Property NamingDb As Database
@@ -38,6 +40,7 @@ Namespace Teigha.DatabaseServices
                 Else
                     mLayer = value
                 End If
+                mSetMask = mSetMask Or 1
             End Set
         End Property
 
@@ -51,6 +54,7 @@ Namespace Teigha.DatabaseServices
                 Dim r = TryCast(value.Target, LayerTableRecord)
                 If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a layer")
                 mLayer = r.Name
+                mSetMask = mSetMask Or 1
             End Set
         End Property
 
@@ -60,6 +64,7 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Color)
                 mColor = value
+                mSetMask = mSetMask Or 2
             End Set
         End Property
 
@@ -77,6 +82,7 @@ Namespace Teigha.DatabaseServices
                 Else
                     mColor = Color.FromColorIndex(ColorMethod.ByAci, CShort(value))
                 End If
+                mSetMask = mSetMask Or 2
             End Set
         End Property
 
@@ -93,6 +99,7 @@ Namespace Teigha.DatabaseServices
                 Else
                     mLinetype = value
                 End If
+                mSetMask = mSetMask Or 4
             End Set
         End Property
 
@@ -106,6 +113,7 @@ Namespace Teigha.DatabaseServices
                 Dim r = TryCast(value.Target, LinetypeTableRecord)
                 If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a linetype")
                 mLinetype = r.Name
+                mSetMask = mSetMask Or 4
             End Set
         End Property
 
@@ -115,6 +123,7 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As Double)
                 mLinetypeScale = value
+                mSetMask = mSetMask Or 8
             End Set
         End Property
 
@@ -124,6 +133,7 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As LineWeight)
                 mLineWeight = value
+                mSetMask = mSetMask Or 16
             End Set
         End Property
 
@@ -166,13 +176,19 @@ Namespace Teigha.DatabaseServices
 
         Public Sub SetDatabaseDefaults(db As Database)
             If db Is Nothing Then Return
+            ApplyDefaults(db, 0)
+        End Sub
+
+        ''' <summary>The drawing's current layer, colour, linetype ... for the properties not in the mask.</summary>
+        Friend Sub ApplyDefaults(db As Database, keep As Integer)
             Dim lay = TryCast(db.Clayer.Target, SymbolTableRecord)
-            If lay IsNot Nothing Then mLayer = lay.Name
-            mColor = db.Cecolor
+            If lay IsNot Nothing AndAlso (keep And 1) = 0 Then mLayer = lay.Name
+            If (keep And 2) = 0 Then mColor = db.Cecolor
             Dim lt = TryCast(db.Celtype.Target, SymbolTableRecord)
-            If lt IsNot Nothing Then mLinetype = lt.Name
-            mLinetypeScale = db.Celtscale
-            mLineWeight = db.Celweight
+            If lt IsNot Nothing AndAlso (keep And 4) = 0 Then mLinetype = lt.Name
+            If (keep And 8) = 0 Then mLinetypeScale = db.Celtscale
+            If (keep And 16) = 0 Then mLineWeight = db.Celweight
+            mSetMask = 31
         End Sub
 
         Public Sub SetPropertiesFrom(source As Entity)
@@ -182,6 +198,7 @@ Namespace Teigha.DatabaseServices
             mLinetypeScale = source.mLinetypeScale
             mLineWeight = source.mLineWeight
             mVisible = source.mVisible
+            mSetMask = 31
         End Sub
 
         '--- geometry ---------------------------------------------------------------------------------

@@ -14,6 +14,7 @@ Namespace Teigha.DatabaseServices
         Friend ReadOnly SnapshotOrder As New List(Of DBObject)
         Friend ReadOnly NewObjects As New List(Of DBObject)
         Friend ReadOnly WriteOpened As New List(Of DBObject)
+        Friend HeaderSnapshot As Object()
         Private mEnded As Boolean
 
         Friend Sub New(tm As TransactionManager)
@@ -160,6 +161,12 @@ Namespace Teigha.DatabaseServices
             End If
         End Sub
 
+        ''' <summary>Keeps the header variables before their first change in the newest transaction.</summary>
+        Friend Sub RecordHeader()
+            Dim t = TopTransaction
+            If t IsNot Nothing AndAlso t.HeaderSnapshot Is Nothing Then t.HeaderSnapshot = mDb.SaveHeader()
+        End Sub
+
         ''' <summary>Opens an object for write: keeps its state and counts the open until the transaction ends.</summary>
         Friend Sub OpenForWrite(obj As DBObject)
             RecordWrite(obj)
@@ -211,6 +218,7 @@ Namespace Teigha.DatabaseServices
                         End If
                     Next
                     outer.NewObjects.AddRange(t.NewObjects)
+                    If outer.HeaderSnapshot Is Nothing Then outer.HeaderSnapshot = t.HeaderSnapshot
                 Else
                     For Each o In t.SnapshotOrder
                         If o.mDb Is mDb AndAlso Not o.IsErased Then mDb.NotifyModified(o)
@@ -224,6 +232,7 @@ Namespace Teigha.DatabaseServices
                 For i = t.NewObjects.Count - 1 To 0 Step -1
                     mDb.RemoveObject(t.NewObjects(i))
                 Next
+                If t.HeaderSnapshot IsNot Nothing Then mDb.RestoreHeader(t.HeaderSnapshot)
             End If
         End Sub
     End Class

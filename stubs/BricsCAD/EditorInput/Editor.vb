@@ -524,6 +524,28 @@ Namespace Bricscad.EditorInput
             Return New Point3d(pViewCenter.X + (pt.X - ScreenWidth / 2.0) * s, pViewCenter.Y - (pt.Y - ScreenHeight / 2.0) * s, 0)
         End Function
 
+        ''' <summary>
+        ''' The viewport in use: on a paper layout its overall viewport (the first viewport entity of the
+        ''' layout; there is no viewport activation in the stand-in); Null in model space.
+        ''' </summary>
+        Public ReadOnly Property CurrentViewportObjectId As ObjectId
+            Get
+                If LayoutManager.Current.CurrentLayout.Equals("Model", StringComparison.OrdinalIgnoreCase) Then Return ObjectId.Null
+                Using tr As Transaction = pDoc.Database.TransactionManager.StartTransaction()
+                    For Each id As ObjectId In CurrentSpaceIds(tr)
+                        If TypeOf tr.GetObject(id, OpenMode.ForRead) Is Viewport Then Return id
+                    Next
+                End Using
+                Return ObjectId.Null
+            End Get
+        End Property
+
+        Public ReadOnly Property ActiveViewportId As ObjectId
+            Get
+                Return CurrentViewportObjectId
+            End Get
+        End Property
+
         Public Function GetCurrentView() As ViewTableRecord
             Dim v As New ViewTableRecord()
             v.CenterPoint = pViewCenter

@@ -9,71 +9,68 @@ Imports System.IO
 Imports Bricscad.ApplicationServices
 Imports Bricscad.EditorInput
 
-Namespace BricsCADHost
+Module Program
 
-    Module Program
+    Function Main(args As String()) As Integer
+        If args.Length < 1 Then
+            Console.Error.WriteLine("usage: BricsCADHost <plug-in.dll> [drawing]")
+            Return 2
+        End If
+        Dim doc As Document
+        If args.Length > 1 Then
+            doc = Application.DocumentManager.Open(Path.GetFullPath(args(1)))
+            Application.DocumentManager.MdiActiveDocument = doc
+        Else
+            doc = Application.DocumentManager.MdiActiveDocument
+        End If
+        Editor.InputSource = Function() ReadLine()
+        Console.WriteLine("BricsCAD stand-in " & Application.Version.ToString() & " - drawing " & doc.Name)
 
-        Function Main(args As String()) As Integer
-            If args.Length < 1 Then
-                Console.Error.WriteLine("usage: BricsCADHost <plug-in.dll> [drawing]")
-                Return 2
-            End If
-            Dim doc As Document
-            If args.Length > 1 Then
-                doc = Application.DocumentManager.Open(Path.GetFullPath(args(1)))
-                Application.DocumentManager.MdiActiveDocument = doc
-            Else
-                doc = Application.DocumentManager.MdiActiveDocument
-            End If
-            Editor.InputSource = Function() ReadLine()
-            Console.WriteLine("BricsCAD stand-in " & Application.Version.ToString() & " - drawing " & doc.Name)
+        Dim plugin As String = Path.GetFullPath(args(0))
+        Dim loaded As Boolean = False
+        Try
+            CommandLine.LoadAssembly(plugin)
+            loaded = True
+            Console.WriteLine("Loaded " & Path.GetFileName(plugin) & ".")
+        Catch ex As Exception
+            Dim inner As Exception = If(TypeOf ex Is Reflection.TargetInvocationException AndAlso ex.InnerException IsNot Nothing, ex.InnerException, ex)
+            Console.WriteLine("Failed to load " & Path.GetFileName(plugin) & ": Initialize threw " & inner.GetType().Name & ": " & inner.Message)
+        End Try
 
-            Dim plugin As String = Path.GetFullPath(args(0))
-            Dim loaded As Boolean = False
-            Try
-                CommandLine.LoadAssembly(plugin)
-                loaded = True
-                Console.WriteLine("Loaded " & Path.GetFileName(plugin) & ".")
-            Catch ex As Exception
-                Dim inner As Exception = If(TypeOf ex Is Reflection.TargetInvocationException AndAlso ex.InnerException IsNot Nothing, ex.InnerException, ex)
-                Console.WriteLine("Failed to load " & Path.GetFileName(plugin) & ": Initialize threw " & inner.GetType().Name & ": " & inner.Message)
-            End Try
-
-            Do
-                Dim current As Document = Application.DocumentManager.MdiActiveDocument
-                If current Is Nothing Then Exit Do
-                Console.Write(vbLf & "Command: ")
-                Dim line As String = ReadLine()
-                If line Is Nothing Then Exit Do
-                Dim cmd As String = line.Trim()
-                Console.WriteLine(cmd)
-                If cmd.Length = 0 Then Continue Do
-                Select Case cmd.ToUpperInvariant().TrimStart("_"c, "."c)
-                    Case "QUIT", "EXIT"
-                        Exit Do
-                    Case "SAVEAS"
-                        Dim r As PromptResult = current.Editor.GetString(New PromptStringOptions("Save drawing as: ") With {.AllowSpaces = True})
-                        If r.Status = PromptStatus.OK AndAlso r.StringResult.Trim().Length > 0 Then
-                            current.Database.SaveAs(r.StringResult.Trim(), Teigha.DatabaseServices.DwgVersion.Current)
-                            Console.WriteLine("Saved " & r.StringResult.Trim())
-                        End If
-                        Continue Do
-                End Select
-                CommandLine.Post(current, cmd)
-                System.Windows.Forms.Application.DoEvents()
-            Loop
-
-            Console.WriteLine()
-            Application.Quit()
-            If loaded Then CommandLine.UnloadAll()
-            Return 0
-        End Function
-
-        Private Function ReadLine() As String
+        Do
+            Dim current As Document = Application.DocumentManager.MdiActiveDocument
+            If current Is Nothing Then Exit Do
+            Console.Write(vbLf & "Command: ")
+            Dim line As String = ReadLine()
+            If line Is Nothing Then Exit Do
+            Dim cmd As String = line.Trim()
+            Console.WriteLine(cmd)
+            If cmd.Length = 0 Then Continue Do
+            Select Case cmd.ToUpperInvariant().TrimStart("_"c, "."c)
+                Case "QUIT", "EXIT"
+                    Exit Do
+                Case "SAVEAS"
+                    Dim r As PromptResult = current.Editor.GetString(New PromptStringOptions("Save drawing as: ") With {.AllowSpaces = True})
+                    If r.Status = PromptStatus.OK AndAlso r.StringResult.Trim().Length > 0 Then
+                        current.Database.SaveAs(r.StringResult.Trim(), Teigha.DatabaseServices.DwgVersion.Current)
+                        Console.WriteLine("Saved " & r.StringResult.Trim())
+                    End If
+                    Continue Do
+            End Select
+            CommandLine.Post(current, cmd)
             System.Windows.Forms.Application.DoEvents()
-            Return Console.In.ReadLine()
-        End Function
+        Loop
 
-    End Module
+        Console.WriteLine()
+        Application.Quit()
+        If loaded Then CommandLine.UnloadAll()
+        Return 0
+    End Function
 
-End Namespace
+    Private Function ReadLine() As String
+        System.Windows.Forms.Application.DoEvents()
+        Return Console.In.ReadLine()
+    End Function
+
+End Module
+

@@ -596,6 +596,52 @@ Namespace BricscadDb
         End Function
     End Class
 
+    Public Class AcadLayers
+        Implements IEnumerable
+        Private ReadOnly pDb As Database
+        Friend Sub New(db As Database)
+            pDb = db
+        End Sub
+        Private Function Ids() As List(Of ObjectId)
+            Dim l As New List(Of ObjectId)
+            Using tr As Transaction = pDb.TransactionManager.StartTransaction()
+                For Each id As ObjectId In CType(tr.GetObject(pDb.LayerTableId, OpenMode.ForRead), LayerTable)
+                    l.Add(id)
+                Next
+            End Using
+            Return l
+        End Function
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Ids().Count
+            End Get
+        End Property
+        ''' <summary>A layer by name or index.</summary>
+        Public Function Item(index As Object) As AcadLayer
+            If TypeOf index Is String Then
+                Dim id As ObjectId = Bricscad.ApplicationServices.Application.LayerIdOf(pDb, CStr(index))
+                If id.IsNull Then Throw New ArgumentException("Key not found: " & CStr(index))
+                Return New AcadLayer(id)
+            End If
+            Return New AcadLayer(Ids()(Convert.ToInt32(index)))
+        End Function
+        ''' <summary>Adds the layer (or gives the existing one of that name).</summary>
+        Public Function Add(name As String) As AcadLayer
+            Using tr As Transaction = pDb.TransactionManager.StartTransaction()
+                Dim lt As LayerTable = CType(tr.GetObject(pDb.LayerTableId, OpenMode.ForWrite), LayerTable)
+                If lt.Has(name) Then Return New AcadLayer(lt(name))
+                Dim rec As New LayerTableRecord() With {.Name = name}
+                Dim id As ObjectId = lt.Add(rec)
+                tr.AddNewlyCreatedDBObject(rec, True)
+                tr.Commit()
+                Return New AcadLayer(id)
+            End Using
+        End Function
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Ids().Select(Function(i) New AcadLayer(i)).GetEnumerator()
+        End Function
+    End Class
+
     Public Class AcadUCSs
         Private Shared ReadOnly sByDoc As New Dictionary(Of Database, Dictionary(Of String, AcadUCS))
         Private ReadOnly pList As Dictionary(Of String, AcadUCS)
@@ -648,6 +694,12 @@ Namespace BricscadApp
         Friend Sub New(doc As Document)
             pDoc = doc
         End Sub
+        ''' <summary>Angle of the line from point1 to point2 against the X axis (radians, 0..2pi).</summary>
+        Public Function AngleFromXAxis(startPoint As Object, endPoint As Object) As Double
+            Dim a As Point3d = BricscadDb.ComUtil.ToPoint(startPoint), b As Point3d = BricscadDb.ComUtil.ToPoint(endPoint)
+            Dim ang As Double = Math.Atan2(b.Y - a.Y, b.X - a.X)
+            Return If(ang < 0, ang + 2 * Math.PI, ang)
+        End Function
         ''' <summary>Converts a point between world and the current UCS.</summary>
         Public Function TranslateCoordinates(point As Object, fromCoordSystem As BricscadDb.AcCoordinateSystem, toCoordSystem As BricscadDb.AcCoordinateSystem, displacement As Integer, Optional normal As Object = Nothing) As Object
             Dim a As Double() = CType(point, Double())
@@ -762,9 +814,17 @@ Namespace BricscadApp
                 Return ActiveSpace = BricscadDb.AcActiveSpace.acPaperSpace AndAlso pDoc.Database.CurrentSpaceId = BricscadDb.ComUtil.ModelSpaceId(pDoc.Database)
             End Get
         End Property
+        ''' <summary>A system variable; points come as arrays of three doubles.</summary>
         Public Function GetVariable(name As String) As Object
-            Return Bricscad.ApplicationServices.Application.GetSystemVariable(name)
+            Dim v As Object = Bricscad.ApplicationServices.Application.GetSystemVariable(name)
+            If TypeOf v Is Point3d Then Return BricscadDb.ComUtil.ToArray(CType(v, Point3d))
+            Return v
         End Function
+        Public ReadOnly Property Layers As BricscadDb.AcadLayers
+            Get
+                Return New BricscadDb.AcadLayers(pDoc.Database)
+            End Get
+        End Property
         Public Sub SetVariable(name As String, value As Object)
             Bricscad.ApplicationServices.Application.SetSystemVariable(name, value)
         End Sub
