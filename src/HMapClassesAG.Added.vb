@@ -4,10 +4,20 @@
 ' (HMapClassesAG.7), and the four shared fields that HMapClassesAG.10 (the BricsCAD version of the
 ' detail classes) uses and only HMapClassesAG.9 (the other version, left out of the build) declares.
 ' The shared fields get their values in the Shared Sub New of HMapClassesAG.10.
+' AGPunktDetail_selectedObject (HMapClassesAG.10) gets a New(ObjID), as its base HMapBlock needs one.
 Imports System.Windows.Forms
 Imports TORTERIO.HMap.HMapObjects
 
 Partial Public Class HMapClassesAG
+
+    Partial Public Class AGPunkt
+        Partial Public Class AGPunktDetail_selectedObject
+            ''' <summary>The selected block reference ObjID (HMapBlock has no parameterless New).</summary>
+            Public Sub New(ByVal ObjID As Teigha.DatabaseServices.ObjectId)
+                MyBase.New(ObjID)
+            End Sub
+        End Class
+    End Class
 
     Partial Public Class AGBoesch
         Partial Public Class AGBoeschDetail

@@ -138,6 +138,14 @@ Partial Public Class HMapObjects
         Protected Friend pCalcType As Integer
         Protected Friend pSigDist As Double
         Protected Friend pSigDist2 As Double
+        ''' <summary>Values of CalcType: 0 to 4, drawn by createSigZaun0 to createSigZaun4.</summary>
+        Public Enum CalcTypeEnum
+            SeLaenge = 0
+            AbstandUndTick = 1
+            AbstandSeitenMaßstab = 2
+            Abstand = 3
+            Tick = 4
+        End Enum
     End Class
 
 #End Region

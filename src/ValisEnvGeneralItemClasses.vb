@@ -46,7 +46,7 @@ Partial Public Class ValisEnvironmentContent
                     ' CR is removed so CRLF and LF files split alike. RemoveEmptyEntries drops
                     ' blank lines, so indices are not file line numbers.
                     Dim fileContent As String = My.Computer.FileSystem.ReadAllText(Me.FileNameAbsolute).Replace(ControlChars.Cr, "")
-                    Dim TextLines() As String = fileContent.Split(ControlChars.Lf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                    Dim TextLines() As String = fileContent.Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
 
                     ' The scale table has no VALIS header line. This fixed version is the only one
                     ' Item accepts.
@@ -113,7 +113,7 @@ Partial Public Class ValisEnvironmentContent
                 'HauptzeilenStrList lesen
                 Dim LineStr As String = TextLines(StartIndex)
                 If LineStr.StartsWith("#") = False Then
-                    Dim tmpArr() As String = LineStr.Split(ControlChars.Tab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                    Dim tmpArr() As String = LineStr.Split(vbTab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                     ' The line needs one or two tab-separated fields, the first a positive number.
                     ' Three or more fields reject the line.
                     If tmpArr.GetUpperBound(0) <= 1 AndAlso Val(tmpArr(0)) > 0 Then
@@ -184,7 +184,7 @@ Partial Public Class ValisEnvironmentContent
                 If refresh = True OrElse Me.pContentItems Is Nothing Then
                     pContentItems = New Dictionary(Of String, EnvSettingsFileItem_SubItem)
                     Dim fileContent As String = My.Computer.FileSystem.ReadAllText(Me.FileNameAbsolute).Replace(ControlChars.Cr, "")
-                    Dim TextLines() As String = fileContent.Split(ControlChars.Lf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                    Dim TextLines() As String = fileContent.Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                     Dim i As Integer = 0
                     ' Leading "#" lines are skipped. The first other line must start with VALIS
                     ' and carries the version for every entry.
@@ -278,7 +278,7 @@ Partial Public Class ValisEnvironmentContent
 
                                 If MainLineOK = True Then
                                     ' LineStr "A101"
-                                    Dim tmpArr() As String = LineStr.Split(ControlChars.Tab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                                    Dim tmpArr() As String = LineStr.Split(vbTab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                                     If tmpArr.GetUpperBound(0) >= 0 Then
                                         Dim tmpVal As String = tmpArr(0).Trim
                                         If tmpVal.EndsWith("^") = True Then
@@ -302,7 +302,7 @@ Partial Public Class ValisEnvironmentContent
                                     Dim LineStr2 As String = TextLines(StartIndex + tmp)
 
                                     If String.IsNullOrWhiteSpace(LineStr2) = False AndAlso LineStr2.StartsWith("#") = False AndAlso LineStr2.StartsWith(ControlChars.Tab) = True Then
-                                        Dim tmpArr() As String = LineStr2.Split(ControlChars.Tab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                                        Dim tmpArr() As String = LineStr2.Split(vbTab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                                         ' The scale line and the line-number line must each hold
                                         ' exactly one tab-separated field.
                                         If tmpArr.GetUpperBound(0) = 0 Then
@@ -332,7 +332,7 @@ Partial Public Class ValisEnvironmentContent
                                     Dim LineStr3 As String = TextLines(StartIndex + tmp)
 
                                     If String.IsNullOrWhiteSpace(LineStr3) = False AndAlso LineStr3.StartsWith("#") = False AndAlso LineStr3.StartsWith(ControlChars.Tab) = True Then
-                                        Dim tmpArr() As String = LineStr3.Split(ControlChars.Tab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                                        Dim tmpArr() As String = LineStr3.Split(vbTab.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                                         If tmpArr.GetUpperBound(0) = 0 Then
                                             ' Val reads the leading number and ignores trailing
                                             ' text. A non-numeric field gives 0.
@@ -643,7 +643,7 @@ Partial Public Class EnvSettingsFileItem_LINIENTAB
                     '   A111	0.07				,.x..x.,.x..x.,.x..x.,.x..x.,
                     Dim MainLineOK As Boolean = True
 
-                    Dim tmpArr() As String = LineStr.Split(ControlChars.Tab.ToCharArray, StringSplitOptions.RemoveEmptyEntries) 'TabCharacter
+                    Dim tmpArr() As String = LineStr.Split(vbTab.ToCharArray, StringSplitOptions.RemoveEmptyEntries) 'TabCharacter
 
                     ' The version is matched as written, without ToUpper, so the version line must
                     ' use this exact case.

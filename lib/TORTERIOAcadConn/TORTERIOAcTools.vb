@@ -257,7 +257,7 @@ Namespace TORTERIO.TORTERIOAcadConn
         ''' definition. Returns the new id or Null (reported with MsgType).
         ''' </summary>
         Public Function BlockRefInsert(TrAct As Transaction, Space As BlockTableRecord, FullName As String, InsPoint As Point3d, LayerId As ObjectId,
-                                       Scale As Scale3d, Rotation As Double, Optional WithAttributes As Boolean = True, Optional MsgType As MsgTypes = MsgTypes.Err) As ObjectId
+                                       Scale As Scale3d, Optional Rotation As Double = 0, Optional WithAttributes As Boolean = True, Optional MsgType As MsgTypes = MsgTypes.Err) As ObjectId
             Try
                 Dim db As Database = Space.Database
                 Dim btrId As ObjectId = getOrLoadBlockDef(TrAct, db, FullName, MsgType)
@@ -294,7 +294,7 @@ Namespace TORTERIO.TORTERIOAcadConn
         End Function
 
         Public Function BlockRefInsert(TrAct As Transaction, Space As BlockTableRecord, FullName As String, InsPoint As Point3d, LayerId As ObjectId,
-                                       Scale As Double, Rotation As Double, Optional WithAttributes As Boolean = True, Optional MsgType As MsgTypes = MsgTypes.Err) As ObjectId
+                                       Scale As Double, Optional Rotation As Double = 0, Optional WithAttributes As Boolean = True, Optional MsgType As MsgTypes = MsgTypes.Err) As ObjectId
             Return BlockRefInsert(TrAct, Space, FullName, InsPoint, LayerId, New Scale3d(Scale), Rotation, WithAttributes, MsgType)
         End Function
 

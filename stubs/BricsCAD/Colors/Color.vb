@@ -89,12 +89,6 @@ Namespace Teigha.Colors
             End Get
         End Property
 
-        Public ReadOnly Property IsByColor As Boolean
-            Get
-                Return pMethod = ColorMethod.ByColor
-            End Get
-        End Property
-
         ''' <summary>The RGB value of an ACI colour (1..255) from the standard ACI palette:
         ''' 1..9 named colours, 10..249 24 hues in 15 degree steps with 5 shades, full and half saturated,
         ''' 250..255 greys.</summary>

@@ -9,11 +9,6 @@ Namespace Teigha.Colors
             pAlpha = alpha
         End Sub
 
-        Public ReadOnly Property Alpha As Byte
-            Get
-                Return pAlpha
-            End Get
-        End Property
     End Structure
 
 End Namespace

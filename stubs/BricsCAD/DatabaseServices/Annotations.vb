@@ -675,5 +675,9 @@ Namespace Teigha.DatabaseServices
         Public Overrides Sub TransformBy(transform As Matrix3d)
             mFit = mFit.Select(Function(p) p.ToTransformed(transform)).ToList()
         End Sub
+
+        Friend Overrides Function IsClosedCurve() As Boolean
+            Return mClosed
+        End Function
     End Class
 End Namespace

@@ -58,12 +58,16 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
-        Public Overridable ReadOnly Property Closed As Boolean
+        Public ReadOnly Property Closed As Boolean
             Get
-                Dim s = Segs()
-                Return s.Count > 0 AndAlso s(0).At(0).Dist(s(s.Count - 1).At(1)) < 0.0000000001
+                Return IsClosedCurve()
             End Get
         End Property
+
+        ''' <summary>Whether the curve is closed (a polyline: its closed flag).</summary>
+        Friend Overridable Function IsClosedCurve() As Boolean
+            Return False
+        End Function
 
         ''' <summary>Length of the whole curve.</summary>
         Friend Function TotalLength() As Double

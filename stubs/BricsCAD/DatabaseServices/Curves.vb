@@ -139,11 +139,13 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public Overrides ReadOnly Property Closed As Boolean
-            Get
-                Return True
-            End Get
-        End Property
+        Friend Overrides Function IsClosedCurve() As Boolean
+            Return True
+        End Function
+
+        Public Overrides Sub Explode(entitySet As DBObjectCollection)
+            Throw New Teigha.Runtime.Exception(ErrorStatus.NotApplicable, "a circle can't be exploded")
+        End Sub
 
         Friend Overrides Function Segs() As List(Of Seg)
             Return New List(Of Seg) From {Seg.Arc(mCenter, mRadius, mNormal, 0, TwoPi, 0, TwoPi)}
@@ -355,6 +357,10 @@ Namespace Teigha.DatabaseServices
                 mClosed = value
             End Set
         End Property
+
+        Friend Overrides Function IsClosedCurve() As Boolean
+            Return mClosed
+        End Function
 
         Public Property Elevation As Double
             Get

@@ -25,22 +25,7 @@ Namespace Teigha.DatabaseServices
         End Property
     End Class
 
-    Public Class ObjectErasedEventArgs
-        Inherits ObjectEventArgs
-        Private ReadOnly mErased As Boolean
-        Public Sub New(obj As DBObject, erased As Boolean)
-            MyBase.New(obj)
-            mErased = erased
-        End Sub
-        Public ReadOnly Property Erased As Boolean
-            Get
-                Return mErased
-            End Get
-        End Property
-    End Class
-
     Public Delegate Sub ObjectEventHandler(sender As Object, e As ObjectEventArgs)
-    Public Delegate Sub ObjectErasedEventHandler(sender As Object, e As ObjectErasedEventArgs)
 
     Public MustInherit Class DBObject
         Inherits RXObject
@@ -253,7 +238,6 @@ Namespace Teigha.DatabaseServices
             If mDb IsNot Nothing AndAlso mWriteOpens = 0 Then mDb.TransactionManager.RecordWrite(Me)
             mErased = erasing
             OnErased(erasing)
-            mDb?.NotifyErased(Me, erasing)
         End Sub
 
         ''' <summary>Erases what the object owns together with it (attributes, extension dictionary).</summary>

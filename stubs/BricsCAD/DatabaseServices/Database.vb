@@ -72,7 +72,6 @@ Namespace Teigha.DatabaseServices
 
         Public Event ObjectAppended As ObjectEventHandler
         Public Event ObjectModified As ObjectEventHandler
-        Public Event ObjectErased As ObjectErasedEventHandler
 
         ''' <summary>A drawing: with the standard tables, layers and scales, or empty (to read a file into).</summary>
         Public Sub New(buildDefaultDrawing As Boolean, noDocument As Boolean)
@@ -544,10 +543,6 @@ Namespace Teigha.DatabaseServices
 
         Friend Sub NotifyModified(obj As DBObject)
             RaiseEvent ObjectModified(Me, New ObjectEventArgs(obj))
-        End Sub
-
-        Friend Sub NotifyErased(obj As DBObject, erasing As Boolean)
-            RaiseEvent ObjectErased(Me, New ObjectErasedEventArgs(obj, erasing))
         End Sub
 
         Friend Sub SwapHandles(a As DBObject, b As DBObject)

@@ -211,50 +211,11 @@ Namespace Teigha.DatabaseServices
             mSelectable = selectable
         End Sub
 
-        Public Property Name As String
-            Get
-                Return mName
-            End Get
-            Set(value As String)
-                mName = value
-            End Set
-        End Property
-
-        Public Property Description As String
-            Get
-                Return mDescription
-            End Get
-            Set(value As String)
-                mDescription = value
-            End Set
-        End Property
-
-        Public Property Selectable As Boolean
-            Get
-                Return mSelectable
-            End Get
-            Set(value As Boolean)
-                mSelectable = value
-            End Set
-        End Property
-
-        Public Sub Append(id As ObjectId)
-            If Not mIds.Contains(id) Then mIds.Add(id)
-        End Sub
-
         Public Sub Append(ids As ObjectIdCollection)
             For Each oid In ids
-                Append(oid)
+                If Not mIds.Contains(oid) Then mIds.Add(oid)
             Next
         End Sub
-
-        Public Function GetAllEntityIds() As ObjectId()
-            Return mIds.Where(Function(i) i.IsLive).ToArray()
-        End Function
-
-        Public Function Has(entity As Entity) As Boolean
-            Return mIds.Contains(entity.ObjectId)
-        End Function
 
         Friend Overrides Sub MapIds(map As Func(Of ObjectId, ObjectId))
             MyBase.MapIds(map)

@@ -144,10 +144,11 @@ Namespace Teigha.DatabaseServices
                     tb.mEntIds.Add(CopyTree(e, existing))
                 Next
             Else
-                Dim keepName = target.mName
+                Dim keepName = target.mName, keepOwner = target.mOwnerId, keepDict = target.mExtDictId
                 target.RestoreState(rec.SaveState())
                 target.mName = keepName
-                target.mOwnerId = DirectCast(target, DBObject).mOwnerId
+                target.mOwnerId = keepOwner
+                target.mExtDictId = keepDict
                 mCopied.Add(target)
             End If
         End Sub

@@ -132,6 +132,10 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        Friend Overrides Function IsClosedCurve() As Boolean
+            Return mClosed
+        End Function
+
         Public ReadOnly Property Length As Double
             Get
                 Return TotalLength()

@@ -162,12 +162,6 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        Public ReadOnly Property TextStyleName As String
-            Get
-                Return mStyle
-            End Get
-        End Property
-
         Public ReadOnly Property IsDefaultAlignment As Boolean
             Get
                 Return mHMode = TextHorizontalMode.TextLeft AndAlso mVMode = TextVerticalMode.TextBase

@@ -10,10 +10,6 @@ Namespace Teigha.Geometry
         Public Sub New()
         End Sub
 
-        ''' <summary>A collection holding a copy of the given points.</summary>
-        Public Sub New(points As Point3d())
-            MyBase.New(New List(Of Point3d)(points))
-        End Sub
     End Class
 
     Public Class Point2dCollection
@@ -22,9 +18,6 @@ Namespace Teigha.Geometry
         Public Sub New()
         End Sub
 
-        Public Sub New(points As Point2d())
-            MyBase.New(New List(Of Point2d)(points))
-        End Sub
     End Class
 
     Public Class DoubleCollection
@@ -44,9 +37,6 @@ Namespace Teigha.Geometry
         Public Sub New()
         End Sub
 
-        Public Sub New(curves As Curve2d())
-            MyBase.New(New List(Of Curve2d)(curves))
-        End Sub
     End Class
 
 End Namespace

@@ -75,14 +75,6 @@ Namespace Teigha.Geometry
             Return FromAxes(cs.Origin, cs.Xaxis, cs.Yaxis, cs.Zaxis)
         End Function
 
-        Public Shared Function WorldToPlane(normal As Vector3d) As Matrix3d
-            Return PlaneToWorld(normal).Inverse()
-        End Function
-
-        Public Shared Function WorldToPlane(plane As Plane) As Matrix3d
-            Return PlaneToWorld(plane).Inverse()
-        End Function
-
         ''' <summary>The translation part (last column).</summary>
         Public ReadOnly Property Translation As Vector3d
             Get
@@ -142,16 +134,6 @@ Namespace Teigha.Geometry
             Return New Matrix3d(res)
         End Function
 
-        ''' <summary>Me * rightSide: rightSide is applied first.</summary>
-        Public Function PostMultiplyBy(rightSide As Matrix3d) As Matrix3d
-            Return Me * rightSide
-        End Function
-
-        ''' <summary>leftSide * Me: leftSide is applied last.</summary>
-        Public Function PreMultiplyBy(leftSide As Matrix3d) As Matrix3d
-            Return leftSide * Me
-        End Function
-
         Public Shared Operator *(a As Matrix3d, b As Matrix3d) As Matrix3d
             Dim res(15) As Double
             For r As Integer = 0 To 3
@@ -189,14 +171,6 @@ Namespace Teigha.Geometry
             Next
             Return True
         End Function
-
-        Public Shared Operator =(a As Matrix3d, b As Matrix3d) As Boolean
-            Return a.IsEqualTo(b)
-        End Operator
-
-        Public Shared Operator <>(a As Matrix3d, b As Matrix3d) As Boolean
-            Return Not a.IsEqualTo(b)
-        End Operator
 
         Public Overrides Function Equals(obj As Object) As Boolean
             Return TypeOf obj Is Matrix3d AndAlso CType(obj, Matrix3d).IsEqualTo(Me)

@@ -49,22 +49,6 @@ Namespace Teigha.Geometry
             Return New Point2d(p.X + v.X, p.Y + v.Y)
         End Operator
 
-        Public Shared Operator -(p As Point2d, v As Vector2d) As Point2d
-            Return New Point2d(p.X - v.X, p.Y - v.Y)
-        End Operator
-
-        Public Shared Operator -(p As Point2d, q As Point2d) As Vector2d
-            Return q.GetVectorTo(p)
-        End Operator
-
-        Public Shared Operator =(a As Point2d, b As Point2d) As Boolean
-            Return a.IsEqualTo(b)
-        End Operator
-
-        Public Shared Operator <>(a As Point2d, b As Point2d) As Boolean
-            Return Not a.IsEqualTo(b)
-        End Operator
-
         Public Overrides Function Equals(obj As Object) As Boolean
             Return TypeOf obj Is Point2d AndAlso CType(obj, Point2d).IsEqualTo(Me)
         End Function

@@ -13,6 +13,7 @@ Namespace Teigha.Geometry
             pZ = z
         End Sub
 
+        ''' <summary>A point from {x, y, z}, as COM properties give it.</summary>
         Public Sub New(xyz As Double())
             Me.New(xyz(0), xyz(1), xyz(2))
         End Sub
@@ -58,21 +59,14 @@ Namespace Teigha.Geometry
             Return leftSide * Me
         End Function
 
-        Public Function Add(v As Vector3d) As Point3d
-            Return Me + v
-        End Function
-
-        Public Function Subtract(v As Vector3d) As Point3d
-            Return Me - v
-        End Function
-
         ''' <summary>Scales the point's distance from center by factor.</summary>
         Public Function ScaleBy(factor As Double, center As Point3d) As Point3d
             Return center + center.GetVectorTo(Me) * factor
         End Function
 
-        Public Function RotateBy(angle As Double, axis As Vector3d, center As Point3d) As Point3d
-            Return Matrix3d.Rotation(angle, axis, center) * Me
+        ''' <summary>{X, Y, Z}, as COM calls take a point.</summary>
+        Public Function ToArray() As Double()
+            Return New Double() {pX, pY, pZ}
         End Function
 
         Public Function IsEqualTo(p As Point3d) As Boolean
@@ -102,24 +96,8 @@ Namespace Teigha.Geometry
             Return q.GetVectorTo(p)
         End Operator
 
-        Public Shared Operator *(p As Point3d, f As Double) As Point3d
-            Return New Point3d(p.X * f, p.Y * f, p.Z * f)
-        End Operator
-
-        Public Shared Operator *(f As Double, p As Point3d) As Point3d
-            Return New Point3d(p.X * f, p.Y * f, p.Z * f)
-        End Operator
-
         Public Shared Operator /(p As Point3d, f As Double) As Point3d
             Return New Point3d(p.X / f, p.Y / f, p.Z / f)
-        End Operator
-
-        Public Shared Operator =(a As Point3d, b As Point3d) As Boolean
-            Return a.IsEqualTo(b)
-        End Operator
-
-        Public Shared Operator <>(a As Point3d, b As Point3d) As Boolean
-            Return Not a.IsEqualTo(b)
         End Operator
 
         Public Overrides Function Equals(obj As Object) As Boolean

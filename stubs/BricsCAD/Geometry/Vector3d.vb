@@ -82,14 +82,6 @@ Namespace Teigha.Geometry
             Return New Vector3d(pY * v.Z - pZ * v.Y, pZ * v.X - pX * v.Z, pX * v.Y - pY * v.X)
         End Function
 
-        ''' <summary>The angle (0..PI) between this vector and v.</summary>
-        Public Function GetAngleTo(v As Vector3d) As Double
-            Dim l As Double = Length * v.Length
-            If l = 0 Then Return 0
-            Dim c As Double = DotProduct(v) / l
-            Return Math.Acos(Math.Max(-1.0, Math.Min(1.0, c)))
-        End Function
-
         ''' <summary>The angle (0..2PI) of the vector projected into the plane, counted from the plane's
         ''' X axis counterclockwise about its normal.</summary>
         Public Function AngleOnPlane(plane As Plane) As Double
@@ -101,20 +93,6 @@ Namespace Teigha.Geometry
 
         Public Function TransformBy(leftSide As Matrix3d) As Vector3d
             Return leftSide * Me
-        End Function
-
-        ''' <summary>Turns the vector by angle (radians) about axis (right-hand rule).</summary>
-        Public Function RotateBy(angle As Double, axis As Vector3d) As Vector3d
-            Return Matrix3d.Rotation(angle, axis, Point3d.Origin) * Me
-        End Function
-
-        Public Function IsParallelTo(v As Vector3d) As Boolean
-            Return IsParallelTo(v, Tolerance.Global)
-        End Function
-
-        Public Function IsParallelTo(v As Vector3d, tol As Tolerance) As Boolean
-            Dim a As Vector3d = GetNormal(), b As Vector3d = v.GetNormal()
-            Return a.CrossProduct(b).Length <= tol.EqualVector
         End Function
 
         ''' <summary>The point that this vector leads to from the origin.</summary>
@@ -130,11 +108,6 @@ Namespace Teigha.Geometry
             Return (Me - v).Length <= tol.EqualVector
         End Function
 
-        Public Function Convert2d(plane As Plane) As Vector2d
-            Dim cs As CoordinateSystem3d = plane.GetCoordinateSystem()
-            Return New Vector2d(DotProduct(cs.Xaxis), DotProduct(cs.Yaxis))
-        End Function
-
         Public Shared Operator +(a As Vector3d, b As Vector3d) As Vector3d
             Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
         End Operator
@@ -143,28 +116,12 @@ Namespace Teigha.Geometry
             Return New Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z)
         End Operator
 
-        Public Shared Operator -(a As Vector3d) As Vector3d
-            Return a.Negate()
-        End Operator
-
         Public Shared Operator *(a As Vector3d, f As Double) As Vector3d
-            Return New Vector3d(a.X * f, a.Y * f, a.Z * f)
-        End Operator
-
-        Public Shared Operator *(f As Double, a As Vector3d) As Vector3d
             Return New Vector3d(a.X * f, a.Y * f, a.Z * f)
         End Operator
 
         Public Shared Operator /(a As Vector3d, f As Double) As Vector3d
             Return New Vector3d(a.X / f, a.Y / f, a.Z / f)
-        End Operator
-
-        Public Shared Operator =(a As Vector3d, b As Vector3d) As Boolean
-            Return a.IsEqualTo(b)
-        End Operator
-
-        Public Shared Operator <>(a As Vector3d, b As Vector3d) As Boolean
-            Return Not a.IsEqualTo(b)
         End Operator
 
         Public Overrides Function Equals(obj As Object) As Boolean
