@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # One entry for the project:
 #   ./build.sh          build every project (plug-in, libraries, stand-ins, host, tests)
-#   ./build.sh test     build, then run all tests under Mono (Xvfb for WinForms) and print "N passed, N failed"
+#   ./build.sh test     build, then run all tests under Mono (Xvfb for WinForms) and print "N passed, N failed";
+#                       more arguments go to the xunit runner (e.g. -class TORTERIO.HMap.Tests.PaletteTests)
 #   ./build.sh start    build, then start the BricsCAD stand-in's command line with the plug-in loaded (under Xvfb);
 #                       commands are read from standard input
 set -euo pipefail
@@ -22,11 +23,12 @@ with_display() {
 case "${1:-build}" in
   build) build ;;
   test)
+    shift
     build
     runner=$(find "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')" -path '*xunit.runner.console/2.9.3/tools/net452/xunit.console.exe' | head -1)
     rm -f "$OUT/test-results.xml"
     set +e
-    with_display mono "$runner" "$OUT/bin/Tests/Debug/TORTERIOHMap.Tests.dll" -noappdomain -parallel none -xml "$OUT/test-results.xml"
+    with_display mono "$runner" "$OUT/bin/Tests/Debug/TORTERIOHMap.Tests.dll" -noappdomain -parallel none -xml "$OUT/test-results.xml" "$@"
     rc=$?
     set -e
     python3 - "$OUT/test-results.xml" <<'PY'

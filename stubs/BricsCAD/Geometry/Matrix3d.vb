@@ -163,36 +163,6 @@ Namespace Teigha.Geometry
                                 m(2, 0) * v.X + m(2, 1) * v.Y + m(2, 2) * v.Z)
         End Operator
 
-        Public Function IsEqualTo(other As Matrix3d) As Boolean
-            For r As Integer = 0 To 3
-                For c As Integer = 0 To 3
-                    If Math.Abs(Item(r, c) - other(r, c)) > Tolerance.Global.EqualVector Then Return False
-                Next
-            Next
-            Return True
-        End Function
-
-        Public Overrides Function Equals(obj As Object) As Boolean
-            Return TypeOf obj Is Matrix3d AndAlso CType(obj, Matrix3d).IsEqualTo(Me)
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Dim h As Integer = 17
-            For r As Integer = 0 To 3
-                For c As Integer = 0 To 3
-                    h = h * 31 + Item(r, c).GetHashCode()
-                Next
-            Next
-            Return h
-        End Function
-
-        Public Overrides Function ToString() As String
-            Dim rows As New List(Of String)
-            For r As Integer = 0 To 3
-                rows.Add(Point3d.FormatCoordinates(Item(r, 0), Item(r, 1), Item(r, 2), Item(r, 3)))
-            Next
-            Return "(" & String.Join(",", rows) & ")"
-        End Function
     End Structure
 
 End Namespace

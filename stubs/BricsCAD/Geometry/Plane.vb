@@ -16,6 +16,12 @@ Namespace Teigha.Geometry
             pNormal = normal.GetNormal()
         End Sub
 
+        Public ReadOnly Property Normal As Vector3d
+            Get
+                Return pNormal
+            End Get
+        End Property
+
         Public ReadOnly Property PointOnPlane As Point3d
             Get
                 Return pOrigin

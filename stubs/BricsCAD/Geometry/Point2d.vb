@@ -37,20 +37,12 @@ Namespace Teigha.Geometry
             Return New Vector2d(p.X - pX, p.Y - pY)
         End Function
 
-        Public Function IsEqualTo(p As Point2d) As Boolean
-            Return IsEqualTo(p, Tolerance.Global)
-        End Function
-
-        Public Function IsEqualTo(p As Point2d, tol As Tolerance) As Boolean
-            Return GetDistanceTo(p) <= tol.EqualPoint
-        End Function
-
         Public Shared Operator +(p As Point2d, v As Vector2d) As Point2d
             Return New Point2d(p.X + v.X, p.Y + v.Y)
         End Operator
 
         Public Overrides Function Equals(obj As Object) As Boolean
-            Return TypeOf obj Is Point2d AndAlso CType(obj, Point2d).IsEqualTo(Me)
+            Return TypeOf obj Is Point2d AndAlso GetDistanceTo(CType(obj, Point2d)) <= Tolerance.Global.EqualPoint
         End Function
 
         Public Overrides Function GetHashCode() As Integer

@@ -69,14 +69,6 @@ Namespace Teigha.Geometry
             Return New Double() {pX, pY, pZ}
         End Function
 
-        Public Function IsEqualTo(p As Point3d) As Boolean
-            Return IsEqualTo(p, Tolerance.Global)
-        End Function
-
-        Public Function IsEqualTo(p As Point3d, tol As Tolerance) As Boolean
-            Return DistanceTo(p) <= tol.EqualPoint
-        End Function
-
         ''' <summary>The point's coordinates in the plane's own coordinate system (projected onto the plane).</summary>
         Public Function Convert2d(plane As Plane) As Point2d
             Dim cs As CoordinateSystem3d = plane.GetCoordinateSystem()
@@ -101,7 +93,7 @@ Namespace Teigha.Geometry
         End Operator
 
         Public Overrides Function Equals(obj As Object) As Boolean
-            Return TypeOf obj Is Point3d AndAlso CType(obj, Point3d).IsEqualTo(Me)
+            Return TypeOf obj Is Point3d AndAlso DistanceTo(CType(obj, Point3d)) <= Tolerance.Global.EqualPoint
         End Function
 
         Public Overrides Function GetHashCode() As Integer

@@ -39,6 +39,15 @@ Namespace Teigha.Geometry
             Return New Scale3d(s.X * f, s.Y * f, s.Z * f)
         End Operator
 
+        Public Shared Operator =(a As Scale3d, b As Scale3d) As Boolean
+            Dim t As Double = Tolerance.Global.EqualVector
+            Return Math.Abs(a.X - b.X) <= t AndAlso Math.Abs(a.Y - b.Y) <= t AndAlso Math.Abs(a.Z - b.Z) <= t
+        End Operator
+
+        Public Shared Operator <>(a As Scale3d, b As Scale3d) As Boolean
+            Return Not a = b
+        End Operator
+
         Public Overrides Function Equals(obj As Object) As Boolean
             Return TypeOf obj Is Scale3d AndAlso CType(obj, Scale3d) = Me
         End Function

@@ -100,37 +100,9 @@ Namespace Teigha.Geometry
             Return New Point3d(pX, pY, pZ)
         End Function
 
-        Public Function IsEqualTo(v As Vector3d) As Boolean
-            Return IsEqualTo(v, Tolerance.Global)
-        End Function
-
-        Public Function IsEqualTo(v As Vector3d, tol As Tolerance) As Boolean
-            Return (Me - v).Length <= tol.EqualVector
-        End Function
-
-        Public Shared Operator +(a As Vector3d, b As Vector3d) As Vector3d
-            Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
-        End Operator
-
-        Public Shared Operator -(a As Vector3d, b As Vector3d) As Vector3d
-            Return New Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z)
-        End Operator
-
         Public Shared Operator *(a As Vector3d, f As Double) As Vector3d
             Return New Vector3d(a.X * f, a.Y * f, a.Z * f)
         End Operator
-
-        Public Shared Operator /(a As Vector3d, f As Double) As Vector3d
-            Return New Vector3d(a.X / f, a.Y / f, a.Z / f)
-        End Operator
-
-        Public Overrides Function Equals(obj As Object) As Boolean
-            Return TypeOf obj Is Vector3d AndAlso CType(obj, Vector3d).IsEqualTo(Me)
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Return pX.GetHashCode() Xor (pY.GetHashCode() << 7) Xor (pZ.GetHashCode() << 13)
-        End Function
 
         Public Overrides Function ToString() As String
             Return Point3d.FormatCoordinates(pX, pY, pZ)
