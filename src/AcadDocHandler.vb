@@ -776,8 +776,15 @@ AnklickenObjFehlgeschlagen:
 
     End Sub
     Public Shared Sub RegEEDAppNames_ValisData(ByRef AcadDocDB As Database, ByRef TrAct As Transaction)
-
-
+        ' ValisDoc.saveValisInfoToEED writes its XData under this name after calling here.
+        Dim acRegAppTbl As RegAppTable = TrAct.GetObject(AcadDocDB.RegAppTableId, OpenMode.ForRead, False)
+        If Not acRegAppTbl.Has(AppConstants.ValisDwgSettings_EEDAppName) Then
+            acRegAppTbl.UpgradeOpen()
+            Dim acRegAppTblRec As RegAppTableRecord = New RegAppTableRecord
+            acRegAppTblRec.Name = AppConstants.ValisDwgSettings_EEDAppName
+            acRegAppTbl.Add(acRegAppTblRec)
+            TrAct.TransactionManager.AddNewlyCreatedDBObject(acRegAppTblRec, True)
+        End If
     End Sub
 #End Region
 

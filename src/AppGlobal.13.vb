@@ -67,6 +67,32 @@ Partial Public Class AppGlobal
         End Try
     End Sub
 
+    ' Routes of the DB panel under the version-1 names; the version-2 functions do the work
+    ' (saving and deleting take road markings along with the signs).
+    Public Shared Sub HMapVerkDB_VZQueryFromDB()
+        HMapVerkDB2_VZQueryFromDB()
+    End Sub
+    Public Shared Sub HMapVerkDB_VZSave()
+        HMapVerkDB2_VzSave()
+    End Sub
+    Public Shared Sub HMapVerkDB_VZDelete()
+        HMapVerkDB2_VZDelete()
+    End Sub
+    Public Shared Sub HMapVerkDB_BmSave()
+        HMapVerkDB2_VzSave()
+    End Sub
+    Public Shared Sub HMapVerkDB_BmDelete()
+        HMapVerkDB2_VZDelete()
+    End Sub
+    Public Shared Sub HMapVerkDB_showMessagesSkatInt()
+        TORTERIOTools.TORTERIOMessaging.MessagesShow(0, TORTERIOTools.TORTERIOMessaging.MsgTypes.AllMessages, Nothing, False, False)
+    End Sub
+    Public Shared Sub HMapVerkDB_selectSkatElements()
+        Using tr As Transaction = AcadDocHandler.AcadDoc.TransactionManager.StartTransaction()
+            AcadDocHandler.AcadDocED.SetImpliedSelection(HMapVerkDB2.VerkehrObjFunctions.getObjectsFromDWG(AcadDocHandler.AcadDoc, tr, True, True).VerkehrObjArr.Select(Function(o) o.GeomObjID).ToArray)
+        End Using
+    End Sub
+
 #End Region 'HMapVerkehrDB2
 
 #Region "HMapVerkehr2014"

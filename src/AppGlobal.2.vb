@@ -166,13 +166,13 @@ Partial Public Class AppGlobal
                 ' A drop point at the origin counts as no drop, and "pause" lets the user pick the
                 ' insertion point. A drop at exactly 0,0,0 therefore also ends up prompting.
                 If DropXY.DistanceTo(Point3d.Origin) <= 0 Then
-                    cmd &= "(command " & Chr(34) & "_-INSERT" _
+                    cmd &= "(command " & Chr(34) & "_-INSERT" & Chr(34) _
                         & " " & Chr(34) & FileName.Replace("\", "/") & Chr(34) _
                         & " " & Chr(34) & "_S" & Chr(34) & " " & scaleStr _
                         & " " & Chr(34) & "_R" & Chr(34) & " " & postrotStr _
                         & " pause )"
                 Else
-                    cmd &= "(command " & Chr(34) & "_-INSERT" _
+                    cmd &= "(command " & Chr(34) & "_-INSERT" & Chr(34) _
                         & " " & Chr(34) & FileName.Replace("\", "/") & Chr(34) _
                         & " " & Chr(34) & "_S" & Chr(34) & " " & scaleStr _
                         & " " & Chr(34) & "_R" & Chr(34) & " " & postrotStr

@@ -679,7 +679,13 @@ Public Class HMapSelection
     ''' reduce Propgrid view to active object properties
     ''' </summary>
     ''' <param name="PG"></param>
+    ' Mono's PropertyGrid.Refresh sets SelectedObjects again and so raises SelectedObjectsChanged,
+    ' which calls back in here (the .NET Framework's Refresh does not): a nested call is skipped.
+    Private Shared pPGSelectedObjectsChangedBusy As Boolean = False
     Public Shared Sub PGSelectedObjectsChanged(ByRef PG As PropertyGrid)
+        If pPGSelectedObjectsChangedBusy Then Return
+        pPGSelectedObjectsChangedBusy = True
+        Try
         ' The first branch handles a single object or a grid whose first object is not an
         ' HMapBlock: categories are expanded selectively. Several blocks go to the second
         ' branch, where every category is expanded.
@@ -739,6 +745,9 @@ Public Class HMapSelection
             End Try
 
         End If
+        Finally
+            pPGSelectedObjectsChangedBusy = False
+        End Try
     End Sub
 #End Region 'Arraylist properties
 End Class

@@ -71,6 +71,9 @@ Public Class HMapSymbols
                 Dim VerkBlocks As Microsoft.VisualBasic.Collection = Nothing
                 If HMapVerkConfig.IsInstalled() Then VerkBlocks = HMapVerkConfig.VerkBlockColl()
                 For Each SymFile As String In AllFiles
+                    ' The names below are cut at "\"; where the system lists paths with another
+                    ' separator (Mono on Linux: "/"), it is written as "\" (read back through MONO_IOMAP).
+                    SymFile = SymFile.Replace(IO.Path.DirectorySeparatorChar, "\"c)
                     ' Any file under a folder whose path contains DONTUSE\ is skipped, in any
                     ' letter case.
                     If Not SymFile.ToUpper.Contains("DONTUSE\") Then

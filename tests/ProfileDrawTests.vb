@@ -11,6 +11,7 @@ Public Class ProfileDrawTests
 
     Private Shared Function Start() As Document
         Dim doc As Document = TestHost.NewDrawing()
+        If HMapLoad.HMapMainUI Is Nothing Then HMapLoad.HMapInitialize.InitializeValues_UserInterface()
         AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
         Return doc
     End Function
@@ -34,8 +35,42 @@ Public Class ProfileDrawTests
         Return AddEntity(doc, pl)
     End Function
 
+    ''' <summary>A block definition with a circle and attribute definitions of the given tags.</summary>
+    Private Shared Sub DefineBlock(doc As Document, name As String, ParamArray tags As String())
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            If bt.Has(name) Then Return
+            Dim btr As New BlockTableRecord() With {.Name = name}
+            bt.Add(btr)
+            tr.AddNewlyCreatedDBObject(btr, True)
+            Dim c As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
+            btr.AppendEntity(c)
+            tr.AddNewlyCreatedDBObject(c, True)
+            For Each t As String In tags
+                Dim ad As New AttributeDefinition(Point3d.Origin, "", t, t, ObjectId.Null)
+                btr.AppendEntity(ad)
+                tr.AddNewlyCreatedDBObject(ad, True)
+            Next
+            tr.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>The blocks that a profile diagram inserts, as the settings name them.</summary>
+    Private Shared Sub DefineProfileBlocks(doc As Document)
+        Dim s As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        DefineBlock(doc, s.HMapPro_AxisTicsXBlockName, "$STATION;0.00")
+        DefineBlock(doc, s.HMapPro_AxisTicsYBlockName, "$HOEHE;0.00")
+        DefineBlock(doc, s.HMapPro_AxisPntXBlockName, "$STATION;0.00")
+        DefineBlock(doc, s.HMapPro_AxisPntYBlockName, "$HOEHE;0.00")
+        DefineBlock(doc, s.HMapPro_AxisPntXBlockNameINTERVAL, "$STATION;0.00")
+        DefineBlock(doc, s.HMapPro_BaseBlockName, "$HOEHE;0.00")
+        DefineBlock(doc, s.HMapPro_PLinePntBlockName, "$HOEHE;0.00")
+        DefineBlock(doc, s.HMapPro_SectionPoint_BlockName)
+    End Sub
+
     ''' <summary>An axis from (0,0) to (100,0) crossed by contour lines at x = 20, 50, 80 with heights 400, 405, 402.</summary>
     Private Shared Function AxisWithContours(doc As Document) As ObjectId
+        DefineProfileBlocks(doc)
         Dim axis As ObjectId = AddPolyline(doc, 0, 0, 100, 0)
         Dim heights As Double() = {400, 405, 402}
         Dim xs As Double() = {20, 50, 80}
@@ -48,7 +83,7 @@ Public Class ProfileDrawTests
     ''' <summary>Creates a profile through the palette's AppGlobal method; returns the model space ids added by it.</summary>
     Private Shared Function CreateProfile(doc As Document, axis As ObjectId) As List(Of ObjectId)
         Dim before As List(Of ObjectId) = TestHost.ModelSpaceIds(doc)
-        TestHost.Answer(axis, "Schnittpunkte", "ALL", New Point3d(0, 100, 0))
+        TestHost.Answer(axis, "Schnittpunkte", "ALL", "", New Point3d(0, 100, 0))
         AppGlobal.createHMapProfile()
         Return TestHost.ModelSpaceIds(doc).Except(before).ToList()
     End Function
@@ -65,15 +100,67 @@ Public Class ProfileDrawTests
 
     ' ------------------------------------------------------------------ #44 profile creation
 
+    ''' <summary>The profile line of a profile (the curve with the "HMapProf" record) and its vertices.</summary>
+    Private Shared Function ProfileLine(doc As Document, ids As IEnumerable(Of ObjectId), ByRef pts As List(Of Point3d)) As ObjectId
+        pts = New List(Of Point3d)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In ids
+                Dim c As Curve = TryCast(tr.GetObject(id, OpenMode.ForRead), Curve)
+                If c IsNot Nothing AndAlso c.GetXDataForApplication("HMapProf") IsNot Nothing Then
+                    For i As Integer = 0 To CInt(c.EndParam)
+                        pts.Add(c.GetPointAtParameter(i))
+                    Next
+                    Return id
+                End If
+            Next
+        End Using
+        Return ObjectId.Null
+    End Function
+
     <Fact>
     Public Sub Profile_CreateFromContourIntersections_DrawsDiagram()
         Dim doc As Document = Start()
         Dim axis As ObjectId = AxisWithContours(doc)
         Dim added As List(Of ObjectId) = CreateProfile(doc, axis)
-        Assert.NotEmpty(added)
-        For Each id As ObjectId In added
-            Console.WriteLine(id.ObjectClass.DxfName)
-        Next
+        Dim pts As List(Of Point3d) = Nothing
+        Assert.False(ProfileLine(doc, added, pts).IsNull)
+        Assert.Equal(3, pts.Count)
+        ' stations 20/50/80 at heights 400/405/402: equal steps along, rises in the ratio 5 : -3
+        Assert.Equal(pts(1).X - pts(0).X, pts(2).X - pts(1).X, 6)
+        Assert.Equal(-5.0 / 3.0, (pts(1).Y - pts(0).Y) / (pts(2).Y - pts(1).Y), 6)
+        Assert.Contains(added, Function(id) id.ObjectClass.DxfName = "INSERT")
+    End Sub
+
+    ' ------------------------------------------------------------------ #45 profile stations
+
+    <Fact>
+    Public Sub Profile_SetBaseStation_StoresOffsetOnProfileLine()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        ' the point 35 along the axis gets station 1200: offset 1165
+        TestHost.Answer(line, New Point3d(35, 0, 0), 1200.0)
+        AppGlobal.setProfileBaseStationOffset()
+        Dim newLine As ObjectId = ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim xd As TypedValue() = tr.GetObject(newLine, OpenMode.ForRead).GetXDataForApplication("HMapProf").AsArray()
+            Assert.Equal(1165.0, CDbl(xd(7).Value), 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Profile_SetBaseStation_PointOffAxis_IsRefused()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
+        TestHost.Answer(line, New Point3d(35, 5, 0), 1200.0)
+        AppGlobal.setProfileBaseStationOffset()
+        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All) > last)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim xd As TypedValue() = tr.GetObject(line, OpenMode.ForRead).GetXDataForApplication("HMapProf").AsArray()
+            Assert.Equal(0.0, CDbl(xd(7).Value), 6)
+        End Using
     End Sub
 
 End Class

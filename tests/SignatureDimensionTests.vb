@@ -7,12 +7,10 @@ Imports TORTERIO.HMap
 Public Class SignatureDimensionTests
 
     ' ------------------------------------------------------------ helpers
-    Private Shared sDbg As Boolean
 
     ''' <summary>A fresh drawing with the palette loaded (the HMapLoad command attaches the document handler).</summary>
     Private Shared Function Start() As Document
         Dim doc As Document = TestHost.NewDrawing()
-        If Not sDbg Then sDbg = True : AddHandler AppDomain.CurrentDomain.FirstChanceException, Sub(o, e) Console.WriteLine("FCE: " & e.Exception.GetType.Name & ": " & e.Exception.Message & vbLf & e.Exception.StackTrace)
         If AppGlobal.AcadDocHandler Is Nothing Then HMapLoad.HMapCommands.HMapLoad()
         Return doc
     End Function
@@ -44,18 +42,268 @@ Public Class SignatureDimensionTests
         Return ids
     End Function
 
+    ''' <summary>The signature block references (HMapSig XData) and the lengths of the lines in their blocks.</summary>
+    Private Shared Function SigLines(doc As Document) As List(Of Double)
+        Dim lens As New List(Of Double)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In WithXData(doc, "HMapSig")
+                Dim br As BlockReference = TryCast(tr.GetObject(id, OpenMode.ForRead), BlockReference)
+                If br Is Nothing Then Continue For
+                For Each eid As ObjectId In CType(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+                    Dim ln As Line = TryCast(tr.GetObject(eid, OpenMode.ForRead), Line)
+                    If ln IsNot Nothing Then lens.Add(Math.Round(ln.Length, 6))
+                Next
+            Next
+            tr.Commit()
+        End Using
+        Return lens
+    End Function
+
+    ' ------------------------------------------------------------ drawing scale
+
+    <Fact>
+    Public Sub DrawingScale_ComboStoresScaleInDrawingAndSetsAnnotationScale()
+        Dim doc As Document = Start()
+        Try
+            AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "500"
+            Assert.Equal(500.0, AppGlobal.HMapDWGMassstab)
+            Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+                Dim xd As TypedValue() = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead).GetXDataForApplication("HMapDWG").AsArray
+                Assert.Equal(500.0, CDbl(xd(1).Value))
+                Assert.Equal(Environment.UserName, xd(2).Value)
+                tr.Commit()
+            End Using
+            Assert.Equal("1:500", doc.Database.Cannoscale.Name)
+        Finally
+            AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "1000"
+        End Try
+        Assert.Equal(1000.0, AppGlobal.HMapDWGMassstab)
+    End Sub
+
+    <Fact>
+    Public Sub TemplateReimport_BringsTheTemplateDefinitionsAndErasesTheCarrier()
+        Dim doc As Document = Start()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmap_sigdim_template.dwt")
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
+                Dim blk As New BlockTableRecord() With {.Name = "HMAP_TEMPLATE_BLOCK"}
+                bt.Add(blk)
+                tr.AddNewlyCreatedDBObject(blk, True)
+                Dim ln As New Line(Point3d.Origin, New Point3d(1, 1, 0))
+                blk.AppendEntity(ln)
+                tr.AddNewlyCreatedDBObject(ln, True)
+                tr.Commit()
+            End Using
+            db.SaveAs(file, DwgVersion.Current)
+        End Using
+        Dim old As String = TORTERIO.HMap.My.MySettings.Default.HMapTemplateFile
+        Try
+            TORTERIO.HMap.My.MySettings.Default.HMapTemplateFile = file
+            AppGlobal.HMapCommandStartFromInternal("insertTemplate")
+        Finally
+            TORTERIO.HMap.My.MySettings.Default.HMapTemplateFile = old
+        End Try
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.True(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable).Has("HMAP_TEMPLATE_BLOCK"))
+            tr.Commit()
+        End Using
+        Assert.Empty(TestHost.ModelSpaceIds(doc))
+    End Sub
+
+    <Fact>
+    Public Sub GeomRaster_SnapsLinePointsToTheGrid()
+        Dim doc As Document = Start()
+        Dim id As ObjectId = AddLine(doc, 1.2, 3.7, 12.6, -2.4)
+        TestHost.Answer("5", New ObjectId() {id}, "")
+        AppGlobal.HMapCommandStartFromInternal("rasterGeom")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ln As Line = tr.GetObject(id, OpenMode.ForRead)
+            Assert.Equal(New Point3d(0, 5, 0), ln.StartPoint)
+            Assert.Equal(New Point3d(15, 0, 0), ln.EndPoint)
+            tr.Commit()
+        End Using
+    End Sub
+
+    ' ------------------------------------------------------------ dimensions
+
+    Private Shared Sub AddDimStyle(doc As Document, name As String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim dst As DimStyleTable = tr.GetObject(doc.Database.DimStyleTableId, OpenMode.ForWrite)
+            Dim rec As New DimStyleTableRecord() With {.Name = name}
+            dst.Add(rec)
+            tr.AddNewlyCreatedDBObject(rec, True)
+            tr.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>The aligned dimensions of model space: their measurement and layer.</summary>
+    Private Shared Function AlignedDims(doc As Document) As List(Of String)
+        Dim res As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc)
+                Dim d As AlignedDimension = TryCast(tr.GetObject(id, OpenMode.ForRead), AlignedDimension)
+                If d IsNot Nothing Then res.Add(Math.Round(d.Measurement, 6).ToString(Globalization.CultureInfo.InvariantCulture) & " " & d.Layer)
+            Next
+            tr.Commit()
+        End Using
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub Sperrmass_DimensionsEachPointToTheNext()
+        Dim doc As Document = Start()
+        AddDimStyle(doc, "HMap_Sperr_01")
+        TestHost.Answer("0,0", "10,0", "10,5", "")
+        AppGlobal.createBemSperrmass()
+        Assert.Equal({"10 HMapBem", "5 HMapBem"}, AlignedDims(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub Sperrmass_WithoutItsDimensionStyle_ReportsAndDrawsNothing()
+        Dim doc As Document = Start()
+        Dim m0 As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        TestHost.Answer("0,0", "10,0", "")
+        AppGlobal.createBemSperrmass()
+        Assert.Empty(AlignedDims(doc))
+        Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID() > m0)
+    End Sub
+
+    <Fact>
+    Public Sub SperrmassOnPolyline_DimensionsEverySegment()
+        Dim doc As Document = Start()
+        AddDimStyle(doc, "HMap_Sperr_01")
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(4, 0), 0, 0, 0)
+        pl.AddVertexAt(2, New Point2d(4, 3), 0, 0, 0)
+        TestHost.Answer(AddEnt(doc, pl))
+        AppGlobal.createBemSperrmassOnCurve()
+        Assert.Equal({"4 HMapBem", "3 HMapBem"}, AlignedDims(doc).ToArray)
+    End Sub
+
     ' ------------------------------------------------------------ signatures
 
     <Fact>
-    Public Sub Boeschung_CreatesSlopeLinesBetweenTheEdges()
+    Public Sub Boeschung_DrawsLongAndShortSlopeLinesToTheBottomEdge()
         Dim doc As Document = Start()
         Dim top As ObjectId = AddLine(doc, 0, 10, 20, 10)
         Dim bottom As ObjectId = AddLine(doc, 0, 0, 20, 0)
         TestHost.Answer(top, bottom)
         AppGlobal.createSigBoesch()
-        Dim lines As List(Of ObjectId) = WithXData(doc, "HMapSig")
-        Console.WriteLine("ms: " & TestHost.ModelSpaceIds(doc).Count & " sig: " & lines.Count)
-        Assert.True(lines.Count > 2)
+        ' every 6 units (scale 1:1000) along the top edge: points 0, 6, 12, 18, 20; long lines reach the bottom edge
+        Assert.Equal(New Double() {10, 5, 10, 5, 10}, SigLines(doc).ToArray)
+        Assert.Equal(2, WithXData(doc, "HMapSig").Count + 1)
+    End Sub
+
+    <Fact>
+    Public Sub Boeschung_SameEdgeTwice_IsRefused()
+        Dim doc As Document = Start()
+        Dim top As ObjectId = AddLine(doc, 0, 10, 20, 10)
+        Dim m0 As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        TestHost.Answer(top, top)
+        AppGlobal.createSigBoesch()
+        Assert.Empty(SigLines(doc))
+        Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID() > m0)
+    End Sub
+
+    <Fact>
+    Public Sub Mauer_TwoEdges_And_OneEdgeWithWidth()
+        Dim doc As Document = Start()
+        TestHost.Answer(AddLine(doc, 0, 0, 20, 0), AddLine(doc, 0, 0.5, 20, 0.5))
+        AppGlobal.createSigMauer2K()
+        Dim twoEdges As List(Of Double) = SigLines(doc)
+        Assert.NotEmpty(twoEdges)
+
+        doc = Start()
+        Dim edge As ObjectId = AddLine(doc, 0, 0, 20, 0)
+        TestHost.Answer(edge, "0.5", New Point3d(10, 3, 0))
+        AppGlobal.createSigMauer1K()
+        ' the second edge is the offset on the picked side; the other offset is erased
+        Dim lines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
+        Assert.Equal(2, lines.Count)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(0.5, CType(tr.GetObject(lines(1), OpenMode.ForRead), Line).StartPoint.Y, 6)
+            tr.Commit()
+        End Using
+        Assert.Equal(twoEdges, SigLines(doc))
+    End Sub
+
+    <Fact>
+    Public Sub Zaun_BothSides_And_OneSide()
+        Dim doc As Document = Start()
+        TestHost.Answer(AddLine(doc, 0, 0, 20, 0))
+        AppGlobal.createSigZaun2()
+        ' ticks of 1.5 every 6 units, alternating sides
+        Assert.Equal(New Double() {-1.5, 1.5, -1.5, 1.5, -1.5}, SigLineDy(doc).ToArray)
+        doc = Start()
+        TestHost.Answer(AddLine(doc, 0, 0, 20, 0))
+        AppGlobal.createSigZaun1()
+        Assert.Equal(New Double() {-1.5, -1.5, -1.5, -1.5, -1.5}, SigLineDy(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub Treppe_DrawsStepLinesBetweenTheEdges()
+        Dim doc As Document = Start()
+        TestHost.Answer(AddLine(doc, 0, 0, 3, 0), AddLine(doc, 0, 2, 3, 2))
+        AppGlobal.createSigTreppe()
+        Assert.Equal(New Double() {2, 2, 2, 2, 2}, SigLines(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub Update_PickedAndAll_FollowTheMovedEdge()
+        Dim doc As Document = Start()
+        Dim top As ObjectId = AddLine(doc, 0, 10, 20, 10)
+        Dim bottom As ObjectId = AddLine(doc, 0, 0, 20, 0)
+        TestHost.Answer(top, bottom)
+        AppGlobal.createSigBoesch()
+        MoveLine(doc, bottom, 4)
+        TestHost.Answer(WithXData(doc, "HMapSig").ToArray, "")
+        AppGlobal.updateSig1()
+        Assert.Equal(New Double() {6, 3, 6, 3, 6}, SigLines(doc).ToArray)
+        MoveLine(doc, bottom, 2)
+        AppGlobal.HMapCommandStartFromInternal("updateSig2")
+        Assert.Equal(New Double() {8, 4, 8, 4, 8}, SigLines(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub Explode_KeepsOrDeletesTheLines()
+        For Each keep As Boolean In {True, False}
+            Dim doc As Document = Start()
+            Dim top As ObjectId = AddLine(doc, 0, 10, 20, 10)
+            TestHost.Answer(top, AddLine(doc, 0, 0, 20, 0))
+            AppGlobal.createSigBoesch()
+            TestHost.Answer(WithXData(doc, "HMapSig").ToArray, "")
+            If keep Then AppGlobal.explodeSig1() Else AppGlobal.explodeSig2()
+            Assert.Empty(WithXData(doc, "HMapSig"))
+            Assert.Equal(If(keep, 7, 2), TestHost.ModelSpaceIds(doc, "LINE").Count)
+        Next
+    End Sub
+
+    ''' <summary>The Y extent (end minus start) of each line in the signature blocks.</summary>
+    Private Shared Function SigLineDy(doc As Document) As List(Of Double)
+        Dim dys As New List(Of Double)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In WithXData(doc, "HMapSig")
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                For Each eid As ObjectId In CType(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+                    Dim ln As Line = tr.GetObject(eid, OpenMode.ForRead)
+                    dys.Add(Math.Round(ln.EndPoint.Y - ln.StartPoint.Y, 6))
+                Next
+            Next
+            tr.Commit()
+        End Using
+        Return dys
+    End Function
+
+    Private Shared Sub MoveLine(doc As Document, id As ObjectId, y As Double)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ln As Line = tr.GetObject(id, OpenMode.ForWrite)
+            ln.StartPoint = New Point3d(ln.StartPoint.X, y, 0)
+            ln.EndPoint = New Point3d(ln.EndPoint.X, y, 0)
+            tr.Commit()
+        End Using
     End Sub
 
 End Class

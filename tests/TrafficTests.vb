@@ -1,4 +1,5 @@
-' Traffic jobs (#60-#73): road markings, traffic points, signs and their database.
+' Traffic jobs (#60-#73): road markings, traffic points, signs and their database (PostgreSQL
+' hmap_verkehr on 127.0.0.1, see db/verkehr.sql).
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -6,19 +7,73 @@ Imports TORTERIO.HMap
 
 Public Class TrafficTests
 
-    ''' <summary>A fresh drawing with the palette built, the document handler attached and the marking types of a small config file.</summary>
+    Private Shared ReadOnly SymDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmap_verk_sym")
+    Private Shared pReady As Boolean
+
+    ''' <summary>
+    ''' A fresh drawing with the palette built, the document handler attached, the marking types of a
+    ''' small config file, the traffic symbols in one folder (standing for the CARLO folders) and the
+    ''' login data of the local traffic database.
+    ''' </summary>
     Private Shared Function Start() As Document
         Dim doc As Document = TestHost.NewDrawing()
         If AppGlobal.HMapMainUI Is Nothing Then HMapLoad.HMapInitialize.InitializeValues_UserInterface()
         If AppGlobal.AcadDocHandler Is Nothing Then AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
-        Dim cfg As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmap_verk_types.dat")
+        If pReady Then Return doc
+        IO.Directory.CreateDirectory(SymDir)
+        Symbol("AL_AL_MAST", 0.3, "MAST_ID")
+        Symbol("VT_VZ_MASTSICHT", 0.2, "MASTSICHT_ID", "MAST_ID", "$BlInsLine_MAST;1")
+        Symbol("VT_VZ_101", 0.5, "DB_ID", "MASTSICHT_ID", "MAST_ID", "$BlInsLine_MAST;1", "$BlInsLine_MASTSICHT;1")
+        Symbol("VT_BM_FILL", 50)
+        Symbol("VT_BM_PFEIL", 1)
+        Symbol("VT_VZ_VZ00_BackGround", 1)
+        Symbol("VT_VZ_VZ00_GROUP", 1)
+        Symbol("VT_VZ_VZ00_Group_ZoneEnd", 1)
+        Dim cfg As String = IO.Path.Combine(SymDir, "VerkehrFormats.dat")
         IO.File.WriteAllText(cfg, "; Typ;ID;Name;Beschreibung;..." & vbCrLf &
-            "L;1;Leitlinie;Leitlinie 12cm;0;0.12;0;0;0;0;VT_BM_L;1;VT_BM_L1;2;VT_BM_L2;3" & vbCrLf)
-        Global.TORTERIO.HMap.My.MySettings.Default.HMapConfigFile_Verkehr = cfg
+            "L;1;Leitlinie;Leitlinie 12cm;0;0.12;0;0;0;0;VT_BM_L;1;VT_BM_L1;2;VT_BM_L2;3" & vbCrLf &
+            "F;10;Sperrflaeche;Sperrflaeche;VT_BM_FILL;VT_BM_PFEIL;1;1;VT_F0;1;VT_F1;2;VT_F2;3;VT_F3;4" & vbCrLf &
+            "P;300;Mast;Befestigung;AL_AL_MAST;1;VT_MAST;1" & vbCrLf &
+            "P;301;Sicht;Betrachtung;VT_VZ_MASTSICHT;1;VT_BETRACHTUNG;2" & vbCrLf)
+        Dim st As Global.TORTERIO.HMap.My.MySettings = Global.TORTERIO.HMap.My.MySettings.Default
+        st.HMapConfigFile_Verkehr = cfg
+        st.HMapSymbolDir = SymDir
+        st.HMapSymbolDirPreferred = SymDir
         Dim ui As UC_HMapMainUI = AppGlobal.HMapMainUI
         HMapObjects.HMapVerkBase.HMapVerkTypes.getConfigFileData(ui.COMB_Verkehr_BodenMarkierungen_Flaechen_Typ, ui.COMB_Verkehr_BodenMarkierungen_Linien_Typ, ui.COMB_Verkehr_BodenMarkierungen_ParkplatzLinien_Typ)
+        ' as the palette's start does when the traffic symbol folders exist
+        HMapVerkDB2.VerkehrObjFunctions.init(New Collection From {SymDir}, FileIO.SearchOption.SearchAllSubDirectories)
+        M_Declaration.ModuleEnabled_VerkehrDB = True
+        HMapVerkDB.HMapVerkDBMain.InititalizeValues(SymDir, SymDir, 1)
+        IO.Directory.CreateDirectory(IO.Path.Combine(SymDir, "BM"))
+        Dim login As String = IO.Path.Combine(SymDir, "verkdb.cfg")
+        IO.File.WriteAllText(login, "DBConn_UserName=hmap" & vbLf & "DBConn_UserPWD=hmap" & vbLf & "DirectoryUserBM=" & IO.Path.Combine(SymDir, "BM") & vbLf)
+        Environment.SetEnvironmentVariable("HMAPVERK_CONFIG", login)
+        pReady = True
         Return doc
     End Function
+
+    ''' <summary>A symbol drawing: a square of the given half size and attribute definitions beside it.</summary>
+    Private Shared Sub Symbol(name As String, half As Double, ParamArray tags As String())
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+                Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim sq As Polyline = Pline(-half, -half, half, -half, half, half, -half, half)
+                sq.Closed = True
+                Dim ents As New List(Of Entity) From {sq}
+                For i As Integer = 0 To tags.Length - 1
+                    ents.Add(New AttributeDefinition(New Point3d(half + 1, i, 0), "", tags(i), tags(i), ObjectId.Null))
+                Next
+                For Each e As Entity In ents
+                    ms.AppendEntity(e)
+                    tr.AddNewlyCreatedDBObject(e, True)
+                Next
+                tr.Commit()
+            End Using
+            db.SaveAs(IO.Path.Combine(SymDir, name & ".dwg"), DwgVersion.Current)
+        End Using
+    End Sub
 
     Private Shared Function AddEntity(doc As Document, ent As Entity) As ObjectId
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -37,6 +92,54 @@ Public Class TrafficTests
             pl.AddVertexAt(i \ 2, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
         Next
         Return pl
+    End Function
+
+    ''' <summary>"block@layer" of each block reference in model space.</summary>
+    Private Shared Function Blocks(doc As Document) As List(Of String)
+        Dim res As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "INSERT")
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                res.Add(CType(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Name & "@" & br.Layer)
+            Next
+        End Using
+        Return res
+    End Function
+
+    Private Shared Function Att(doc As Document, brId As ObjectId, tag As String) As String
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(brId, OpenMode.ForRead)
+            For Each aid As ObjectId In br.AttributeCollection
+                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
+                If ar.Tag = tag Then Return ar.TextString
+            Next
+        End Using
+        Return Nothing
+    End Function
+
+    Private Shared Function Sql(text As String) As Object
+        Using conn As New Npgsql.NpgsqlConnection("Host=127.0.0.1;Database=hmap_verkehr;Username=hmap;Password=hmap")
+            conn.Open()
+            Using cmd As New Npgsql.NpgsqlCommand(text, conn)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>A mast and a view inserted as the palette does, and a sign block beside them.</summary>
+    Private Shared Function DrawMastViewSign(doc As Document) As ObjectId()
+        TestHost.Answer("10,10", "0", "1")
+        AppGlobal.addVerkehrObj_Befestigung()
+        TestHost.Answer("12,10", "0", "1")
+        AppGlobal.addVerkehrObj_Betrachtung()
+        Dim ids As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite)
+            Dim layer As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(tr, doc.Database, "VT_VZ", 1)
+            ids.Add(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, ms, IO.Path.Combine(SymDir, "VT_VZ_101.dwg"), New Point3d(14, 12, 0), layer, New Scale3d(1), 0, True))
+            tr.Commit()
+        End Using
+        Return ids.ToArray
     End Function
 
     <Fact>
@@ -59,4 +162,220 @@ Public Class TrafficTests
         Assert.Equal(0.06, lines(1), 6)
     End Sub
 
+    <Fact>
+    Public Sub MarkingArea_ArrowThenFillClippedToTheBoundary()
+        Dim doc As Document = Start()
+        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Flaechen_Typ.Text = "Sperrflaeche"
+        TestHost.Answer("5,5", "30")
+        AppGlobal.addVerkehrObj_Richtungspfeil()
+        Assert.Equal({"VT_BM_PFEIL@VT_F3"}, Blocks(doc))
+        Dim arrow As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT").Single
+        Dim sq As Polyline = Pline(0, 0, 10, 0, 10, 10, 0, 10)
+        sq.Closed = True
+        Dim border As ObjectId = AddEntity(doc, sq)
+        TestHost.Answer(border, arrow)
+        AppGlobal.addVerkehrObj_Flaeche()
+        Assert.Contains("VT_BM_FILL@VT_F2", Blocks(doc))
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim fill As BlockReference = TestHost.ModelSpaceIds(doc, "INSERT").Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), BlockReference)).First(Function(b) b.Layer = "VT_F2")
+            Assert.Equal(30.0, fill.Rotation * 180 / Math.PI, 6)
+            Assert.Equal(New Point3d(5, 5, 0), fill.Position)
+            Dim filters As DBDictionary = tr.GetObject(CType(tr.GetObject(fill.ExtensionDictionary, OpenMode.ForRead), DBDictionary).GetAt("ACAD_FILTER"), OpenMode.ForRead)
+            Assert.True(filters.Contains("SPATIAL"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrafficPoints_MountAndViewInsertTheirSymbols()
+        Dim doc As Document = Start()
+        DrawMastViewSign(doc)
+        Dim b As List(Of String) = Blocks(doc)
+        Assert.Contains("AL_AL_MAST@VT_MAST", b)
+        Assert.Contains("VT_VZ_MASTSICHT@VT_BETRACHTUNG", b)
+    End Sub
+
+    ''' <summary>Mast -> view and view -> sign, as the palette's link button does.</summary>
+    Private Shared Sub Link(ids As ObjectId())
+        TestHost.Answer(ids(0), ids(1), "", ids(1), ids(2), "", "")
+        AppGlobal.zuweisenVerkehr_VZMastBetrachtung()
+    End Sub
+
+    <Fact>
+    Public Sub Link_MastViewSign_DrawsReferenceLinesToTheParents()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = DrawMastViewSign(doc)
+        Link(ids)
+        Dim ends As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each lid As ObjectId In TestHost.ModelSpaceIds(doc, "LINE")
+                Dim ln As Line = tr.GetObject(lid, OpenMode.ForRead)
+                ends.Add(ln.StartPoint.X & "," & ln.StartPoint.Y & "-" & ln.EndPoint.X & "," & ln.EndPoint.Y)
+            Next
+        End Using
+        ends.Sort()
+        Assert.Equal({"10,10-12,10", "10,10-14,12", "12,10-14,12"}, ends)
+    End Sub
+
+    ''' <summary>Logs in (as the palette's login button) to an emptied traffic database.</summary>
+    Private Shared Sub Login()
+        Sql("TRUNCATE verk_mast, verk_betrachtung, verk_vz, verk_attribut, verk_bm")
+        AppGlobal.HMapVerkDB2_Login()
+    End Sub
+
+    <Fact>
+    Public Sub Db_LoginEnablesThePanelLogoutDisablesIt()
+        Start()
+        AppGlobal.HMapVerkDB2_Login()
+        Assert.True(HMapVerkDB2.DBConn.LoginActive)
+        Assert.True(AppGlobal.HMapMainUI.CMD_SkatInt_VzSave.Enabled)
+        AppGlobal.HMapVerkDB2_LogOut()
+        Assert.False(HMapVerkDB2.DBConn.LoginActive)
+        Assert.False(AppGlobal.HMapMainUI.CMD_SkatInt_VzSave.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub Db_SaveGivesIdsAndLinksChildrenByTheirReferenceLines()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = DrawMastViewSign(doc)
+        Link(ids)
+        Login()
+        AppGlobal.HMapVerkDB2_VzSave()
+        Dim mastId As String = Att(doc, ids(0), "MAST_ID")
+
+        Dim viewId As String = Att(doc, ids(1), "MASTSICHT_ID")
+        Dim signId As String = Att(doc, ids(2), "DB_ID")
+        Assert.NotEqual("", mastId)
+        Assert.Equal(mastId, Att(doc, ids(1), "MAST_ID"))
+        Assert.Equal(viewId, Att(doc, ids(2), "MASTSICHT_ID"))
+        Assert.Equal(CLng(1), Sql("SELECT count(*) FROM verk_vz WHERE vz_id = '" & signId & "' AND bt_id = '" & viewId & "' AND vs_id = '" & mastId & "'"))
+        Assert.Equal("VT_VZ_101", Sql("SELECT block_name FROM verk_vz WHERE vz_id = '" & signId & "'"))
+    End Sub
+
+    <Fact>
+    Public Sub Db_QueryDrawsTheSavedObjectsWithTheirIds()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = DrawMastViewSign(doc)
+        Link(ids)
+        Login()
+        AppGlobal.HMapVerkDB2_VzSave()
+        Dim signId As String = Att(doc, ids(2), "DB_ID")
+        Dim doc2 As Document = Start()
+        AppGlobal.HMapVerkDB2_VZQueryFromDB()
+        Dim b As List(Of String) = Blocks(doc2)
+        Assert.Equal(3, b.Count)
+        Assert.Contains("VT_VZ_101@VT_VZ", b)
+        Dim sign As ObjectId = TestHost.ModelSpaceIds(doc2, "INSERT").Single(Function(i) Att(doc2, i, "DB_ID") = signId)
+        Assert.Equal(Att(doc, ids(2), "MAST_ID"), Att(doc2, sign, "MAST_ID"))
+        Assert.Equal(3, TestHost.ModelSpaceIds(doc2, "LINE").Count)
+    End Sub
+
+    <Fact>
+    Public Sub Db_DeleteRemovesTheSelectedSign()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = DrawMastViewSign(doc)
+        Link(ids)
+        Login()
+        AppGlobal.HMapVerkDB2_VzSave()
+        TestHost.Answer(New ObjectId() {ids(2)}, "")
+        AppGlobal.HMapVerkDB2_VZDelete()
+        Assert.Equal(CLng(0), Sql("SELECT count(*) FROM verk_vz"))
+        Assert.Equal(CLng(1), Sql("SELECT count(*) FROM verk_mast"))
+    End Sub
+
+    ''' <summary>A palette route as the HMapCommand relay runs it: the AppGlobal method called by name.</summary>
+    Private Shared Sub Route(name As String)
+        CallByName(TestHost.SharedField(GetType(AppGlobal), "pAppGlobal"), name, CallType.Method)
+    End Sub
+
+    <Fact>
+    Public Sub Db_MarkingRoutes_SaveSelectAndDeleteTheMarking()
+        Dim doc As Document = Start()
+        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
+        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
+        TestHost.Answer(New ObjectId() {id}, "")
+        AppGlobal.addVerkehrObj_Linie()
+        Login()
+        Route("HMapVerkDB_BmSave")
+        Assert.Equal(CLng(2), Sql("SELECT count(*) FROM verk_bm WHERE bm_kind = 'HMapVerkehrLinie' AND type_id = '1'"))
+        Route("HMapVerkDB_selectSkatElements")
+        Dim sel As ObjectId() = doc.Editor.SelectImplied().Value.GetObjectIds()
+        Assert.Equal(2, sel.Length)
+        TestHost.Answer(New ObjectId() {sel(0)}, "")
+        Route("HMapVerkDB_BmDelete")
+        Assert.Equal(CLng(0), Sql("SELECT count(*) FROM verk_bm"))
+    End Sub
+
+    <Fact>
+    Public Sub WrongLayer_SelectsTheBlockOffItsLayer()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = DrawMastViewSign(doc)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            CType(tr.GetObject(ids(1), OpenMode.ForWrite), Entity).Layer = "VT_MAST"
+            tr.Commit()
+        End Using
+        Login()
+        AppGlobal.HMapVerkDB2_getObjsWithWrongLayerFilters()
+        Assert.Equal({ids(1)}, doc.Editor.SelectImplied().Value.GetObjectIds())
+    End Sub
+
+    <Fact>
+    Public Sub GreyColour_SwapsTheSymbolBlocksBackAndForth()
+        Dim doc As Document = Start()
+        DrawMastViewSign(doc)
+        AppGlobal.HMapVerkehr_ColorToGrey()
+        Assert.Equal({"AL_AL_MAST_SW@VT_MAST", "VT_VZ_101_SW@VT_VZ", "VT_VZ_MASTSICHT_SW@VT_BETRACHTUNG"}, Blocks(doc).OrderBy(Function(x) x))
+        AppGlobal.HMapVerkehr_GreyToColor()
+        Assert.Equal({"AL_AL_MAST@VT_MAST", "VT_VZ_101@VT_VZ", "VT_VZ_MASTSICHT@VT_BETRACHTUNG"}, Blocks(doc).OrderBy(Function(x) x))
+    End Sub
+
+    <Fact>
+    Public Sub SignBlocks_BackgroundGroupAndZoneEndFitTheSign()
+        Dim doc As Document = Start()
+        Dim sign As ObjectId = DrawMastViewSign(doc)(2)
+        TestHost.Answer(sign)
+        Route("drawVzBackgroundBlock")
+        TestHost.Answer("", sign, "")
+        Route("drawVzGroupBlock")
+        Dim group As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT").Last
+        TestHost.Answer(group)
+        Route("drawVzGroupEndBlock")
+        Dim b As List(Of String) = Blocks(doc)
+        Assert.Contains("VT_VZ_VZ00_BackGround@VT_VZ", b)
+        Assert.Contains("VT_VZ_VZ00_GROUP@VT_VZ", b)
+        Assert.Contains("VT_VZ_VZ00_Group_ZoneEnd@VT_VZ", b)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim s As Extents3d = CType(tr.GetObject(sign, OpenMode.ForRead), Entity).GeometricExtents
+            Dim g As Extents3d = CType(tr.GetObject(group, OpenMode.ForRead), Entity).GeometricExtents
+            Assert.Equal(s.MinPoint.X, g.MinPoint.X, 6)
+            Assert.Equal(s.MaxPoint.Y, g.MaxPoint.Y, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MarkingToBlock_WritesTheBlockFile_ThenDissolveLeavesPlainLines()
+        Dim doc As Document = Start()
+        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
+        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
+        TestHost.Answer(New ObjectId() {id}, "")
+        AppGlobal.addVerkehrObj_Linie()
+        AppGlobal.convertBM2BLOCK()
+        Dim name As String = Blocks(doc).Single.Split("@"c)(0)
+        Assert.StartsWith("BM_HMapVerkehrLinie", name)
+        Assert.True(IO.File.Exists(IO.Path.Combine(SymDir, "BM", name & ".DWG")))
+
+        Dim doc2 As Document = Start()
+        Dim id2 As ObjectId = AddEntity(doc2, Pline(0, 0, 10, 0))
+        TestHost.Answer(New ObjectId() {id2}, "")
+        AppGlobal.addVerkehrObj_Linie()
+        TestHost.Answer("ALL", "")
+        AppGlobal.explodeBM1()
+        Using tr As Transaction = doc2.Database.TransactionManager.StartTransaction()
+            Dim left As List(Of ObjectId) = TestHost.ModelSpaceIds(doc2)
+            Assert.Equal(2, left.Count)
+            Assert.All(left, Sub(e) Assert.Null(CType(tr.GetObject(e, OpenMode.ForRead), Entity).XData))
+        End Using
+    End Sub
+
 End Class
+
+

@@ -188,8 +188,14 @@ Namespace TORTERIO.TORTERIOAcadConn
             Dim res As String = If(FullName, "").Trim
             Dim cut As Integer = Math.Max(res.LastIndexOf("\"c), res.LastIndexOf("/"c))
             If cut >= 0 Then res = res.Substring(cut + 1)
-            If res.ToUpperInvariant.EndsWith(".DWG") Then res = res.Substring(0, res.Length - 4)
+            If isDrawingFileName(res) Then res = res.Substring(0, res.Length - 4)
             Return res
+        End Function
+
+        ''' <summary>True for a drawing, template or DXF file name (.dwg, .dwt, .dxf).</summary>
+        Private Function isDrawingFileName(Name As String) As Boolean
+            Dim ext As String = Name.ToUpperInvariant
+            Return ext.EndsWith(".DWG") OrElse ext.EndsWith(".DWT") OrElse ext.EndsWith(".DXF")
         End Function
 
         ''' <summary>The existing file whose name equals FileName in Folder, compared in any case.</summary>
@@ -238,7 +244,7 @@ Namespace TORTERIO.TORTERIOAcadConn
             Dim id As ObjectId = findRecordId(TrAct, Db.BlockTableId, bkName)
             If Not id.IsNull Then Return id
             Dim file As String = FullName.Trim
-            If Not file.ToUpperInvariant.EndsWith(".DWG") Then file &= ".dwg"
+            If Not isDrawingFileName(file) Then file &= ".dwg"
             If Not IO.File.Exists(file) Then
                 Msg("Block '" & bkName & "' nicht in der Zeichnung und Symboldatei '" & file & "' nicht gefunden", Nothing, MsgType)
                 Return ObjectId.Null

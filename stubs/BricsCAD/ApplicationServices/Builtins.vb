@@ -58,7 +58,7 @@ Namespace Bricscad.ApplicationServices
                 End If
             Next
             For Each c As String In cands
-                For Each v As String In {c, c.Replace("\"c, "/"c), c.Replace("/"c, "\"c)}
+                For Each v As String In {c, c.Replace("\"c, "/"c), c.Replace("/"c, "\"c), DrawingFile.ResolveCase(c)}
                     If IO.File.Exists(v) Then Return v
                 Next
             Next

@@ -155,7 +155,29 @@ Namespace Teigha.DatabaseServices
 
         '--- reading ---------------------------------------------------------------------------------
 
+        ''' <summary>
+        ''' The host's file system (Windows) ignores the case of folder and file names: the existing file
+        ''' whose path equals fileName in any case ("\" read as "/"), else fileName as given.
+        ''' </summary>
+        Public Function ResolveCase(fileName As String) As String
+            If String.IsNullOrEmpty(fileName) OrElse File.Exists(fileName) Then Return fileName
+            Dim cur As String = Nothing
+            For Each part In Path.GetFullPath(fileName.Replace("\"c, "/"c)).Split("/"c)
+                If cur Is Nothing Then cur = part & "/" : Continue For
+                If part.Length = 0 Then Continue For
+                If Not Directory.Exists(cur) Then Return fileName
+                Dim nxt = Path.Combine(cur, part)
+                If Not File.Exists(nxt) AndAlso Not Directory.Exists(nxt) Then
+                    nxt = Directory.EnumerateFileSystemEntries(cur).FirstOrDefault(Function(e) String.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase))
+                    If nxt Is Nothing Then Return fileName
+                End If
+                cur = nxt
+            Next
+            Return If(File.Exists(cur), cur, fileName)
+        End Function
+
         Public Sub Read(db As Database, fileName As String)
+            fileName = ResolveCase(fileName)
             If Not File.Exists(fileName) Then Throw New Teigha.Runtime.Exception(ErrorStatus.FileNotFound, "file not found: " & fileName)
             Dim lines = File.ReadAllLines(fileName, Encoding.UTF8)
             If lines.Length = 0 OrElse lines(0).Trim() <> Signature Then

@@ -41,7 +41,13 @@ Namespace Bricscad.EditorInput
             Add(globalName, localName, displayName, True, True)
         End Sub
         Public Sub Add(globalName As String, localName As String, displayName As String, visible As Boolean, enabled As Boolean)
-            pItems.Add(New Keyword With {.GlobalName = globalName, .LocalName = localName, .DisplayName = displayName, .Visible = visible, .Enabled = enabled})
+            ' The host keeps the keywords as one blank-separated list: a name with blanks
+            ' ("Polylinie entlang") gives one keyword per word; the first shows the whole name.
+            Dim g As String() = If(globalName, "").Split(" "c), l As String() = If(localName, "").Split(" "c)
+            If g.Length <> l.Length Then l = g
+            For i As Integer = 0 To g.Length - 1
+                pItems.Add(New Keyword With {.GlobalName = g(i), .LocalName = l(i), .DisplayName = If(i = 0, displayName, l(i)), .Visible = visible AndAlso i = 0, .Enabled = enabled})
+            Next
         End Sub
         Public Sub Clear()
             pItems.Clear()

@@ -113,6 +113,20 @@ Namespace BricscadDb
                 If (code = 1010 OrElse code = 1011 OrElse code = 1012 OrElse code = 1013 OrElse code = 10) AndAlso TypeOf v Is Double() Then v = ToPoint(v)
                 rb.Add(New TypedValue(code, v))
             Next
+            ' the automation API registers the application names itself
+            Using tr As Transaction = pId.Database.TransactionManager.StartTransaction()
+                Dim rat As RegAppTable = CType(tr.GetObject(pId.Database.RegAppTableId, OpenMode.ForRead), RegAppTable)
+                For Each tv As TypedValue In rb.AsArray()
+                    If tv.TypeCode = 1001 AndAlso Not rat.Has(CStr(tv.Value)) Then
+                        rat.UpgradeOpen()
+                        Dim rec As New RegAppTableRecord()
+                        rec.Name = CStr(tv.Value)
+                        rat.Add(rec)
+                        tr.AddNewlyCreatedDBObject(rec, True)
+                    End If
+                Next
+                tr.Commit()
+            End Using
             WithObject(pId, True, Sub(o) o.XData = rb)
         End Sub
         ''' <summary>Reads the XData of one application ("" = all) into code and value arrays.</summary>
@@ -191,6 +205,42 @@ Namespace BricscadDb
         ''' <summary>No graphics to refresh.</summary>
         Public Sub Update()
         End Sub
+        ''' <summary>No graphics: nothing to show highlighted.</summary>
+        Public Sub Highlight(highlightFlag As Boolean)
+        End Sub
+        ''' <summary>Start and end point of a line (other entities have none: the call fails, as the automation API's does).</summary>
+        Public Property StartPoint As Object
+            Get
+                Return ToArray(WithObject(Of Point3d)(pId, False, Function(o) CType(o, Line).StartPoint))
+            End Get
+            Set(value As Object)
+                Dim p As Point3d = ToPoint(value)
+                WithObject(pId, True, Sub(o) CType(o, Line).StartPoint = p)
+            End Set
+        End Property
+        Public Property EndPoint As Object
+            Get
+                Return ToArray(WithObject(Of Point3d)(pId, False, Function(o) CType(o, Line).EndPoint))
+            End Get
+            Set(value As Object)
+                Dim p As Point3d = ToPoint(value)
+                WithObject(pId, True, Sub(o) CType(o, Line).EndPoint = p)
+            End Set
+        End Property
+        ''' <summary>OFFSET of a curve: the offset curves, added to the curve's own space, as an array of AcadEntity.</summary>
+        Public Function Offset(distance As Double) As Object
+            Dim res As New List(Of AcadEntity)
+            Using tr As Transaction = pId.Database.TransactionManager.StartTransaction()
+                Dim crv As Curve = CType(tr.GetObject(pId, OpenMode.ForRead), Curve)
+                Dim owner As BlockTableRecord = CType(tr.GetObject(crv.OwnerId, OpenMode.ForWrite), BlockTableRecord)
+                For Each o As DBObject In crv.GetOffsetCurves(distance)
+                    res.Add(New AcadEntity(owner.AppendEntity(CType(o, Entity))))
+                    tr.AddNewlyCreatedDBObject(o, True)
+                Next
+                tr.Commit()
+            End Using
+            Return res.ToArray()
+        End Function
     End Class
 
     Public Class AcadEntity

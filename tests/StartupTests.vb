@@ -1,0 +1,218 @@
+' The start: loading through the host (licence check), HMapLoad/HMapUnLoad/HMapUnDock, the
+' HMapCommand relay of the palette buttons, the LISP event switches, the document events that keep
+' HMap objects in step, symbols along curves, HMapUpdateAllBlocks and the VALIS tab.
+Imports System.IO
+Imports Bricscad.ApplicationServices
+Imports Bricscad.Windows
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports TORTERIO.HMap
+Imports TORTERIO.TORTERIOTools
+Imports HSettings = TORTERIO.HMap.My.MySettings
+
+Public Class StartupTests
+
+    ' ------------------------------------------------------------ helpers
+
+    Private Shared ReadOnly Property S As HSettings
+        Get
+            Return HSettings.Default
+        End Get
+    End Property
+
+    ''' <summary>A fresh drawing with the palette shown by the HMapLoad command.</summary>
+    Private Shared Function Loaded() As Document
+        Dim doc As Document = TestHost.NewDrawing()
+        CommandLine.Execute(doc, "HMapLoad")
+        Return doc
+    End Function
+
+    Private Shared Function Palette() As PaletteSet
+        Return TestHost.SharedField(GetType(HMapLoad), "pHMapPaletteSet")
+    End Function
+
+    ''' <summary>Clicks a button of a palette tab as the user does (raises its Click event).</summary>
+    Private Shared Sub Click(btn As Windows.Forms.Control)
+        GetType(Windows.Forms.Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(btn, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Runs the host program on the built plug-in with these input lines; its output.</summary>
+    Private Shared Function RunHost(ParamArray lines As String()) As String
+        Dim bin As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(StartupTests).Assembly.Location), "..", ".."))
+        Dim psi As New ProcessStartInfo("mono", $"""{Path.Combine(bin, "BricsCADHost", "Debug", "BricsCADHost.exe")}"" ""{Path.Combine(bin, "TORTERIOHMap", "Debug", "TORTERIOHMap.dll")}""") With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(psi)
+            p.StandardInput.Write(String.Join(vbLf, lines) & vbLf)
+            p.StandardInput.Close()
+            Dim out As String = p.StandardOutput.ReadToEnd()
+            Assert.True(p.WaitForExit(60000))
+            Return out
+        End Using
+    End Function
+
+    Private Shared Function AddEnt(doc As Document, ent As Entity) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite)
+            Dim id As ObjectId = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    ' ------------------------------------------------------------ #1 start through the host
+
+    <Fact>
+    Public Sub HostStart_LicenceRefused_LoadFailsAndHMapLoadDoesNothing()
+        Dim out As String = RunHost("HMapLoad", "HMapCommand", "QUIT")
+        Assert.Contains("Fehler bei Registrierung der HMap-Lizenz", out)
+        Assert.Contains("Failed to load TORTERIOHMap.dll: Initialize threw Exception: Fehler bei Registrierung der HMap-Lizenz", out)
+        ' HMapLoad and HMapCommand stay silent after the refused licence: no palette, no error
+        Dim after As String = out.Substring(out.IndexOf("Command: HMapLoad"))
+        Assert.DoesNotContain("loaded", after)
+        Assert.DoesNotContain("error", after)
+        Assert.DoesNotContain("UserInterface", after)
+    End Sub
+
+    ' ------------------------------------------------------------ #2 HMapLoad / HMapUnDock / HMapUnLoad
+
+    <Fact>
+    Public Sub HMapLoad_ShowsPaletteAndAttachesHandler_UnDockAndUnLoad()
+        Dim doc As Document = Loaded()
+        Dim ps As PaletteSet = Palette()
+        Assert.True(ps.Visible)
+        Assert.NotNull(AppGlobal.AcadDocHandler)
+        Assert.Same(doc, AcadDocHandler.AcadDoc)
+
+        ps.Dock = DockSides.Left
+        CommandLine.Execute(doc, "HMapUnDock")
+        Assert.Equal(DockSides.None, ps.Dock)
+
+        CommandLine.Execute(doc, "HMapUnLoad")
+        Assert.True(ps.IsDisposed)
+        Assert.Null(Palette())
+        Assert.Null(AppGlobal.AcadDocHandler)
+        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+    End Sub
+
+    <Fact>
+    Public Sub BeginQuit_SavesTheSettings()
+        Loaded()
+        S.AppForm_Point_VorgabePNR = "Q17"
+        Application.Quit()
+        S.AppForm_Point_VorgabePNR = "unsaved"
+        S.Reload()
+        Assert.Equal("Q17", S.AppForm_Point_VorgabePNR)
+        Assert.Null(Palette())
+        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+    End Sub
+
+    ' ------------------------------------------------------------ #3 HMapCommand relay
+
+    <Fact>
+    Public Sub PaletteButton_RelaysThroughHMapCommand()
+        Dim doc As Document = Loaded()
+        Dim att As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim def As New BlockTableRecord With {.Name = "FIG003"}
+            bt.Add(def)
+            tr.AddNewlyCreatedDBObject(def, True)
+            Dim ad As New AttributeDefinition(Point3d.Origin, "", "GNR", "GNR", ObjectId.Null) With {.Invisible = True}
+            def.AppendEntity(ad)
+            tr.AddNewlyCreatedDBObject(ad, True)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim br As New BlockReference(New Point3d(5, 5, 0), def.ObjectId)
+            ms.AppendEntity(br)
+            tr.AddNewlyCreatedDBObject(br, True)
+            Dim ar As New AttributeReference()
+            ar.SetAttributeFromBlock(ad, br.BlockTransform)
+            ar.TextString = "123/4"
+            att = br.AttributeCollection.AppendAttribute(ar)
+            tr.AddNewlyCreatedDBObject(ar, True)
+            tr.Commit()
+        End Using
+
+        Click(AppGlobal.HMapMainUI.CMD_DKMAttsVisible)
+
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.False(CType(tr.GetObject(att, OpenMode.ForRead), AttributeReference).Invisible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Relay_RestoresLayerAndOsmodeChangedDuringTheCommand()
+        Dim doc As Document = Loaded()
+        Application.SetSystemVariable("OSMODE", 33)
+        AppGlobal.HMapMainUI.TXT_Point_VorgabePNr.Text = "1"
+        ' during the relayed renumbering the user changes layer and osnap transparently, then cancels
+        TestHost.Answer("'-LAYER", "Make", "NEU", "", "(setvar ""OSMODE"" 0)")
+        Click(AppGlobal.HMapMainUI.CMD_AcadRenumberPoints)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.True(CType(tr.GetObject(doc.Database.LayerTableId, OpenMode.ForRead), LayerTable).Has("NEU"))
+        End Using
+        Assert.Equal("0", Application.GetSystemVariable("CLAYER"))
+        Assert.Equal(33, CInt(Application.GetSystemVariable("OSMODE")))
+    End Sub
+
+    <Fact>
+    Public Sub Relay_OfAMissingMethod_ReportsTheFailedCall()
+        Loaded()
+        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages)
+        Click(AppGlobal.HMapMainUI.CMD_SkatInt_BmSave)
+        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages) > last)
+    End Sub
+
+    ' ------------------------------------------------------------ #4 LISP event switches
+
+    <Fact>
+    Public Sub LispFunctions_SwitchTheDocumentEventsOffAndOn()
+        Dim doc As Document = Loaded()
+        CommandLine.Execute(doc, "(HMapLSP_EventsDisable)")
+        Assert.False(AcadDocHandler.EnableEvents)
+        Assert.False(TORTERIO.TORTERIOAcadConn.TORTERIOAcDocDB.RunningInstance.EnableEvents)
+        CommandLine.Execute(doc, "(HMapLSP_EventsEnable)")
+        Assert.True(AcadDocHandler.EnableEvents)
+        Assert.True(TORTERIO.TORTERIOAcadConn.TORTERIOAcDocED.RunningInstance.EnableEvents)
+    End Sub
+
+    ' ------------------------------------------------------------ #11 HMapUpdateAllBlocks
+
+    <Fact>
+    Public Sub UpdateAllBlocks_WithoutTheMasterFolder_ReportsAndChangesNothing()
+        Dim doc As Document = Loaded()
+        Dim before As Integer = TestHost.ModelSpaceIds(doc).Count
+        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Attention)
+        CommandLine.Execute(doc, "HMapUpdateAllBlocks")
+        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Attention) > last)
+        Assert.Equal(before, TestHost.ModelSpaceIds(doc).Count)
+    End Sub
+
+    ' ------------------------------------------------------------ VALIS tab
+
+    <Fact>
+    Public Sub ValisModule_AddsTheValisTab_WhichSwitchesEventsOff()
+        TestHost.NewDrawing()
+        HMapLoad.HMapCommands.HMapUnLoad()
+        S.ModuleUse_Valis = True
+        Try
+            CommandLine.Execute(Application.DocumentManager.MdiActiveDocument, "HMapLoad")
+            Dim ps As PaletteSet = Palette()
+            Dim idx As Integer = -1
+            For i As Integer = 0 To ps.Count - 1
+                If ps(i).Name = "VALIS" Then idx = i
+            Next
+            Assert.True(idx > 0)
+            Assert.IsType(Of UC_ValisMain)(ValisApp.pUIValisControl)
+            ps.Activate(idx)
+            Assert.False(AcadDocHandler.EnableEvents)
+            ps.Activate(0)
+            Assert.True(AcadDocHandler.EnableEvents)
+        Finally
+            S.ModuleUse_Valis = False
+            HMapLoad.HMapCommands.HMapUnLoad()
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+        End Try
+    End Sub
+
+End Class
