@@ -27,6 +27,8 @@ case "${1:-build}" in
     build
     runner=$(find "$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')" -path '*xunit.runner.console/2.9.3/tools/net452/xunit.console.exe' | head -1)
     rm -f "$OUT/test-results.xml"
+    # settings that the jobs save (My.Settings.Save) go to a fresh folder, so runs don't feed each other
+    home=$(mktemp -d); export XDG_CONFIG_HOME=$home/config XDG_DATA_HOME=$home/data
     set +e
     with_display mono "$runner" "$OUT/bin/Tests/Debug/TORTERIOHMap.Tests.dll" -noappdomain -parallel none -xml "$OUT/test-results.xml" "$@"
     rc=$?

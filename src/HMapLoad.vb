@@ -465,7 +465,7 @@ Public Class HMapLoad
 
                                     ' The text is typed into the running command as "x,y"
                                     ' followed by vbCr, which submits it as Enter would.
-                                    TORTERIOAcConn.AcSendCommand(pPointTransformed.X.ToString.Replace(",", ".") & "," & pPointTransformed.Y.ToString.Replace(", ", ".") & vbCr)
+                                    TORTERIOAcConn.AcSendCommand(pPointTransformed.X.ToString.Replace(",", ".") & "," & pPointTransformed.Y.ToString.Replace(",", ".") & vbCr)
                                 Else
                                     TORTERIOAcConn.AcSendMessage("Punkt '" & PnrStr & "' in der Zeichnung nicht gefunden", True, False, True)
                                 End If
@@ -517,7 +517,7 @@ Public Class HMapLoad
                                     Dim pPointTransformed As Point3d = pPoint3D.TransformBy(CurrentAcDoc.Editor.CurrentUserCoordinateSystem.Inverse())
 
                                     ' Same as PN, but Z is appended, giving "x,y,z".
-                                    TORTERIOAcConn.AcSendCommand(pPointTransformed.X.ToString.Replace(",", ".") & "," & pPointTransformed.Y.ToString.Replace(", ", ".") & "," & pPointTransformed.Z.ToString.Replace(", ", ".") & vbCr)
+                                    TORTERIOAcConn.AcSendCommand(pPointTransformed.X.ToString.Replace(",", ".") & "," & pPointTransformed.Y.ToString.Replace(",", ".") & "," & pPointTransformed.Z.ToString.Replace(",", ".") & vbCr)
                                 Else
                                     TORTERIOAcConn.AcSendMessage("Punkt '" & PnrStr & "' in der Zeichnung nicht gefunden", True, False, True)
                                 End If

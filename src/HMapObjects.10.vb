@@ -190,7 +190,7 @@ Partial Public Class HMapObjects
                             ' All three entries are reset for display elements: SubEnt with marker
                             ' 2 separates them from main entities marked 1.
                             xDatType1(0) = 1001 : xDatVal1(0) = Key
-                            xDatType1(1) = 1071 : xDatVal1(1) = VerkEntityType.SubEnt
+                            xDatType1(1) = 1071 : xDatVal1(1) = VerkEntityType.VerkKurvenlinie
                             xDatType1(2) = 1070 : xDatVal1(2) = 2
                             xDatType2(0) = 1001 : xDatVal2(0) = "HMapSig"
                             xDatType2(1) = 1000 : xDatVal2(1) = Key

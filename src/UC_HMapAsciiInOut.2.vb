@@ -122,7 +122,7 @@ Partial Public Class UC_HMapAsciiInOut
     ''' "...\bin\Tool.dll" gives "...\bin\..\AsciiFormats.dat".
     ''' </summary>
     Private Function getConfigFileName() As String
-        Dim executingPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location
+        Dim executingPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace(IO.Path.DirectorySeparatorChar, "\"c) ' the folder is cut at "\"; Mono on Linux lists "/" (read back through MONO_IOMAP)
         Dim cfgPath As String
         cfgPath = executingPath.Substring(0, executingPath.LastIndexOf("\"c))
 
@@ -130,7 +130,7 @@ Partial Public Class UC_HMapAsciiInOut
     End Function
 
     Private Function getConfigFileNameBASE() As String
-        Dim executingPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location
+        Dim executingPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace(IO.Path.DirectorySeparatorChar, "\"c)
         Dim cfgPath As String
         cfgPath = executingPath.Substring(0, executingPath.LastIndexOf("\"c))
         Return cfgPath & "\..\AsciiFormats_base.dat"

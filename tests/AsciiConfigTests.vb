@@ -3,7 +3,7 @@
 ' boundary polylines, drawing query). The symbol "APKT" is a symbol drawing with its .cfg in a
 ' symbol folder, read by HMapSymbols.
 Imports System.IO
-Imports System.Windows.Forms
+Imports Control = System.Windows.Forms.Control
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -49,7 +49,12 @@ Public Class AsciiConfigTests
     End Function
 
     Private Shared Sub Click(c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Raise(c, "OnClick")
+    End Sub
+
+    ''' <summary>Raises an event of a control as WinForms does (Load when a tab is shown, Click).</summary>
+    Private Shared Sub Raise(c As Control, onEvent As String)
+        c.GetType().GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(c, {EventArgs.Empty})
     End Sub
 
     ''' <summary>Sets the tab's column fields: PNr 1-6, X 8-17, Y 19-28, Z 30-36, Code 38-42.</summary>
@@ -75,8 +80,93 @@ Public Class AsciiConfigTests
         Dim before As Long = TORTERIOMessaging.MessagesLastID()
         Click(ui.CMD_AsciiFile_Import)
         Assert.Equal(before, TORTERIOMessaging.MessagesLastID())
-        Dim ids As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
-        Assert.Equal(2, ids.Count)
+        Dim pts = Points(doc)
+        Assert.Equal(2, pts.Count)
+        Assert.Equal(New Point3d(1000.5, 2000.25, 0), pts(0).Item1)
+        Assert.Equal("000101", pts(0).Item2("PNR"))
+        Assert.Equal(345.6, Val(pts(0).Item2("HOEHE")), 3)
+        Assert.Equal("BAUM", pts(0).Item2("CODE"))
+        Assert.Equal(New Point3d(1010, 2010, 0), pts(1).Item1)
     End Sub
+
+    <Fact>
+    Public Sub ExportPoints_WritesTheSelectedSymbolsInTheTabColumns()
+        Dim doc As Document = AsciiDrawing()
+        Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut
+        FixedColumns(ui)
+        Dim src As String = Path.Combine(Path.GetTempPath(), "hmap_ascii_src.txt")
+        File.WriteAllText(src, "7      12.5       34.25      5.5     " & vbCrLf)
+        ui.TXT_AsciiFile_Name.Text = src
+        ui.COMB_LayerSourceToUseForImport.SelectedIndex = 0
+        Click(ui.CMD_AsciiFile_Import)
+        Dim out As String = Path.Combine(Path.GetTempPath(), "hmap_ascii_out.txt")
+        File.Delete(out)
+        ui.TXT_AsciiFile_Name.Text = out
+        ui.TXT_AsciiInOut_DecPlacesCoordiantes.Text = "2"
+        ui.TXT_AsciiInOut_DecPlacesHeight.Text = "1"
+        TestHost.Answer("ALL", "")
+        Click(ui.CMD_AsciiFile_Export)
+        Dim lines As String() = File.ReadAllLines(out)
+        Assert.Single(lines)
+        Assert.Equal("7", lines(0).Substring(0, 6).Trim)
+        Assert.Equal("12.50", lines(0).Substring(7, 10).Trim)
+        Assert.Equal("34.25", lines(0).Substring(18, 10).Trim)
+        Assert.Equal("5.5", lines(0).Substring(29, 7).Trim)
+        Assert.Equal("APKT", lines(0).Substring(37).Trim)
+    End Sub
+
+    <Fact>
+    Public Sub SaveFormat_AddsALineThatTheFormatComboLoadsBack()
+        AsciiDrawing()
+        Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut
+        Dim dat As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(UC_HMapAsciiInOut).Assembly.Location), "..", "AsciiFormats.dat"))
+        File.WriteAllText(dat, "# formats" & vbCrLf & "OTHER|1|2|3|4|5|6|7|8|0|0|0|0|.|.|.")
+        FixedColumns(ui)
+        ui.CHK_AsciiPntImport_IsCSV.Checked = True
+        ui.TXT_AsciiPntImport_CsvSeparator.Text = ","
+        Raise(ui, "OnLoad")
+        ui.TXT_AsciiInOut_FormatName.Text = " Mine "
+        Click(ui.CMD_AsciiInOut_FormatSave)
+        Dim lines As String() = File.ReadAllText(dat).Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Equal(3, lines.Length)
+        Dim f As String() = lines(2).Split("|"c)
+        Assert.Equal(34, f.Length)
+        Assert.Equal({"Mine", "1", "6", "8", "17", "19", "28", "30", "36"}, f.Take(9))
+        Assert.Equal({"38", "42"}, f.Skip(11).Take(2))
+        Assert.Equal({"Y", ","}, f.Skip(30).Take(2))
+        Assert.Equal("Mine", S.AppForm_AsciiFormatName)
+        Assert.Equal({"OTHER", "Mine"}, ui.COMB_AsciiInOut_FileFormat.Items.Cast(Of Object).Select(Function(o) o.ToString))
+
+        ui.COMB_AsciiInOut_FileFormat.SelectedIndex = 0
+        Assert.Equal("3", ui.TXT_XFrom.Text)
+        Assert.False(ui.CHK_AsciiPntImport_IsCSV.Checked)
+        ui.COMB_AsciiInOut_FileFormat.SelectedIndex = 1
+        Assert.Equal("17", ui.TXT_XTo.Text)
+        Assert.True(ui.CHK_AsciiPntImport_IsCSV.Checked)
+        Assert.Equal(",", ui.TXT_AsciiPntImport_CsvSeparator.Text)
+
+        Dim before As Long = TORTERIOMessaging.MessagesLastID()
+        ui.TXT_AsciiInOut_FormatName.Text = "  "
+        Click(ui.CMD_AsciiInOut_FormatSave)
+        Assert.Equal(before + 1, TORTERIOMessaging.MessagesLastID())
+        Assert.Equal(3, File.ReadAllText(dat).Split({vbCrLf}, StringSplitOptions.None).Length)
+    End Sub
+
+    ''' <summary>The block references of model space: position and attribute values by tag.</summary>
+    Private Shared Function Points(doc As Document) As List(Of (Point3d, Dictionary(Of String, String)))
+        Dim res As New List(Of (Point3d, Dictionary(Of String, String)))
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "INSERT")
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                Dim atts As New Dictionary(Of String, String)
+                For Each aid As ObjectId In br.AttributeCollection
+                    Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
+                    atts(ar.Tag) = ar.TextString
+                Next
+                res.Add((br.Position, atts))
+            Next
+        End Using
+        Return res
+    End Function
 
 End Class

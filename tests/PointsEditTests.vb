@@ -18,7 +18,16 @@ Public Class PointsEditTests
         End Get
     End Property
 
-    Private Shared ReadOnly Tags As String() = {"PNR", "HOEHE", "LCODE"}
+    Private Shared ReadOnly Tags As String() = {"PNR", "HOEHE", "LCODE", "KGNR"}
+
+    ''' <summary>The symbol's attribute definitions, one under the other.</summary>
+    Private Shared Sub AddAttDefs(tr As Transaction, btr As BlockTableRecord)
+        For i As Integer = 0 To Tags.Length - 1
+            Dim ad As New AttributeDefinition(New Point3d(1, -i, 0), "", Tags(i), Tags(i), ObjectId.Null)
+            btr.AppendEntity(ad)
+            tr.AddNewlyCreatedDBObject(ad, True)
+        Next
+    End Sub
 
     ''' <summary>A fresh drawing with the plug-in's palette, its document handler and the symbol PKT.</summary>
     Private Shared Function PointDrawing() As Document
@@ -30,11 +39,7 @@ Public Class PointsEditTests
         Using sym As New Database(True, True)
             Using tr As Transaction = sym.TransactionManager.StartTransaction()
                 Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(sym.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                For i As Integer = 0 To Tags.Length - 1
-                    Dim ad As New AttributeDefinition(New Point3d(1, -i, 0), "", Tags(i), Tags(i), ObjectId.Null)
-                    ms.AppendEntity(ad)
-                    tr.AddNewlyCreatedDBObject(ad, True)
-                Next
+                AddAttDefs(tr, ms)
                 tr.Commit()
             End Using
             sym.SaveAs(Path.Combine(dir, "PKT.DWG"), DwgVersion.Current)
@@ -46,7 +51,7 @@ Public Class PointsEditTests
         Return doc
     End Function
 
-    ''' <summary>Inserts a PKT block at (x, y, z) with its attribute values PNR, HOEHE, LCODE.</summary>
+    ''' <summary>Inserts a PKT block at (x, y, z) with its attribute values PNR, HOEHE, LCODE, KGNR.</summary>
     Private Shared Function AddPoint(doc As Document, x As Double, y As Double, z As Double, ParamArray values As String()) As ObjectId
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
@@ -54,11 +59,7 @@ Public Class PointsEditTests
                 Dim def As New BlockTableRecord With {.Name = "PKT"}
                 bt.Add(def)
                 tr.AddNewlyCreatedDBObject(def, True)
-                For i As Integer = 0 To Tags.Length - 1
-                    Dim ad As New AttributeDefinition(New Point3d(1, -i, 0), "", Tags(i), Tags(i), ObjectId.Null)
-                    def.AppendEntity(ad)
-                    tr.AddNewlyCreatedDBObject(ad, True)
-                Next
+                AddAttDefs(tr, def)
             End If
             Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             Dim br As New BlockReference(New Point3d(x, y, z), bt("PKT"))
@@ -165,12 +166,27 @@ Public Class PointsEditTests
         pl.AddVertexAt(1, New Point2d(30, 0), 0, 0, 0)
         Dim plId As ObjectId = AddEntity(doc, pl)
         Preset("100")
+        S.HMapPnt_Renumber_MaxDistToPoly = 0
         TestHost.Answer("Polylinie", plId, "1")
         AppGlobal.renumPoints()
         Assert.Equal("100", Att(doc, a, "PNR"))
         Assert.Equal("101", Att(doc, b, "PNR"))
         Assert.Equal("1", Att(doc, far, "PNR"))
         Assert.Equal(1.0, S.HMapPnt_Renumber_MaxDistToPoly)
+    End Sub
+
+    <Fact>
+    Public Sub RenumberPoints_PresetWithKGNr_WritesBothParts()
+        Dim doc As Document = PointDrawing()
+        Dim p1 As ObjectId = AddPoint(doc, 0, 0, 0, "1", "", "", "99")
+        Preset("5@1234")
+        AppGlobal.HMapMainUI.CHK_Point_KGNrUsed.Checked = True
+        TestHost.Answer("Mehrfach", New ObjectId() {p1}, "")
+        AppGlobal.renumPoints()
+        AppGlobal.HMapMainUI.CHK_Point_KGNrUsed.Checked = False
+        Assert.Equal("5", Att(doc, p1, "PNR"))
+        Assert.Equal("1234", Att(doc, p1, "KGNR"))
+        Assert.Equal("6@1234", S.AppForm_Point_VorgabePNR)
     End Sub
 
     <Fact>
@@ -220,16 +236,23 @@ Public Class PointsEditTests
     <Fact>
     Public Sub TransparentPN_AnswersTheRunningCommandWithThePointsCoordinates()
         Dim doc As Document = PointDrawing()
-        AddPoint(doc, 10, 20, 5, "1")
-        AddPoint(doc, 30, 40, 0, "2", "7")
-        TestHost.Answer("'PN", "1", "'PN3", "2", "")
-        CommandLine.Execute(doc, "LINE")
+        AddPoint(doc, 10.5, 20.25, 5, "1")
+        AddPoint(doc, 30, 40.5, 0, "2", "7.5")
+        ' decimal commas of the user's culture must not reach the command line
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-AT")
+        Try
+            TestHost.Answer("'PN", "1", "'PN3", "2", "")
+            CommandLine.Execute(doc, "LINE")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Dim ids As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
         Assert.Single(ids)
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim ln As Line = tr.GetObject(ids(0), OpenMode.ForRead)
-            Assert.Equal(New Point3d(10, 20, 0), ln.StartPoint)
-            Assert.Equal(New Point3d(30, 40, 7), ln.EndPoint)
+            Assert.Equal(New Point3d(10.5, 20.25, 0), ln.StartPoint)
+            Assert.Equal(New Point3d(30, 40.5, 7.5), ln.EndPoint)
         End Using
     End Sub
 

@@ -41,7 +41,7 @@ Public Class PointsSymbolsTests
         Dim dir As String = IO.Path.Combine(root, "Symbols", "HMap")
         IO.Directory.CreateDirectory(dir)
         WriteSymbol(dir, "HP", "GROUP:Punkte" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}" & vbLf & "ATT:KGNR{V}{KGNR}{<KGNR>}", "PNR", "HOEHE", "KGNR")
-        WriteSymbol(dir, "BAUM", "GROUP:Vegetation" & vbLf & "SCALETOPLANSCALE:1")
+        WriteSymbol(dir, "BAUM", "GROUP:Vegetation" & vbLf & "WIPEOUT:1")
         Settings.TORTERIOAcadAppsPath = root
         Settings.HMapSymbolDir = "<TORTERIOAcadAppsPath>\Symbols\HMap"
         Settings.HMapSymbolDirPreferred = ""
@@ -86,6 +86,7 @@ Public Class PointsSymbolsTests
         doc.Database.Clayer = layerId
         Settings.AppForm_Point_VorgabePNR = "A09"
         AppGlobal.HMapDWGMassstab = 500
+        ui.COMB_AcadBlockCodeGroups.SelectedIndex = -1
         ui.COMB_AcadBlockCodeGroups.SelectedItem = "Punkte"
         ui.COMB_AcadBlockCodes.SelectedItem = "HP"
         TestHost.Answer(New Point3d(100, 200, 0))
@@ -103,6 +104,213 @@ Public Class PointsSymbolsTests
         Assert.Equal("A09", Atts(doc, ids(0))("PNR"))
         Assert.Equal("A10", Settings.AppForm_Point_VorgabePNR)
         Assert.Equal(layerId, doc.Database.Clayer)
+    End Sub
+
+    ''' <summary>Adds an entity to model space and returns its id.</summary>
+    Private Shared Function Add(doc As Document, ent As Entity) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim id As ObjectId = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    ''' <summary>Inserts a library symbol the way the drop does (no drop point prompt) at pt.</summary>
+    Private Shared Function InsertSymbol(doc As Document, name As String, pt As Point3d) As ObjectId
+        AppGlobal.AcadInsertSimulate(HMapSymbols.getPointDef(name).BlockFullName, True, pt)
+        Return TestHost.ModelSpaceIds(doc, "INSERT").Last()
+    End Function
+
+    <Fact>
+    Public Sub InsertSimulate_ZBecomesHeight_AndPresetKeepsKgNr()
+        Dim doc As Document = SymbolDrawing()
+        Settings.AppForm_Point_Zto0 = True
+        Settings.AppForm_Point_KGNrUsed = True
+        Settings.AppForm_Point_VorgabePNR = "7@K1"
+        Dim id As ObjectId = InsertSymbol(doc, "HP", New Point3d(30, 40, 7.25))
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(0.0, CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).Position.Z, 6)
+        End Using
+        Dim a As Dictionary(Of String, String) = Atts(doc, id)
+        Assert.Equal(7.25, Val(a("HOEHE")), 6)
+        Assert.Equal("7", a("PNR"))
+        Assert.Equal("K1", a("KGNR"))
+        Assert.Equal("8@K1", Settings.AppForm_Point_VorgabePNR)
+        Settings.AppForm_Point_VorgabePNR = ""
+        Settings.AppForm_Point_KGNrUsed = False
+    End Sub
+
+    <Fact>
+    Public Sub ReinitSymbols_FillsTheGroupCombo_AndReportsAnEmptyFolder()
+        SymbolDrawing()
+        Dim ui As UC_HMapMainUI = AppGlobal.HMapMainUI
+        Assert.Contains("Punkte", ui.COMB_AcadBlockCodeGroups.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+        Assert.Contains("Vegetation", ui.COMB_AcadBlockCodeGroups.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+        Assert.Equal(",HP,", HMapSymbols.BlockNames_PNR)
+        Assert.Equal(",BAUM,", HMapSymbols.BlockNames_WIPEOUT)
+
+        Settings.HMapSymbolDir = IO.Path.Combine(IO.Path.GetTempPath(), "pts1_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Settings.HMapSymbolDir)
+        Dim before As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        HMapLoad.HMapCommands.HMapReinitSymbols()
+        Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(before))
+        Assert.Equal(",", HMapSymbols.BlockNames_ALL)
+    End Sub
+
+    <Fact>
+    Public Sub InitSymbols_PreferredFolderHidesStandardSymbol_AndDontUseIsSkipped()
+        TestHost.NewDrawing()
+        Dim dir As String = NewSymbolLibrary()
+        Dim pref As String = IO.Path.Combine(Settings.TORTERIOAcadAppsPath, "PREF")
+        IO.Directory.CreateDirectory(IO.Path.Combine(pref, "DONTUSE"))
+        WriteSymbol(pref, "BAUM", "GROUP:Eigene")
+        WriteSymbol(IO.Path.Combine(pref, "DONTUSE"), "ALT", "GROUP:Alt")
+        Settings.HMapSymbolDirPreferred = "<TORTERIOAcadAppsPath>\Pref"
+        Assert.True(HMapSymbols.InitSymbols())
+        Assert.Equal("Eigene", HMapSymbols.getPointDef("BAUM").GroupName)
+        Assert.True(HMapSymbols.torteRioMapKnownBlock("HP", True, True))
+        Assert.False(HMapSymbols.torteRioMapKnownBlock("ALT"))
+        Assert.False(HMapSymbols.torteRioMapKnownBlock("BAUM", True))
+    End Sub
+
+    <Fact>
+    Public Sub NextPointNumber_CountsTheNumericTail()
+        Settings.HMapAG_BlockInsert_PnrCount = True
+        Assert.Equal("A10", HMapSymbols.getNextPNr("A09"))
+        Assert.Equal("B1", HMapSymbols.getNextPNr("B"))
+        Settings.HMapAG_BlockInsert_PnrCount = False
+        Assert.Equal("A09", HMapSymbols.getNextPNr("A09"))
+        Settings.HMapAG_BlockInsert_PnrCount = True
+    End Sub
+
+    <Fact>
+    Public Sub InsertAllBlocks_ListsTheFilteredGroupWithNames()
+        Dim doc As Document = SymbolDrawing()
+        TestHost.Answer("Punkte")
+        HMapLoad.HMapCommands.HMapInsertAllBlocks()
+        Dim ids As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+        Assert.Single(ids)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal("HP", CType(tr.GetObject(ids(0), OpenMode.ForRead), BlockReference).Name)
+            Dim txt As DBText = tr.GetObject(TestHost.ModelSpaceIds(doc, "TEXT").Single(), OpenMode.ForRead)
+            Assert.Equal("HP  ......  Punkte", txt.TextString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawOrder_BringsWipeoutSymbolsToTheTop()
+        Dim doc As Document = SymbolDrawing()
+        Dim tree As ObjectId = InsertSymbol(doc, "BAUM", New Point3d(5, 5, 0))
+        Dim line As ObjectId = Add(doc, New Line(New Point3d(0, 5, 0), New Point3d(10, 5, 0)))
+        AppGlobal.setHMapSymbDrawOrder()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+            Dim dot As DrawOrderTable = tr.GetObject(ms.DrawOrderTableId, OpenMode.ForRead)
+            Dim order As List(Of ObjectId) = dot.GetType().GetMethod("FullOrder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dot, Nothing)
+            Assert.True(order.IndexOf(tree) > order.IndexOf(line))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TextLesbar_TurnsUpsideDownTexts()
+        Dim doc As Document = SymbolDrawing()
+        Dim down As ObjectId = Add(doc, New DBText With {.TextString = "unten", .Position = New Point3d(0, 0, 0), .Height = 1, .Rotation = Math.PI})
+        Dim up As ObjectId = Add(doc, New DBText With {.TextString = "oben", .Position = New Point3d(0, 5, 0), .Height = 1, .Rotation = 0.3})
+        HMapLoad.HMapCommands.HMapTextLesbar()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(0.0, Math.Sin(CType(tr.GetObject(down, OpenMode.ForRead), DBText).Rotation), 6)
+            Assert.Equal(1.0, Math.Cos(CType(tr.GetObject(down, OpenMode.ForRead), DBText).Rotation), 6)
+            Assert.Equal(0.3, CType(tr.GetObject(up, OpenMode.ForRead), DBText).Rotation, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlockRotation_FollowsUcsWcsAndTheConfiguredType()
+        Dim doc As Document = SymbolDrawing()
+        IO.File.WriteAllText(IO.Path.Combine(Settings.TORTERIOAcadAppsPath, "rot.cfg"), "' Block;Typ;Winkel" & vbCrLf & "BAUM;3;90" & vbCrLf)
+        Settings.HMapConfigFile_SymbViewRotate = "<TORTERIOAcadAppsPath>\rot.cfg"
+        Dim tree As ObjectId = InsertSymbol(doc, "BAUM", New Point3d(5, 5, 0))
+        Dim hp As ObjectId = InsertSymbol(doc, "HP", New Point3d(8, 5, 0))
+        doc.Editor.CurrentUserCoordinateSystem = Matrix3d.Rotation(Math.PI / 6, Vector3d.ZAxis, Point3d.Origin)
+        HMapLoad.HMapCommands.HMapBlRotToUCS()
+        Dim rot = Function(id As ObjectId)
+                      Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                          Return CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).Rotation
+                      End Using
+                  End Function
+        Assert.Equal(Math.PI / 6, rot(hp), 6)
+        Assert.Equal(0.0, rot(tree), 6)
+        HMapLoad.HMapCommands.HMapBlRotToWCS()
+        Assert.Equal(0.0, rot(hp), 6)
+        Assert.Equal(Math.PI / 2, rot(tree), 6)
+    End Sub
+
+    <Fact>
+    Public Sub DkmAttVisible_ShowsHiddenAttributesOfDkmBlocks()
+        Dim doc As Document = TestHost.NewDrawing()
+        Dim brId As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim def As New BlockTableRecord With {.Name = "FIG003"}
+            bt.Add(def)
+            tr.AddNewlyCreatedDBObject(def, True)
+            Dim ad As New AttributeDefinition(Point3d.Origin, "12", "NR", "NR", ObjectId.Null) With {.Invisible = True}
+            def.AppendEntity(ad)
+            tr.AddNewlyCreatedDBObject(ad, True)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim br As New BlockReference(New Point3d(1, 1, 0), def.ObjectId)
+            brId = ms.AppendEntity(br)
+            tr.AddNewlyCreatedDBObject(br, True)
+            Dim ar As New AttributeReference()
+            ar.SetAttributeFromBlock(ad, br.BlockTransform)
+            br.AttributeCollection.AppendAttribute(ar)
+            tr.AddNewlyCreatedDBObject(ar, True)
+            tr.Commit()
+        End Using
+        HMapLoad.HMapCommands.HMapDkmAttVisible()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(brId, OpenMode.ForRead)
+            Assert.False(CType(tr.GetObject(br.AttributeCollection(0), OpenMode.ForRead), AttributeReference).Invisible)
+            Dim def As BlockTableRecord = tr.GetObject(br.BlockTableRecord, OpenMode.ForRead)
+            Assert.False(def.Cast(Of ObjectId).Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).OfType(Of AttributeDefinition).Single().Invisible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DkmSymbScaleable_ScalesSymbolsToThePlanScale()
+        Dim doc As Document = SymbolDrawing()
+        AppGlobal.HMapDWGMassstab = 1000
+        Dim tree As ObjectId = InsertSymbol(doc, "BAUM", New Point3d(5, 5, 0))
+        AppGlobal.HMapDWGMassstab = 250
+        HMapLoad.HMapCommands.HMap_DkmSymbScaleable()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(0.25, CType(tr.GetObject(tree, OpenMode.ForRead), BlockReference).ScaleFactors.X, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CadPoints_BecomeDefaultSymbolsWithTheirHeight()
+        Dim doc As Document = SymbolDrawing()
+        Add(doc, New DBPoint(New Point3d(1, 2, 3.5)))
+        Add(doc, New DBPoint(New Point3d(4, 5, 6)))
+        Settings.AppForm_AsciiInOut_DefaultSymbolName = "HP"
+        Settings.HMapAsciiInOut_ImportIncludeNoPNR = True
+        Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut
+        ui.COMB_LayerSourceToUseForImport.SelectedIndex = 0
+        TestHost.Answer("ALL", "")
+        AppGlobal.AcadPointToHMapSymbol()
+        Dim ids As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+        Assert.Equal(2, ids.Count)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(ids(0), OpenMode.ForRead)
+            Assert.Equal("HP", br.Name)
+            Assert.Equal(1.0, br.Position.X, 6)
+        End Using
+        Assert.Equal(3.5, Val(Atts(doc, ids(0))("HOEHE")), 6)
     End Sub
 
 End Class

@@ -163,4 +163,40 @@ Public Class ProfileDrawTests
         End Using
     End Sub
 
+    ' ------------------------------------------------------------------ #47 profile update / move
+
+    <Fact>
+    Public Sub Profile_Update_RedrawsWithChangedContourHeight()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Dim before As List(Of Point3d) = pts
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "LINE")
+                Dim ln As Line = tr.GetObject(id, OpenMode.ForWrite)
+                If ln.StartPoint.X = 50 AndAlso ln.StartPoint.Y = -10 Then ln.StartPoint = New Point3d(50, -10, 410) : ln.EndPoint = New Point3d(50, 10, 410)
+            Next
+            tr.Commit()
+        End Using
+        TestHost.Answer(line)
+        AppGlobal.updateProfile()
+        Assert.False(ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts).IsNull)
+        Assert.Equal(3, pts.Count)
+        ' 400 / 410 / 402 now: the first rise doubles against the unchanged first point
+        Assert.Equal(2.0 * (before(1).Y - before(0).Y), pts(1).Y - pts(0).Y, 6)
+    End Sub
+
+    <Fact>
+    Public Sub Profile_Move_ShiftsTheDiagram()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Dim before As List(Of Point3d) = pts
+        TestHost.Answer(line, New Point3d(0, 0, 0), New Point3d(30, 40, 0))
+        AppGlobal.moveProfile()
+        ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        Assert.Equal(before(2) + New Vector3d(30, 40, 0), pts(2))
+    End Sub
+
+
 End Class

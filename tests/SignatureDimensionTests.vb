@@ -15,6 +15,23 @@ Public Class SignatureDimensionTests
         Return doc
     End Function
 
+    ''' <summary>
+    ''' Runs a job that changes (and may save) user settings, then puts the named settings back and
+    ''' saves them: the settings file outlives the test run.
+    ''' </summary>
+    Private Shared Sub KeepSettings(names As String(), job As Action)
+        Dim st As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        Dim old As Object() = names.Select(Function(n) st(n)).ToArray()
+        Try
+            job()
+        Finally
+            For i As Integer = 0 To names.Length - 1
+                st(names(i)) = old(i)
+            Next
+            st.Save()
+        End Try
+    End Sub
+
     Private Shared Function AddEnt(doc As Document, ent As Entity) As ObjectId
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
@@ -82,6 +99,60 @@ Public Class SignatureDimensionTests
     End Sub
 
     <Fact>
+    Public Sub ScaleListEdit_SavedTicksGoIntoTheDrawing()
+        Dim doc As Document = Start()
+        ' the dialog is modal: a timer works it once it shows (scaling on, all ticked, OK)
+        Dim t As New System.Windows.Forms.Timer() With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               Dim f As F_HMapScaleListEdit = System.Windows.Forms.Application.OpenForms.OfType(Of F_HMapScaleListEdit).FirstOrDefault()
+                               If f Is Nothing OrElse Not f.Visible Then Return
+                               t.Stop()
+                               f.CHK_HMapScalingActiv.Checked = True
+                               f.CMD_CheckAll.PerformClick()
+                               f.CMD_OK.PerformClick()
+                           End Sub
+        t.Start()
+        Try
+            F_HMapScaleListEdit.showFormObj(True)
+        Finally
+            t.Dispose()
+        End Try
+        Try
+            Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+                Dim xd As TypedValue() = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead).GetXDataForApplication("HMapDWG").AsArray
+                Assert.Contains("1:500", CStr(xd(3).Value))
+                Assert.Equal(1, CInt(xd(4).Value))
+                tr.Commit()
+            End Using
+        Finally
+            F_HMapScaleListEdit.HMapAnnoScalingIsCurrentlyActive = False
+            F_HMapScaleListEdit.HMapAnnoScaleNamesActive = New String() {}
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Rescale_GivesHMapDimensionStylesAndDimensionsTheDrawingScale()
+        Dim doc As Document = Start()
+        AddDimStyle(doc, "HMAP_TEST")
+        AddDimStyle(doc, "OTHER")
+        Dim dimId As ObjectId = AddEnt(doc, New AlignedDimension(Point3d.Origin, New Point3d(5, 0, 0), New Point3d(2.5, 1, 0), "", doc.Database.Dimstyle))
+        Try
+            AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "500"
+            AppGlobal.HMapCommandStartFromInternal("rescalePointsAndDiv")
+        Finally
+            AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "1000"
+        End Try
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim dst As DimStyleTable = tr.GetObject(doc.Database.DimStyleTableId, OpenMode.ForRead)
+            Assert.Equal(0.5, CType(tr.GetObject(dst("HMAP_TEST"), OpenMode.ForRead), DimStyleTableRecord).Dimscale)
+            Assert.Equal(1.0, CType(tr.GetObject(dst("OTHER"), OpenMode.ForRead), DimStyleTableRecord).Dimscale)
+            Assert.Equal(0.5, CType(tr.GetObject(dimId, OpenMode.ForRead), Dimension).Dimscale)
+            tr.Commit()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TemplateReimport_BringsTheTemplateDefinitionsAndErasesTheCarrier()
         Dim doc As Document = Start()
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmap_sigdim_template.dwt")
@@ -138,6 +209,12 @@ Public Class SignatureDimensionTests
         End Using
     End Sub
 
+    ''' <summary>Picks a style in the palette's Sperrmaß list (the combo's text ends with the style name).</summary>
+    Private Shared Sub ChooseSperrmassStyle(index As Integer)
+        AppGlobal.HMapMainUI.COMB_AcadBemStil.SelectedIndex = -1
+        AppGlobal.HMapMainUI.COMB_AcadBemStil.SelectedIndex = index
+    End Sub
+
     ''' <summary>The aligned dimensions of model space: their measurement and layer.</summary>
     Private Shared Function AlignedDims(doc As Document) As List(Of String)
         Dim res As New List(Of String)
@@ -154,9 +231,13 @@ Public Class SignatureDimensionTests
     <Fact>
     Public Sub Sperrmass_DimensionsEachPointToTheNext()
         Dim doc As Document = Start()
-        AddDimStyle(doc, "HMap_Sperr_01")
+        AddDimStyle(doc, "HMap_Sperr_01K")
         TestHost.Answer("0,0", "10,0", "10,5", "")
-        AppGlobal.createBemSperrmass()
+        KeepSettings({"HMapDim_StyleNameSperrmass"}, Sub()
+                                                         ' the style chosen in the palette's list: "( xx.xx ) .... HMap_Sperr_01K"
+                                                         ChooseSperrmassStyle(1)
+                                                         AppGlobal.createBemSperrmass()
+                                                     End Sub)
         Assert.Equal({"10 HMapBem", "5 HMapBem"}, AlignedDims(doc).ToArray)
     End Sub
 
@@ -173,13 +254,25 @@ Public Class SignatureDimensionTests
     <Fact>
     Public Sub SperrmassOnPolyline_DimensionsEverySegment()
         Dim doc As Document = Start()
-        AddDimStyle(doc, "HMap_Sperr_01")
+        AddDimStyle(doc, "HMap_Sperr_01K")
         Dim pl As New Polyline()
         pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
         pl.AddVertexAt(1, New Point2d(4, 0), 0, 0, 0)
         pl.AddVertexAt(2, New Point2d(4, 3), 0, 0, 0)
         TestHost.Answer(AddEnt(doc, pl))
-        AppGlobal.createBemSperrmassOnCurve()
+        KeepSettings({"HMapDim_StyleNameSperrmass"}, Sub()
+                                                         ChooseSperrmassStyle(1)
+                                                         AppGlobal.createBemSperrmassOnCurve()
+                                                     End Sub)
+        Assert.Equal({"4 HMapBem", "3 HMapBem"}, AlignedDims(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub RechtWinkelMass_DimensionsEachPointToTheNext()
+        Dim doc As Document = Start()
+        AddDimStyle(doc, "HMap_Rechtw_01")
+        TestHost.Answer("0,0", "4,0", "4,3", "")
+        AppGlobal.createBemRechtWinkelMass()
         Assert.Equal({"4 HMapBem", "3 HMapBem"}, AlignedDims(doc).ToArray)
     End Sub
 
@@ -194,7 +287,7 @@ Public Class SignatureDimensionTests
         AppGlobal.createSigBoesch()
         ' every 6 units (scale 1:1000) along the top edge: points 0, 6, 12, 18, 20; long lines reach the bottom edge
         Assert.Equal(New Double() {10, 5, 10, 5, 10}, SigLines(doc).ToArray)
-        Assert.Equal(2, WithXData(doc, "HMapSig").Count + 1)
+        Assert.Single(WithXData(doc, "HMapSig")) ' one block reference holds the lines
     End Sub
 
     <Fact>
@@ -219,7 +312,7 @@ Public Class SignatureDimensionTests
         doc = Start()
         Dim edge As ObjectId = AddLine(doc, 0, 0, 20, 0)
         TestHost.Answer(edge, "0.5", New Point3d(10, 3, 0))
-        AppGlobal.createSigMauer1K()
+        KeepSettings({"HMapSig_MauerOffsetDist"}, Sub() AppGlobal.createSigMauer1K())
         ' the second edge is the offset on the picked side; the other offset is erased
         Dim lines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
         Assert.Equal(2, lines.Count)
@@ -279,6 +372,26 @@ Public Class SignatureDimensionTests
             Assert.Empty(WithXData(doc, "HMapSig"))
             Assert.Equal(If(keep, 7, 2), TestHost.ModelSpaceIds(doc, "LINE").Count)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Properties_EditedInTheGridRedrawTheSignatureAndBecomeDefaults()
+        Dim doc As Document = Start()
+        TestHost.Answer(AddLine(doc, 0, 10, 20, 10), AddLine(doc, 0, 0, 20, 0))
+        AppGlobal.createSigBoesch()
+        doc.Editor.SetImpliedSelection(WithXData(doc, "HMapSig").ToArray)
+        Dim ui As UC_HMapMainUI = AppGlobal.HMapMainUI
+        Assert.StartsWith("HMapSignatur-Böschungen", ui.COMB_HMapProperties_SelectedObjects.Text)
+        Dim sig As HMapObjects.HMapSigBoesch = HMapSelection.PGSelectedObjects(0)
+        sig.SigDist = 10
+        HMapSelection.PGPropertyValueChanged(ui.PG_HMapMain)
+        ' lines every 10 units now: at 0, 10, 20
+        Assert.Equal(New Double() {10, 5, 10}, SigLines(doc).ToArray)
+        KeepSettings({"HMapSig_BoeschDist"}, Sub()
+                                                 ' what the button "save as defaults" calls
+                                                 AppGlobal.saveHMapObjPropsAsDefaults(ui.COMB_HMapProperties_SelectedObjects.Text)
+                                                 Assert.Equal(10.0, TORTERIO.HMap.My.MySettings.Default.HMapSig_BoeschDist)
+                                             End Sub)
     End Sub
 
     ''' <summary>The Y extent (end minus start) of each line in the signature blocks.</summary>

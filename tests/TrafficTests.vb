@@ -34,7 +34,9 @@ Public Class TrafficTests
             "L;1;Leitlinie;Leitlinie 12cm;0;0.12;0;0;0;0;VT_BM_L;1;VT_BM_L1;2;VT_BM_L2;3" & vbCrLf &
             "F;10;Sperrflaeche;Sperrflaeche;VT_BM_FILL;VT_BM_PFEIL;1;1;VT_F0;1;VT_F1;2;VT_F2;3;VT_F3;4" & vbCrLf &
             "P;300;Mast;Befestigung;AL_AL_MAST;1;VT_MAST;1" & vbCrLf &
-            "P;301;Sicht;Betrachtung;VT_VZ_MASTSICHT;1;VT_BETRACHTUNG;2" & vbCrLf)
+            "P;301;Sicht;Betrachtung;VT_VZ_MASTSICHT;1;VT_BETRACHTUNG;2" & vbCrLf &
+            "P;302;Text;Bodentext;VT_BM_TEXT;1;VT_TEXT;3" & vbCrLf &
+            "PPL;400;Parken;Parkstreifen;0;0;0;0;0;0;VT_PP;2;VT_PP;2;VT_PP;2" & vbCrLf)
         Dim st As Global.TORTERIO.HMap.My.MySettings = Global.TORTERIO.HMap.My.MySettings.Default
         st.HMapConfigFile_Verkehr = cfg
         st.HMapSymbolDir = SymDir
@@ -352,7 +354,7 @@ Public Class TrafficTests
     End Sub
 
     <Fact>
-    Public Sub MarkingToBlock_WritesTheBlockFile_ThenDissolveLeavesPlainLines()
+    Public Sub MarkingToBlock_ReplacesThePartsByOneBlockAndWritesItsFile()
         Dim doc As Document = Start()
         Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
         AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
@@ -362,18 +364,147 @@ Public Class TrafficTests
         Dim name As String = Blocks(doc).Single.Split("@"c)(0)
         Assert.StartsWith("BM_HMapVerkehrLinie", name)
         Assert.True(IO.File.Exists(IO.Path.Combine(SymDir, "BM", name & ".DWG")))
+    End Sub
 
-        Dim doc2 As Document = Start()
-        Dim id2 As ObjectId = AddEntity(doc2, Pline(0, 0, 10, 0))
-        TestHost.Answer(New ObjectId() {id2}, "")
+
+    <Fact>
+    Public Sub MarkingDissolve_All_ErasesTheEdgeLinesAndKeepsTheBaseLine()
+        Dim doc As Document = Start()
+        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
+        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
+        TestHost.Answer(New ObjectId() {id}, "")
         AppGlobal.addVerkehrObj_Linie()
+        Assert.Equal(3, TestHost.ModelSpaceIds(doc).Count)
         TestHost.Answer("ALL", "")
         AppGlobal.explodeBM1()
-        Using tr As Transaction = doc2.Database.TransactionManager.StartTransaction()
-            Dim left As List(Of ObjectId) = TestHost.ModelSpaceIds(doc2)
-            Assert.Equal(2, left.Count)
-            Assert.All(left, Sub(e) Assert.Null(CType(tr.GetObject(e, OpenMode.ForRead), Entity).XData))
+        Assert.Equal({id}, TestHost.ModelSpaceIds(doc))
+    End Sub
+
+    ''' <summary>A symbol drawing of the given entities.</summary>
+    Private Shared Sub SymbolOf(file As String, ParamArray ents As Entity())
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                For Each e As Entity In ents
+                    ms.AppendEntity(e)
+                    tr.AddNewlyCreatedDBObject(e, True)
+                Next
+                tr.Commit()
+            End Using
+            db.SaveAs(file, DwgVersion.Current)
         End Using
+    End Sub
+
+    Private Shared Function AttDef(tag As String, Optional text As String = "") As AttributeDefinition
+        Dim ad As New AttributeDefinition(Point3d.Origin, text, tag, tag, ObjectId.Null)
+        ad.Height = 0.5
+        Return ad
+    End Function
+
+    Private Shared pReady2 As Boolean
+
+    ''' <summary>Start plus the symbols of road text, parking areas (vehicle, count) and a sign with DB_IDSTR.</summary>
+    Private Shared Function Start2() As Document
+        Dim doc As Document = Start()
+        Dim st As Global.TORTERIO.HMap.My.MySettings = Global.TORTERIO.HMap.My.MySettings.Default
+        st.HMapVerkVerkehrFzgTopView_Directory = IO.Path.Combine(SymDir, "Fzg")
+        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_ParkplatzLinien_Typ.Text = "Parken"
+        If pReady2 Then Return doc
+        IO.Directory.CreateDirectory(st.HMapVerkVerkehrFzgTopView_Directory)
+        SymbolOf(IO.Path.Combine(SymDir, "VT_BM_TEXT.dwg"), AttDef("TEXTSPLIT"), AttDef("TEXTSPLITROTATE"))
+        SymbolOf(IO.Path.Combine(st.HMapVerkVerkehrFzgTopView_Directory, "PKW.dwg"), Pline(-1, -2, 1, -2, 1, 2))
+        SymbolOf(IO.Path.Combine(SymDir, "FzgAnzahl.dwg"), AttDef("ZAHL"))
+        Symbol("VT_VZ_205", 0.5, "DB_ID", "DB_IDSTR", "MASTSICHT_ID", "MAST_ID", "$BlInsLine_MAST;1", "$BlInsLine_MASTSICHT;1")
+        pReady2 = True
+        Return doc
+    End Function
+
+    Private Shared Function Attributes(doc As Document, brId As ObjectId) As Dictionary(Of String, AttributeReference)
+        Dim res As New Dictionary(Of String, AttributeReference)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each aid As ObjectId In CType(tr.GetObject(brId, OpenMode.ForRead), BlockReference).AttributeCollection
+                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
+                res(ar.Tag) = ar
+            Next
+        End Using
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub RoadText_SplitsTheTextIntoCharactersAlongItsAngle()
+        Dim doc As Document = Start2()
+        TestHost.Answer("5,5", "0", "ABC", "90")
+        AppGlobal.addVerkehrObj_BodenText()
+        Assert.Equal({"VT_BM_TEXT@VT_TEXT"}, Blocks(doc))
+        Dim a As Dictionary(Of String, AttributeReference) = Attributes(doc, TestHost.ModelSpaceIds(doc, "INSERT").Single)
+        Assert.Equal("ABC", a("TEXTSPLIT").TextString)
+        For i As Integer = 0 To 2
+            Assert.Equal("ABC".Substring(i, 1), a("TEXTSPLITCHAR" & i).TextString)
+            Assert.Equal(5.0, a("TEXTSPLITCHAR" & i).AlignmentPoint.X, 6)
+            Assert.Equal(5 + i * 0.6, a("TEXTSPLITCHAR" & i).AlignmentPoint.Y, 6)
+        Next
+    End Sub
+
+    ''' <summary>Kerb (0,0)-(20,0), road edge 5 m away and the two end lines, as polylines (on the given layers).</summary>
+    Private Shared Function ParkingCurves(doc As Document, ParamArray layers As String()) As ObjectId()
+        Dim curves As Polyline() = {Pline(0, 0, 20, 0), Pline(0, 5, 20, 5), Pline(0, 0, 0, 5), Pline(20, 0, 20, 5)}
+        Dim ids As New List(Of ObjectId)
+        For i As Integer = 0 To 3
+            If layers.Length > 0 Then
+                Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                    TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(tr, doc.Database, layers(i), 7)
+                    tr.Commit()
+                End Using
+                curves(i).Layer = layers(i)
+            End If
+            ids.Add(AddEntity(doc, curves(i)))
+        Next
+        Return ids.ToArray
+    End Function
+
+    <Fact>
+    Public Sub ParkingArea_CreateDividesIntoStalls_DissolveKeepsTheBoundaries()
+        Dim doc As Document = Start2()
+        Dim ids As ObjectId() = ParkingCurves(doc)
+        TestHost.Answer(ids(0), ids(1), ids(2), ids(3))
+        AppGlobal.addVerkehrObj_ParkplatzFlaeche()
+        Dim lines As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc).Except(ids)
+                Dim c As Curve = tr.GetObject(id, OpenMode.ForRead)
+                Assert.Equal("VT_PP", c.Layer)
+                lines.Add(String.Join(",", {c.StartPoint.X, c.StartPoint.Y, c.EndPoint.X, c.EndPoint.Y}.Select(Function(v) Math.Round(v, 6))))
+            Next
+        End Using
+        ' the road edge and both end lines, then a divider every 5 m from the kerb to the road edge
+        Assert.Equal({"0,5,20,5", "0,0,0,5", "20,0,20,5", "0,0,0,5", "5,0,5,5", "10,0,10,5", "15,0,15,5", "20,0,20,5"}, lines)
+        TestHost.Answer("ALL", "")
+        AppGlobal.explodeParkplatzFlaeche()
+        Assert.Equal(ids, TestHost.ModelSpaceIds(doc))
+    End Sub
+
+    <Fact>
+    Public Sub ParkCounts_FindAreasByLayer_ThenCountTheVehiclesPerRegion()
+        Dim doc As Document = Start2()
+        ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
+        TestHost.Answer("PKW")
+        HMapLoad.HMapCommands.HMapVerkehr_findParkFlaechen()
+        ' all boundaries more than 4.2 m apart: stalls 2.5 m wide, one vehicle in each
+        Assert.Equal(8, Blocks(doc).Where(Function(x) x.StartsWith("PKW@")).Count)
+        Dim count As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT")(Blocks(doc).FindIndex(Function(x) x.StartsWith("FzgAnzahl@")))
+        Assert.Equal("8", Att(doc, count, "ZAHL"))
+
+        Dim region As Polyline = Pline(0, 0, 10, 0, 10, 5, 0, 5)
+        region.Closed = True
+        SymbolOf(IO.Path.Combine(SymDir, "ZAEHLER.dwg"), region, AttDef("N=COUNT;HMapVerk_ParkPlatzFzg;", "Anzahl: "))
+        Dim counter As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            counter = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), IO.Path.Combine(SymDir, "ZAEHLER.dwg"), Point3d.Origin, doc.Database.Clayer, New Scale3d(1), 0, True)
+            tr.Commit()
+        End Using
+        TestHost.Answer(New ObjectId() {counter})
+        HMapLoad.HMapCommands.HMapVerkehr_ParkflaechenAnzahlPerRegion()
+        Assert.Equal("Anzahl: 4", Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg;"))
     End Sub
 
 End Class

@@ -67,31 +67,38 @@ Public Class ValisTests
         S.VALIS_TemplateFolder = tplDir
         Dim doc As Document = TestHost.NewDrawing()
         SeedRows()
-        Dim symFile As String = Path.Combine(AppConstants.getValisSymbolFolder(), "ValisGisPoint.dwg")
-        If Not File.Exists(symFile) Then
-            Using sym As New Database(True, True)
-                Using tr As Transaction = sym.TransactionManager.StartTransaction()
-                    Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(sym.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+        ' The point symbol (with its attributes) and the label base block, in the VALIS symbol folder.
+        For Each sym As String In {"ValisGisPoint", "ValisLabelBase"}
+            Dim symFile As String = Path.Combine(AppConstants.getValisSymbolFolder(), sym & ".dwg")
+            If File.Exists(symFile) Then Continue For
+            Using db As New Database(True, True)
+                Using tr As Transaction = db.TransactionManager.StartTransaction()
+                    Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     Dim c As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
                     ms.AppendEntity(c)
                     tr.AddNewlyCreatedDBObject(c, True)
-                    For Each tag As String In {"PNR", "HOEHE", "VALIS_ID", "VALIS_CODE"}
+                    For Each tag As String In If(sym = "ValisGisPoint", {"PNR", "HOEHE", "VALIS_ID", "VALIS_CODE"}, {})
                         Dim ad As New AttributeDefinition(New Point3d(1, 0, 0), "", tag, tag, ObjectId.Null)
                         ms.AppendEntity(ad)
                         tr.AddNewlyCreatedDBObject(ad, True)
                     Next
                     tr.Commit()
                 End Using
-                sym.SaveAs(symFile, DwgVersion.Current)
+                db.SaveAs(symFile, DwgVersion.Current)
             End Using
-        End If
+        Next
         If ValisApp.pUIValisControl Is Nothing Then HMapLoad.HMapInitialize.myFinalize()
         HMapLoad.HMapInitialize.InitializeValues_UserInterface()
+        ' What the HMapLoad command does after its licence check: the document handler.
+        If AppGlobal.AcadDocHandler Is Nothing Then AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
         ' The user shows the palette and picks the VALIS tab: its Load lists the databases.
         Dim ps As Bricscad.Windows.PaletteSet = TestHost.SharedField(GetType(HMapLoad), "pHMapPaletteSet")
-        ps.Visible = True
-        ps.Activate(ps.Count - 1)
-        System.Windows.Forms.Application.DoEvents()
+        If UC_ValisMain.SharedInstance Is Nothing Then
+            ps.Visible = True
+            ps.Activate(ps.Count - 1)
+            System.Windows.Forms.Application.DoEvents()
+            ps.Visible = False
+        End If
         Return doc
     End Function
 
@@ -99,21 +106,93 @@ Public Class ValisTests
         GetType(UC_ValisMain).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ValisApp.pUIValisControl, {Nothing, EventArgs.Empty})
     End Sub
 
+    ''' <summary>"DXF name|table ID|first attribute" of each model space entity with VALIS XData, sorted.</summary>
+    Private Shared Function GisEntities(doc As Document) As List(Of String)
+        Dim res As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc)
+                Dim ent As Entity = tr.GetObject(id, OpenMode.ForRead)
+                Dim xd As TypedValue() = If(ent.XData Is Nothing, {}, ent.XData.AsArray)
+                If xd.Length < 4 OrElse CStr(xd(0).Value) <> "ValisGisBaseData" Then Continue For
+                Dim att As String = ""
+                Dim br As BlockReference = TryCast(ent, BlockReference)
+                If br IsNot Nothing AndAlso br.AttributeCollection.Count > 0 Then
+                    att = CType(tr.GetObject(br.AttributeCollection(0), OpenMode.ForRead), AttributeReference).TextString
+                End If
+                res.Add(id.ObjectClass.DxfName & "|" & CStr(xd(2).Value) & " " & CStr(xd(3).Value) & "|" & att)
+            Next
+        End Using
+        res.Sort()
+        Return res
+    End Function
+
     <Fact>
-    Public Sub QueryWindow_DrawsGisPointsLinesAndLabels()
+    Public Sub ValisTab_ListsDatabasesAndTables_AndMarksTheDrawing()
         Dim doc As Document = ValisDrawing()
-        Assert.Contains("VALIS [1]", ValisApp.pUIValisControl.COMB_01_DbSelect.Items.Cast(Of String))
+        Dim ps As Bricscad.Windows.PaletteSet = TestHost.SharedField(GetType(HMapLoad), "pHMapPaletteSet")
+        Assert.Equal("VALIS", ps(ps.Count - 1).Name)
+        Dim ui As UC_ValisMain = ValisApp.pUIValisControl
+        ' The default query leaves out the entry VALIS-DATENBANK.
+        Assert.Equal({"VALIS [1]"}, ui.COMB_01_DbSelect.Items.Cast(Of String).ToArray)
+        Dim tables As String() = ui.COMB_02_QryFilterTablename.Items.Cast(Of String).ToArray
+        Assert.Contains("V_1_PUNKT", tables)
+        Assert.Contains("V_1_LEITUNG", tables)
+        ' The chosen database is kept in the drawing (model space XData).
+        Click("COMB_01_PlotViewSelect_SelectedIndexChanged")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead)
+            Dim xd As TypedValue() = ms.GetXDataForApplication("ValisDwgSettings").AsArray
+            Assert.Equal("VALIS", xd(2).Value)
+            Assert.Equal(1, CInt(xd(3).Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueryWindow_DrawsTheGisObjectsInsideWithTheirXData()
+        Dim doc As Document = ValisDrawing()
+        TestHost.Answer(New Point3d(1000, 1000, 0), New Point3d(0, 0, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        Assert.Equal({"INSERT|V_1_BESCH 9021|Beschriftung A", "INSERT|V_1_PUNKT 9001|N9001", "LWPOLYLINE|V_1_GRAFIK 9011|"}, GisEntities(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub QueryWithFilter_DrawsTheMatchingRowsOnly_AndNeedsAFilter()
+        Dim doc As Document = ValisDrawing()
+        Dim ui As UC_ValisMain = ValisApp.pUIValisControl
+        ui.COMB_02_QueryFunction.SelectedIndex = 0
+        ui.COMB_02_QryFilterTablename.SelectedItem = "V_1_PUNKT"
+        ui.TXT_02_QueryFilter_Value.Text = ""
         Dim before As Long = TORTERIOMessaging.MessagesLastID()
+        Click("CMD_02_QueryFunction_Execute_Click")
+        Assert.True(TORTERIOMessaging.MessagesLastID() > before)
+        Assert.Empty(GisEntities(doc))
+
+        ui.TXT_02_QueryFilter_Value.Text = "NR = 'N9002'"
+        Click("CMD_02_QueryFunction_Execute_Click")
+        Assert.Equal({"INSERT|V_1_PUNKT 9002|N9002"}, GisEntities(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub RemoveGisData_StripsTheValisXDataFromTheSelection()
+        Dim doc As Document = ValisDrawing()
         TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
         Click("CMD_Query_FromDbWINDOW_Click")
-        For Each id As ObjectId In TestHost.ModelSpaceIds(doc)
-            Console.WriteLine(id.ObjectClass.DxfName)
-        Next
-        Dim ma = GetType(TORTERIOMessaging).GetMethod("MessagesAfter", BindingFlags.NonPublic Or BindingFlags.Static)
-        For Each m In ma.Invoke(Nothing, {before, TORTERIOMessaging.MsgTypes.All})
-            If m.Exc IsNot Nothing Then Console.WriteLine("DBG " & m.Exc.ToString)
-        Next
-        Assert.Equal(before, TORTERIOMessaging.MessagesLastID())
+        Assert.Equal(3, GisEntities(doc).Count)
+        TestHost.Answer("ALL", "")
+        Click("CMD_GisDataRemoveFromGeom_Click")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc)
+                Dim xd As ResultBuffer = tr.GetObject(id, OpenMode.ForRead).XData
+                Assert.True(xd Is Nothing OrElse Not xd.AsArray.Any(Function(t) t.TypeCode = 1001 AndAlso CStr(t.Value).ToUpper.Contains("VALIS")))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SdoFilter_TakesTheCornersInEitherOrder()
+        Dim a As String = ValisDbConnect.getSdoFilterSql("V_1_PUNKT", {10.5, 20, 5, 8})
+        Assert.Equal(a, ValisDbConnect.getSdoFilterSql("V_1_PUNKT", {5, 8, 10.5, 20}))
+        Assert.Contains("SDO_ordinate_array(5,8,10.5,20)", a)
     End Sub
 
 End Class

@@ -238,6 +238,31 @@ Namespace TORTERIO.TORTERIOAcadConn
             Return ""
         End Function
 
+        ''' <summary>
+        ''' The existing file whose path equals FileName in any letter case ("\" read as the system's
+        ''' separator), as the host's file system (Windows) finds it; else FileName as given.
+        ''' </summary>
+        Private Function fileAnyCase(FileName As String) As String
+            If IO.File.Exists(FileName) Then Return FileName
+            Dim sep As Char = IO.Path.DirectorySeparatorChar
+            Dim cur As String = Nothing
+            Try
+                For Each part As String In IO.Path.GetFullPath(FileName.Replace("\"c, sep)).Split(sep)
+                    If cur Is Nothing Then cur = part & sep : Continue For
+                    If part.Length = 0 Then Continue For
+                    Dim nxt As String = IO.Path.Combine(cur, part)
+                    If Not IO.File.Exists(nxt) AndAlso Not IO.Directory.Exists(nxt) Then
+                        nxt = IO.Directory.EnumerateFileSystemEntries(cur).FirstOrDefault(Function(e) String.Equals(IO.Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase))
+                    End If
+                    If nxt Is Nothing Then Return FileName
+                    cur = nxt
+                Next
+            Catch ex As Exception
+                Return FileName
+            End Try
+            Return If(IO.File.Exists(cur), cur, FileName)
+        End Function
+
         ''' <summary>The block definition for FullName, loaded from its symbol file when the drawing lacks it.</summary>
         Private Function getOrLoadBlockDef(TrAct As Transaction, Db As Database, FullName As String, MsgType As MsgTypes) As ObjectId
             Dim bkName As String = DWGNameToBlockName(FullName)
@@ -245,6 +270,7 @@ Namespace TORTERIO.TORTERIOAcadConn
             If Not id.IsNull Then Return id
             Dim file As String = FullName.Trim
             If Not isDrawingFileName(file) Then file &= ".dwg"
+            file = fileAnyCase(file)
             If Not IO.File.Exists(file) Then
                 Msg("Block '" & bkName & "' nicht in der Zeichnung und Symboldatei '" & file & "' nicht gefunden", Nothing, MsgType)
                 Return ObjectId.Null
@@ -514,12 +540,13 @@ Namespace TORTERIO.TORTERIOAcadConn
                 Dim ent As Entity = CType(tr.GetObject(EntityId, OpenMode.ForRead), Entity)
                 Dim ownerId As ObjectId = ent.OwnerId
                 tr.Commit()
-                setObjectDrawOrder(Doc, ownerId, ids, MoveToTop, MoveToBottom OrElse Not MoveToTop, LockDocument)
+                setObjectDrawOrder(Doc, ownerId, ids, MoveToBottom OrElse Not MoveToTop, MoveToTop, LockDocument)
             End Using
         End Sub
 
-        ''' <summary>Moves entities of the space SpaceId to the top or the bottom of its draw order.</summary>
-        Public Sub setObjectDrawOrder(Doc As Document, SpaceId As ObjectId, EntityIds As ObjectIdCollection, MoveToTop As Boolean, MoveToBottom As Boolean, Optional LockDocument As Boolean = True)
+        ''' <summary>Moves entities of the space SpaceId to the top (MoveToTop) or else the bottom (MoveToBottom) of its
+        ''' draw order; the caller that makes symbols visible ("Sichtbarkeit herstellen") passes (False, True).</summary>
+        Public Sub setObjectDrawOrder(Doc As Document, SpaceId As ObjectId, EntityIds As ObjectIdCollection, MoveToBottom As Boolean, MoveToTop As Boolean, Optional LockDocument As Boolean = True)
             If EntityIds Is Nothing OrElse EntityIds.Count = 0 OrElse Not (MoveToTop OrElse MoveToBottom) Then Return
             Dim lck As DocumentLock = If(LockDocument, Doc.LockDocument(), Nothing)
             Try

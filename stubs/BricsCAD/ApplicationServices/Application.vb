@@ -181,16 +181,39 @@ Namespace Bricscad.ApplicationServices
         End Function
 
         Public Shared Function ShowModalDialog(formToShow As Form) As DialogResult
+            ClickHandlersBeforeClose(formToShow)
             Return formToShow.ShowDialog()
         End Function
 
         Public Shared Function ShowModalDialog(owner As IWin32Window, formToShow As Form) As DialogResult
+            ClickHandlersBeforeClose(formToShow)
             Return formToShow.ShowDialog(owner)
         End Function
 
         Public Shared Function ShowModalDialog(owner As IWin32Window, formToShow As Form, persist As Boolean) As DialogResult
+            ClickHandlersBeforeClose(formToShow)
             Return formToShow.ShowDialog(owner)
         End Function
+
+        ''' <summary>
+        ''' On the .NET Framework a button with a DialogResult closes a modal dialog after its Click
+        ''' handlers have run; Mono closes it (FormClosed included) before them. The buttons' results
+        ''' are moved into a Click handler of their own, added last, so the order is the host's.
+        ''' </summary>
+        Private Shared Sub ClickHandlersBeforeClose(parent As Control)
+            For Each c As Control In parent.Controls
+                Dim b As Button = TryCast(c, Button)
+                If b IsNot Nothing AndAlso b.DialogResult <> DialogResult.None Then
+                    Dim result As DialogResult = b.DialogResult
+                    b.DialogResult = DialogResult.None
+                    AddHandler b.Click, Sub()
+                                            Dim f As Form = b.FindForm()
+                                            If f IsNot Nothing Then f.DialogResult = result
+                                        End Sub
+                End If
+                ClickHandlersBeforeClose(c)
+            Next
+        End Sub
 
         Public Shared Sub ShowModelessDialog(formToShow As Form)
             formToShow.Show()

@@ -245,6 +245,14 @@ Namespace Teigha.DatabaseServices
             For Each e In ms.Entities()
                 b.mEntIds.Add(CopyTree(e, id))
             Next
+            ' as the host's INSERT of a drawing: the source's named blocks, layers, linetypes, text
+            ' and dimension styles come along (existing ones kept), used or not
+            For Each tableId In {mSrc.BlockTableId, mSrc.LayerTableId, mSrc.LinetypeTableId, mSrc.TextStyleTableId, mSrc.DimStyleTableId}
+                For Each recId In DirectCast(tableId.Target, SymbolTable).mIds.ToList()
+                    Dim rec = TryCast(recId.Target, SymbolTableRecord)
+                    If rec IsNot Nothing AndAlso Not rec.IsErased AndAlso Not rec.mName.StartsWith("*") Then EnsureNamed(tableId, rec.mName)
+                Next
+            Next
             Translate()
             Return id
         End Function

@@ -1,0 +1,427 @@
+' The draw-function tab (catalogue, drag of a function into the drawing, the draw functions and the
+' layer filter) and drawing from survey codes.
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports System.Windows.Forms
+Imports TORTERIO.HMap
+Imports TORTERIO.TORTERIOTools
+Imports DrawFunc = TORTERIO.HMap.UC_HMapDrawUI.HMapDrawFunc
+
+Public Class DrawFunctionTests
+
+    Private Shared ReadOnly Settings As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+
+    ' ------------------------------------------------------------------ helpers
+
+    Private Shared Function Start() As Document
+        Dim doc As Document = TestHost.NewDrawing()
+        If HMapLoad.HMapMainUI Is Nothing Then HMapLoad.HMapInitialize.InitializeValues_UserInterface()
+        AppGlobal.AcadDocHandler = New AcadDocHandler(Bricscad.ApplicationServices.Application.DocumentManager)
+        Return doc
+    End Function
+
+    Private Shared ReadOnly Property Ui As UC_HMapDrawUI
+        Get
+            Return HMapLoad.HMapDrawUI
+        End Get
+    End Property
+
+    ''' <summary>Writes a catalogue into a fresh HMapNET\HMapDrawFunctions folder and lets the tab find and load it.</summary>
+    Private Shared Sub LoadCatalogue(functions As String, filters As String)
+        Dim root As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_" & Guid.NewGuid().ToString("N"))
+        Dim dir As String = root & "\HMapNET\HMapDrawFunctions"
+        IO.Directory.CreateDirectory(dir)
+        IO.File.WriteAllText(dir & "\HMap_Kataster_T.xml",
+            "<?xml version=""1.0""?><HMapDrawFuncConfig><HMapDrawFunctions>" & functions &
+            "</HMapDrawFunctions><HMapLayerFilters>" & filters & "</HMapLayerFilters></HMapDrawFuncConfig>")
+        Settings.TORTERIOAcadAppsPath = root
+        GetType(UC_HMapDrawUI).GetField("pEnableEvaluated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Ui, False)
+        Assert.True(Ui.Initialize())
+    End Sub
+
+    Private Shared Function Func(name As String, tree As String, funcName As String, Optional layer As String = "", Optional block As String = "") As String
+        Return $"<DrawFunction><Name>{name}</Name><TreePosition>{tree}</TreePosition><FunctionName>{funcName}</FunctionName><LayerName>{layer}</LayerName><BlockName>{block}</BlockName></DrawFunction>"
+    End Function
+
+    Private Shared Function Filter(name As String, filterStr As String) As String
+        Return $"<LayerFilter><FilterName>{name}</FilterName><FilterString>{filterStr}</FilterString></LayerFilter>"
+    End Function
+
+    ''' <summary>Selects the filter row (selected and current) in the grid of the tab.</summary>
+    Private Shared Sub SelectFilterRow(index As Integer)
+        Dim row As DataGridViewRow = Ui.DGV_LayerReplaces.Rows(index)
+        Ui.DGV_LayerReplaces.CurrentCell = row.Cells(1)
+        row.Selected = True
+    End Sub
+
+    ''' <summary>The tree node of a catalogue function by its path ("Group\Name").</summary>
+    Private Shared Function Node(path As String) As TreeNode
+        Dim found As TreeNode() = Ui.TREE_HMapDraw_Functions.Nodes.Find("\" & path, True)
+        Return If(found.Length = 0, Nothing, found(0))
+    End Function
+
+    ''' <summary>Drags the function shown in the property grid from the tree into the drawing (drop point, then the function's answers).</summary>
+    Private Shared Sub Drag(func As DrawFunc, ParamArray answers As Object())
+        Ui.PG_HMapDrawFunc.SelectedObject = func
+        TestHost.Answer(New Point3d(0, 0, 0))
+        TestHost.Answer(answers)
+        GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ui.TREE_HMapDraw_Functions, {New MouseEventArgs(MouseButtons.Left, 0, 5, 5, 0)})
+    End Sub
+
+    Private Shared Function NewFunc(funcName As String, Optional layer As String = "", Optional block As String = "") As DrawFunc
+        Return New DrawFunc With {.Name = funcName, .TreePosition = "Test", .FunctionName = funcName, .LayerName = layer, .BlockName = block}
+    End Function
+
+    Private Shared Function AddEntity(doc As Document, ent As Entity, Optional layer As String = Nothing) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            If layer IsNot Nothing Then
+                Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
+                If Not lt.Has(layer) Then
+                    Dim ltr As New LayerTableRecord With {.Name = layer}
+                    lt.Add(ltr)
+                    tr.AddNewlyCreatedDBObject(ltr, True)
+                End If
+                ent.Layer = layer
+            End If
+            Dim id As ObjectId = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    Private Shared Function LayerOf(doc As Document, id As ObjectId) As String
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Return CType(tr.GetObject(id, OpenMode.ForRead), Entity).Layer
+        End Using
+    End Function
+
+    Private Shared Function Layer(doc As Document, name As String) As LayerTableRecord
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForRead)
+            If Not lt.Has(name) Then Return Nothing
+            Return tr.GetObject(lt(name), OpenMode.ForRead)
+        End Using
+    End Function
+
+    ' ------------------------------------------------------------------ #49 survey codes
+
+    ''' <summary>A symbol folder with a point symbol PKT (PNR) and a tree symbol BAUM, loaded as the symbol library.</summary>
+    Private Shared Sub PointSymbols()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_sym_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        For Each sym As String In {"PKT", "BAUM"}
+            Using db As New Database(True, True)
+                Using tr As Transaction = db.TransactionManager.StartTransaction()
+                    Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                    Dim c As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
+                    ms.AppendEntity(c)
+                    tr.AddNewlyCreatedDBObject(c, True)
+                    Dim ad As New AttributeDefinition(New Point3d(1, 0, 0), "", "PNR", "PNR", ObjectId.Null)
+                    ms.AppendEntity(ad)
+                    tr.AddNewlyCreatedDBObject(ad, True)
+                    tr.Commit()
+                End Using
+                db.SaveAs(IO.Path.Combine(dir, sym & ".DWG"), DwgVersion.Current)
+            End Using
+            IO.File.WriteAllText(IO.Path.Combine(dir, sym & ".cfg"), "GROUP:Punkte" & vbCrLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbCrLf)
+        Next
+        Settings.HMapSymbolDir = dir
+        Settings.HMapSymbolDirPreferred = ""
+        Assert.True(HMapSymbols.InitSymbols())
+    End Sub
+
+    ''' <summary>Inserts a PKT point with its number and the line code of the survey (XData "HMapPoint", entry 14).</summary>
+    Private Shared Function AddCodedPoint(doc As Document, pnr As String, x As Double, y As Double, code As String) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite)
+            Dim info As Type2Block = HMapSymbols.HMapBlockInfos("TORTERIOKey_PKT")
+            Dim id As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, ms, info.BlockFullName, New Point3d(x, y, 400), doc.Database.Clayer, New Scale3d(1), 0, True)
+            Dim br As BlockReference = tr.GetObject(id, OpenMode.ForWrite)
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, br.AttributeCollection, "PNR", pnr, False, False)
+            Dim rat As RegAppTable = tr.GetObject(doc.Database.RegAppTableId, OpenMode.ForWrite)
+            If Not rat.Has("HMapPoint") Then
+                Dim r As New RegAppTableRecord With {.Name = "HMapPoint"}
+                rat.Add(r)
+                tr.AddNewlyCreatedDBObject(r, True)
+            End If
+            Dim vals As New List(Of TypedValue) From {New TypedValue(1001, "HMapPoint")}
+            For i As Integer = 1 To 14
+                vals.Add(New TypedValue(1000, If(i = 14, code, "")))
+            Next
+            br.XData = New ResultBuffer(vals.ToArray())
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    ''' <summary>A code list in the code-list folder, chosen in the main tab: code 1 = tree symbol and a fence line on ZAUN.</summary>
+    Private Shared Sub CodeList()
+        Dim root As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_cod_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(root & "\HMapNET\HMapCodeLists")
+        Dim row As String() = Enumerable.Repeat("", 23).ToArray()
+        row(1) = "1" : row(2) = "0" : row(5) = "BAUM" : row(11) = "PLINESTARTCONTINUE" : row(13) = "ZAUN" : row(22) = "Zaun"
+        IO.File.WriteAllText(root & "\HMapNET\HMapCodeLists\codes.csv", "# Code;CodeOrder;..." & vbCrLf & String.Join(";", row) & vbCrLf)
+        Settings.TORTERIOAcadAppsPath = root
+        Dim combo As ComboBox = HMapLoad.HMapMainUI.COMB_SurveyCodingFileName
+        combo.Items.Clear()
+        combo.SelectedIndex = combo.Items.Add("codes.csv")
+    End Sub
+
+    <Fact>
+    Public Sub SurveyCodes_PointsAndLines_SetSymbolsAndDrawTheFence()
+        Dim doc As Document = Start()
+        PointSymbols()
+        CodeList()
+        AddCodedPoint(doc, "1", 0, 0, "1")
+        AddCodedPoint(doc, "2", 10, 0, "1")
+        AddCodedPoint(doc, "3", 10, 10, "1")
+        GetType(UC_HMapMainUI).GetMethod("CMD_SurveyCodingDraw_PointAndLine_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(HMapLoad.HMapMainUI, {Nothing, EventArgs.Empty})
+        Dim plines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LWPOLYLINE")
+        Assert.Single(plines)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim pl As Polyline = tr.GetObject(plines(0), OpenMode.ForRead)
+            Assert.Equal("ZAUN", pl.Layer)
+            Assert.Equal(3, pl.NumberOfVertices)
+            Assert.Equal(New Point2d(10, 10), pl.GetPoint2dAt(2))
+            Dim inserts As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+            Assert.Equal(3, inserts.Count)
+            For Each id As ObjectId In inserts
+                Assert.Equal("BAUM", CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).Name)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SurveyCodes_UnknownCode_IsReportedAndNoLineDrawn()
+        Dim doc As Document = Start()
+        PointSymbols()
+        CodeList()
+        AddCodedPoint(doc, "1", 0, 0, "7")
+        AddCodedPoint(doc, "2", 10, 0, "7")
+        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
+        AppGlobal.drawLinesSurveyCoded()
+        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All) > last)
+        Assert.Empty(TestHost.ModelSpaceIds(doc, "LWPOLYLINE"))
+    End Sub
+
+    ' ------------------------------------------------------------------ #53 catalogue
+
+    <Fact>
+    Public Sub Catalogue_LoadsTreeAndFilters_SavesAndDeletesFunctions()
+        Start()
+        LoadCatalogue(Func("Gerade", "Linien\Grenzen", "Linie", "GR_*") & Func("Kreis", "Kreise", "Kreis"),
+                      Filter("Kataster", "K_??_*") & Filter("Kanal", "KM_*"))
+        Assert.Equal("HMap_Kataster_T.xml", Ui.COMB_HMapDrawMain_ConfigFile.Text)
+        Assert.Equal("Linie", CType(Node("Linien\Grenzen\Gerade").Tag, DrawFunc).FunctionName)
+        Assert.NotNull(Node("Kreise\Kreis"))
+        Assert.Equal(2, Ui.DGV_LayerReplaces.Rows.Count)
+        Assert.Equal("KM_*", Ui.DGV_LayerReplaces.Rows(1).Cells(2).Value)
+
+        ' a new function saved to the tree, then deleted again with its emptied group
+        Dim handler = Sub(name As String) GetType(UC_HMapDrawUI).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ui, {Ui, EventArgs.Empty})
+        handler("CMD_DrawFunc_NewForTree_Click")
+        Dim f As DrawFunc = Ui.PG_HMapDrawFunc.SelectedObject
+        f.Name = "Bogen" : f.TreePosition = "Linien\Bogen" : f.FunctionName = "Bogen"
+        Assert.True(f.isReadyForSave())
+        handler("CMD_DrawFunc_SaveToTree_Click")
+        Assert.Same(f, Node("Linien\Bogen\Bogen").Tag)
+        Ui.TREE_HMapDraw_Functions.SelectedNode = Node("Linien\Bogen\Bogen")
+        handler("CMD_DrawFunc_DeleteFromTree_Click")
+        Assert.Null(Node("Linien\Bogen"))
+        Assert.NotNull(Node("Linien\Grenzen\Gerade"))
+    End Sub
+
+    <Fact>
+    Public Sub Catalogue_FunctionNeedsKnownNameAndItsInputs()
+        Assert.False(NewFunc("Gerade").isReadyForSave())
+        Assert.False(NewFunc("Block einfügen").isReadyForSave())
+        Assert.True(NewFunc("Block einfügen", block:="BAUM").isReadyForSave())
+        Assert.False(NewFunc("Lisp-Funktion").isReadyForSave())
+    End Sub
+
+    ' ------------------------------------------------------------------ #54 drag a function into the drawing
+
+    <Fact>
+    Public Sub Drag_LineFunction_MakesCombinedLayerAndDrawsLine()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Gerade", "Linien", "Linie", "*GR_L"), Filter("Kataster", "K_??_*"))
+        SelectFilterRow(0)
+        Drag(NewFunc("Linie", "*GR_L"), New Point3d(0, 0, 0), New Point3d(10, 5, 0), "")
+        Assert.NotNull(Layer(doc, "K_GR_L"))
+        Dim lines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
+        Assert.Single(lines)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(New Point3d(10, 5, 0), CType(tr.GetObject(lines(0), OpenMode.ForRead), Line).EndPoint)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Drag_WithoutFilterRow_ReportsAndDrawsNothing()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Gerade", "Linien", "Linie", "GR"), "")
+        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
+        Drag(NewFunc("Linie", "GR"), New Point3d(0, 0, 0), New Point3d(10, 5, 0), "")
+        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All) > last)
+        Assert.Empty(TestHost.ModelSpaceIds(doc, "LINE"))
+    End Sub
+
+    ' ------------------------------------------------------------------ #55 DKM layer conversion
+
+    <Fact>
+    Public Sub DkmToOecad_MovesEntitiesToTypedTargetLayers()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("DKM", "DKM", "DKM_to_ÖCAD"), Filter("ÖCAD", "OE_????_?"))
+        SelectFilterRow(0)
+        Dim ln As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(5, 0, 0)), "GR")
+        Dim txt As ObjectId = AddEntity(doc, New DBText With {.TextString = "12", .Height = 1}, "GST")
+        Dim keep As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(0, 5, 0)), "LONG")
+        Drag(NewFunc("DKM_to_ÖCAD"))
+        Assert.Equal("OE_GR___L", LayerOf(doc, ln))
+        Assert.Equal("OE_GST__T", LayerOf(doc, txt))
+        Assert.Equal("LONG", LayerOf(doc, keep))
+    End Sub
+
+    <Fact>
+    Public Sub DkmToPrilevex_CopiesParcelLinesToBLayer()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("DKM", "DKM", "DKM_to_PRILEVEX"), Filter("P", "*"))
+        SelectFilterRow(0)
+        Dim ln As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(5, 0, 0)) With {.ColorIndex = 1}, "KG")
+        AddEntity(doc, New Line(Point3d.Origin, New Point3d(0, 5, 0)), "GR")
+        Drag(NewFunc("DKM_to_PRILEVEX"))
+        Dim layers As List(Of String) = TestHost.ModelSpaceIds(doc, "LINE").Select(Function(id) LayerOf(doc, id)).ToList()
+        Assert.Equal(3, layers.Count)
+        Assert.Contains("KG_B", layers)
+        Assert.DoesNotContain("GR_B", layers)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.True(CType(tr.GetObject(ln, OpenMode.ForRead), Entity).Color.IsByLayer)
+        End Using
+    End Sub
+
+    ' ------------------------------------------------------------------ #56 DKM deleted markers
+
+    <Fact>
+    Public Sub MarkErased_LineGetsMidpointMarkerAndDeletedLayer()
+        Dim doc As Document = Start()
+        PointSymbols()
+        AppGlobal.HMapDWGMassstab = 1000
+        LoadCatalogue(Func("Löschen", "DKM", "DKM-Element-Löschen", "DEL", "BAUM"), Filter("Alle", "*"))
+        SelectFilterRow(0)
+        Dim ln As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(10, 0, 0)), "GR")
+        Drag(NewFunc("DKM-Element-Löschen", "DEL", "BAUM"), ln, "")
+        Assert.Equal("DELL", LayerOf(doc, ln))
+        Dim markers As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+        Assert.Single(markers)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(markers(0), OpenMode.ForRead)
+            Assert.Equal("BAUM", br.Name)
+            Assert.Equal("DEL", br.Layer)
+            Assert.Equal(New Point3d(5, 0, 0), br.Position)
+            Assert.Equal(Math.PI / 2, br.Rotation, 6)
+        End Using
+    End Sub
+
+    ' ------------------------------------------------------------------ #58 band, break lines
+
+    <Fact>
+    Public Sub BreakLines_SplitsBothCurvesAtTheirCrossing()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Brechen", "Edit", "Kreuzende L brechen"), "")
+        Dim a As ObjectId = AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
+        Dim b As ObjectId = AddEntity(doc, New Line(New Point3d(4, -5, 0), New Point3d(4, 5, 0)))
+        Drag(NewFunc("Kreuzende L brechen"), a, b)
+        Dim lines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
+        Assert.Equal(4, lines.Count)
+        Assert.DoesNotContain(a, lines)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim lengths As List(Of Double) = lines.Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Line).Length).OrderBy(Function(l) l).ToList()
+            Assert.Equal({4.0, 5.0, 5.0, 6.0}, lengths.Select(Function(l) Math.Round(l, 6)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BreakLines_SameCurveTwice_IsRefused()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Brechen", "Edit", "Kreuzende L brechen"), "")
+        Dim a As ObjectId = AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
+        Drag(NewFunc("Kreuzende L brechen"), a, a)
+        Assert.Equal({a}, TestHost.ModelSpaceIds(doc, "LINE"))
+    End Sub
+
+    <Fact>
+    Public Sub Band_Filled_HatchesTheClosedPolyline()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Band", "Flächen", "Band"), "")
+        Dim pl As New Polyline()
+        For Each p As Point2d In {New Point2d(0, 0), New Point2d(10, 0), New Point2d(10, 10), New Point2d(0, 10)}
+            pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
+        Next
+        pl.Closed = True
+        AddEntity(doc, pl, "FL")
+        Drag(NewFunc("Band"), TestHost.ModelSpaceIds(doc)(0), "Gefüllt")
+        Dim hatches As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "HATCH")
+        Assert.Single(hatches)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim h As Hatch = tr.GetObject(hatches(0), OpenMode.ForRead)
+            Assert.Equal("SOLID", h.PatternName)
+            Assert.Equal("FL", h.Layer)
+            Assert.Equal(100.0, h.Area, 6)
+        End Using
+    End Sub
+
+    ' ------------------------------------------------------------------ #57 parcel division export
+
+    <Fact>
+    Public Sub TrennstueckExport_WritesTrnFileNextToDrawing()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Export", "Teilung", "Trennstück-Export", block:="TRENN"), "")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            Dim btr As New BlockTableRecord() With {.Name = "TRENN"}
+            bt.Add(btr)
+            tr.AddNewlyCreatedDBObject(btr, True)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim br As New BlockReference(Point3d.Origin, btr.ObjectId)
+            ms.AppendEntity(br)
+            tr.AddNewlyCreatedDBObject(br, True)
+            For Each kv As String() In {({"NR", "7"}), ({"FLAECHE", "123,6"}), ({"GNR_AUS", "12/1"}), ({"NUTZ_AUS", "Acker Wiese"}), ({"GNR_ZU", "12/2"}), ({"NUTZ_ZU", "Garten"})}
+                Dim ar As New AttributeReference() With {.Tag = kv(0), .TextString = kv(1)}
+                br.AttributeCollection.AppendAttribute(ar)
+                tr.AddNewlyCreatedDBObject(ar, True)
+            Next
+            tr.Commit()
+        End Using
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_" & Guid.NewGuid().ToString("N") & ".dwg")
+        doc.Database.SaveAs(file, DwgVersion.Current)
+        Drag(NewFunc("Trennstück-Export", block:="TRENN"))
+        Dim trn As String = IO.Path.ChangeExtension(file, "trn")
+        Assert.True(IO.File.Exists(trn))
+        Assert.Equal("TR=7 FL=124 BE=o GV=12/1 BV=Acker/Wiese GZ=12/2 BZ=Garten", IO.File.ReadAllText(trn).Trim())
+    End Sub
+
+    ' ------------------------------------------------------------------ #59 layer filter freeze/thaw
+
+    <Fact>
+    Public Sub LayerState_FreezesAndThawsByTickedFilterRows()
+        Dim doc As Document = Start()
+        LoadCatalogue("", Filter("Kataster", "K_*") & Filter("Kanal", "KM_*") & Filter("Rest", "X*"))
+        AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "K_GR")
+        AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "KM_WI")
+        AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "XY")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            CType(tr.GetObject(Layer(doc, "KM_WI").ObjectId, OpenMode.ForWrite), LayerTableRecord).IsFrozen = True
+            tr.Commit()
+        End Using
+        Ui.DGV_LayerReplaces.Rows(0).Cells(0).Value = 0
+        Ui.DGV_LayerReplaces.Rows(1).Cells(0).Value = 1
+        AppGlobal.HMapDraw_SetLayerFilter()
+        Assert.True(Layer(doc, "K_GR").IsFrozen)
+        Assert.False(Layer(doc, "KM_WI").IsFrozen)
+        Assert.False(Layer(doc, "XY").IsFrozen)
+    End Sub
+
+End Class
