@@ -17,7 +17,16 @@ build() {
 }
 
 with_display() {
-  if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi
+  if [ -n "${DISPLAY:-}" ]; then "$@"; return; fi
+  # Xvfb picks a free display number itself (-displayfd), so parallel runs don't collide
+  local fifo; fifo=$(mktemp -u); mkfifo "$fifo"
+  Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp 3>"$fifo" >/dev/null 2>&1 &
+  local xpid=$!
+  local num; read -r num <"$fifo"; rm -f "$fifo"
+  local rc=0
+  DISPLAY=":$num" "$@" || rc=$?
+  kill "$xpid" 2>/dev/null || true
+  return $rc
 }
 
 case "${1:-build}" in

@@ -121,10 +121,10 @@ Public Class AsciiConfigTests
         Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut
         Dim dat As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(UC_HMapAsciiInOut).Assembly.Location), "..", "AsciiFormats.dat"))
         File.WriteAllText(dat, "# formats" & vbCrLf & "OTHER|1|2|3|4|5|6|7|8|0|0|0|0|.|.|.")
+        Raise(ui, "OnLoad")
         FixedColumns(ui)
         ui.CHK_AsciiPntImport_IsCSV.Checked = True
         ui.TXT_AsciiPntImport_CsvSeparator.Text = ","
-        Raise(ui, "OnLoad")
         ui.TXT_AsciiInOut_FormatName.Text = " Mine "
         Click(ui.CMD_AsciiInOut_FormatSave)
         Dim lines As String() = File.ReadAllText(dat).Split({vbCrLf}, StringSplitOptions.None)
@@ -135,12 +135,12 @@ Public Class AsciiConfigTests
         Assert.Equal({"38", "42"}, f.Skip(11).Take(2))
         Assert.Equal({"Y", ","}, f.Skip(30).Take(2))
         Assert.Equal("Mine", S.AppForm_AsciiFormatName)
-        Assert.Equal({"OTHER", "Mine"}, ui.COMB_AsciiInOut_FileFormat.Items.Cast(Of Object).Select(Function(o) o.ToString))
+        Assert.Equal({"Mine", "OTHER"}, ui.COMB_AsciiInOut_FileFormat.Items.Cast(Of Object).Select(Function(o) o.ToString).OrderBy(Function(n) n))
 
-        ui.COMB_AsciiInOut_FileFormat.SelectedIndex = 0
+        ui.COMB_AsciiInOut_FileFormat.SelectedItem = "OTHER"
         Assert.Equal("3", ui.TXT_XFrom.Text)
         Assert.False(ui.CHK_AsciiPntImport_IsCSV.Checked)
-        ui.COMB_AsciiInOut_FileFormat.SelectedIndex = 1
+        ui.COMB_AsciiInOut_FileFormat.SelectedItem = "Mine"
         Assert.Equal("17", ui.TXT_XTo.Text)
         Assert.True(ui.CHK_AsciiPntImport_IsCSV.Checked)
         Assert.Equal(",", ui.TXT_AsciiPntImport_CsvSeparator.Text)

@@ -198,5 +198,4 @@ Public Class ProfileDrawTests
         Assert.Equal(before(2) + New Vector3d(30, 40, 0), pts(2))
     End Sub
 
-
 End Class

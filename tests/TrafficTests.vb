@@ -402,6 +402,8 @@ Public Class TrafficTests
     End Function
 
     Private Shared pReady2 As Boolean
+    ''' <summary>A symbol folder (relative to the working folder) whose name the code's ToUpper leaves as it is.</summary>
+    Private Const UpperDir As String = "HMAPVERKSYM"
 
     ''' <summary>Start plus the symbols of road text, parking areas (vehicle, count) and a sign with DB_IDSTR.</summary>
     Private Shared Function Start2() As Document
@@ -412,8 +414,10 @@ Public Class TrafficTests
         If pReady2 Then Return doc
         IO.Directory.CreateDirectory(st.HMapVerkVerkehrFzgTopView_Directory)
         SymbolOf(IO.Path.Combine(SymDir, "VT_BM_TEXT.dwg"), AttDef("TEXTSPLIT"), AttDef("TEXTSPLITROTATE"))
-        SymbolOf(IO.Path.Combine(st.HMapVerkVerkehrFzgTopView_Directory, "PKW.dwg"), Pline(-1, -2, 1, -2, 1, 2))
-        SymbolOf(IO.Path.Combine(SymDir, "FzgAnzahl.dwg"), AttDef("ZAHL"))
+        ' the code upper-cases these names and folders, as the Windows file system allows (see ParkCounts)
+        SymbolOf(IO.Path.Combine(st.HMapVerkVerkehrFzgTopView_Directory, "PKW.DWG"), Pline(-1, -2, 1, -2, 1, 2))
+        IO.Directory.CreateDirectory(UpperDir)
+        SymbolOf(IO.Path.Combine(UpperDir, "FzgAnzahl.dwg"), AttDef("ZAHL"))
         Symbol("VT_VZ_205", 0.5, "DB_ID", "DB_IDSTR", "MASTSICHT_ID", "MAST_ID", "$BlInsLine_MAST;1", "$BlInsLine_MASTSICHT;1")
         pReady2 = True
         Return doc
@@ -488,7 +492,14 @@ Public Class TrafficTests
         Dim doc As Document = Start2()
         ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
         TestHost.Answer("PKW")
-        HMapLoad.HMapCommands.HMapVerkehr_findParkFlaechen()
+        ' the count label's folder must exist under its upper-cased name (a Windows file system ignores case)
+        Dim st As Global.TORTERIO.HMap.My.MySettings = Global.TORTERIO.HMap.My.MySettings.Default
+        st.HMapSymbolDir = UpperDir
+        Try
+            HMapLoad.HMapCommands.HMapVerkehr_findParkFlaechen()
+        Finally
+            st.HMapSymbolDir = SymDir
+        End Try
         ' all boundaries more than 4.2 m apart: stalls 2.5 m wide, one vehicle in each
         Assert.Equal(8, Blocks(doc).Where(Function(x) x.StartsWith("PKW@")).Count)
         Dim count As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT")(Blocks(doc).FindIndex(Function(x) x.StartsWith("FzgAnzahl@")))
@@ -502,9 +513,52 @@ Public Class TrafficTests
             counter = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), IO.Path.Combine(SymDir, "ZAEHLER.dwg"), Point3d.Origin, doc.Database.Clayer, New Scale3d(1), 0, True)
             tr.Commit()
         End Using
-        TestHost.Answer(New ObjectId() {counter})
+        TestHost.Answer(New ObjectId() {counter}, "")
         HMapLoad.HMapCommands.HMapVerkehr_ParkflaechenAnzahlPerRegion()
         Assert.Equal("Anzahl: 4", Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg;"))
+    End Sub
+
+    <Fact>
+    Public Sub BulkScale_ScalesViewsAndSignsAboutTheirMast()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = DrawMastViewSign(doc)
+        Link(ids)
+        TestHost.Answer("2")
+        HMapLoad.HMapCommands.HMapVerkehr_ScaleVzGlobal()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference() = ids.Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), BlockReference)).ToArray
+            Assert.Equal(New Point3d(10, 10, 0), br(0).Position)
+            Assert.Equal(New Point3d(14, 10, 0), br(1).Position)
+            Assert.Equal(New Point3d(18, 14, 0), br(2).Position)
+            Assert.Equal(1.0, br(0).ScaleFactors.X, 6)
+            Assert.Equal(2.0, br(1).ScaleFactors.X, 6)
+            Assert.Equal(2.0, br(2).ScaleFactors.X, 6)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BulkIds_OldIdAndGzGoIntoDbIdStr_ResetEmptiesTheIds()
+        Dim doc As Document = Start2()
+        Dim sign As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            sign = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), IO.Path.Combine(SymDir, "VT_VZ_205.dwg"), New Point3d(5, 5, 0), doc.Database.Clayer, New Scale3d(1), 0, True)
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, CType(tr.GetObject(sign, OpenMode.ForRead), BlockReference).AttributeCollection, "DB_ID", "42")
+            tr.Commit()
+        End Using
+        HMapLoad.HMapCommands.HMapVerkehr_SaveOldIDs()
+        Assert.Equal("OLDID:42", Att(doc, sign, "DB_IDSTR"))
+        Dim gz As String = IO.Path.Combine(SymDir, "gz.txt")
+        IO.File.WriteAllText(gz, "42;A-3" & vbCrLf & "7;B-1" & vbCrLf)
+        TestHost.Answer(gz)
+        Dim errs As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err)
+        HMapLoad.HMapCommands.HMapVerkehr_SetDBIDSTR_fromGZFile()
+        Assert.Equal("OLDID:42|GZ:A-3", Att(doc, sign, "DB_IDSTR"))
+        ' no sign with DB_ID 7: reported
+        Assert.Equal(errs + 1, TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err))
+        HMapLoad.HMapCommands.HMapVerkehr_SaveOldIDs()
+        HMapLoad.HMapCommands.HMapVerkehr_ResetVzIDs()
+        Assert.Equal("", Att(doc, sign, "DB_ID"))
+        Assert.Equal("OLDID:42|GZ:A-3", Att(doc, sign, "DB_IDSTR"))
     End Sub
 
 End Class

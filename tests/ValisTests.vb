@@ -93,7 +93,7 @@ Public Class ValisTests
         If AppGlobal.AcadDocHandler Is Nothing Then AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
         ' The user shows the palette and picks the VALIS tab: its Load lists the databases.
         Dim ps As Bricscad.Windows.PaletteSet = TestHost.SharedField(GetType(HMapLoad), "pHMapPaletteSet")
-        If UC_ValisMain.SharedInstance Is Nothing Then
+        If UC_ValisMain.SharedInstance IsNot ValisApp.pUIValisControl Then
             ps.Visible = True
             ps.Activate(ps.Count - 1)
             System.Windows.Forms.Application.DoEvents()
