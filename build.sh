@@ -39,7 +39,7 @@ case "${1:-build}" in
     # settings that the jobs save (My.Settings.Save) go to a fresh folder, so runs don't feed each other
     home=$(mktemp -d); export XDG_CONFIG_HOME=$home/config XDG_DATA_HOME=$home/data
     set +e
-    with_display mono "$runner" "$OUT/bin/Tests/Debug/TORTERIOHMap.Tests.dll" -noappdomain -parallel none -xml "$OUT/test-results.xml" "$@"
+    with_display timeout 1500 mono "$runner" "$OUT/bin/Tests/Debug/TORTERIOHMap.Tests.dll" -noappdomain -parallel none -xml "$OUT/test-results.xml" "$@"
     rc=$?
     set -e
     python3 - "$OUT/test-results.xml" <<'PY'

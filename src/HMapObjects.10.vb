@@ -187,8 +187,9 @@ Partial Public Class HMapObjects
                         End If
                         'XData-Infos bei Darstellungs-Elements eintragen
                         If Not pDispLines Is Nothing AndAlso pDispLines.Count > 0 Then
-                            ' All three entries are reset for display elements: SubEnt with marker
-                            ' 2 separates them from main entities marked 1.
+                            ' All three entries are reset for display elements: VerkKurvenlinie
+                            ' (8193, the role getAllGeom collects into pDispLines) with marker 2
+                            ' separates them from main entities marked 1.
                             xDatType1(0) = 1001 : xDatVal1(0) = Key
                             xDatType1(1) = 1071 : xDatVal1(1) = VerkEntityType.VerkKurvenlinie
                             xDatType1(2) = 1070 : xDatVal1(2) = 2

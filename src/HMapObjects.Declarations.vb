@@ -316,10 +316,11 @@ Partial Public Class HMapObjects
 
         ''' <summary>
         ''' Redraws the profile from its cached values and saves them (the callers change a
-        ''' setting first and then call this).
+        ''' setting, or which blocks carry the profile's key, first and then call this: the
+        ''' stations are read anew from the tagged objects).
         ''' </summary>
         Public Overrides Function saveCacheData(ByRef TrAct As Transaction, ByRef AcadDoc As Bricscad.ApplicationServices.Document) As Boolean
-            Return saveCacheData(TrAct, AcadDoc, False, True)
+            Return saveCacheData(TrAct, AcadDoc, True, True)
         End Function
 
     End Class

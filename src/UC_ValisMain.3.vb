@@ -68,7 +68,7 @@ Partial Public Class UC_ValisMain
 
         '*** Load possible Tempaltes for user to select and use for creation a new DWG based on Template
         Dim listTemplates As List(Of String) = getTemplates()
-        If listTemplates IsNot Nothing Then
+        If listTemplates IsNot Nothing AndAlso listTemplates.Count > 0 Then
             Dim indexActiveItem As Integer = 0
             For Each TemplateFile As String In listTemplates
                 Dim Name_Template As String = My.Computer.FileSystem.GetFileInfo(TemplateFile).Name

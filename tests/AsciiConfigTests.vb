@@ -152,6 +152,88 @@ Public Class AsciiConfigTests
         Assert.Equal(3, File.ReadAllText(dat).Split({vbCrLf}, StringSplitOptions.None).Length)
     End Sub
 
+    <Fact>
+    Public Sub ConfigExportImport_WritesTheSettingsAsXmlAndReadsThemBack()
+        AsciiDrawing()
+        Dim ui As UC_HMapConfig = TestHost.SharedField(GetType(HMapLoad), "pHMapConfigUI")
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_cfg_xml")
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Directory.CreateDirectory(dir)
+        S.HMapConfigDirectory_XmlExport = dir
+        Dim xml As String = Path.Combine(dir, "export.xml")
+        S.HMapPnt_HeightDecPlaces = 4
+        WhileModal(Sub() Click(ui.CMD_ConfigExportToFile), Sub(f) ChooseFile(f, xml))
+        Dim doc As New Xml.XmlDocument()
+        doc.Load(xml)
+        Assert.Equal("4", doc.SelectSingleNode("/HMapAllConfig/ConfigProps_allgemein/Pnt_HeightDecPlaces").InnerText)
+
+        S.HMapPnt_HeightDecPlaces = 1
+        WhileModal(Sub() Click(ui.CMD_ConfigImportFromFile), Sub(f) ChooseFile(f, xml))
+        Assert.Equal(4S, S.HMapPnt_HeightDecPlaces)
+    End Sub
+
+    <Fact>
+    Public Sub EditSettings_GridShowsTheGroupAndStoresAcceptedValues()
+        AsciiDrawing()
+        Dim ui As UC_HMapConfig = TestHost.SharedField(GetType(HMapLoad), "pHMapConfigUI")
+        ui.COMB_HMapProperties.SelectedIndex = 1
+        ui.COMB_HMapProperties.SelectedIndex = 0
+        Dim grid As System.Windows.Forms.PropertyGrid = ui.PG_HMapProperties
+        Assert.IsType(Of UC_HMapConfig.HMapSettings_allgemein)(grid.SelectedObject)
+        Dim prop As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject)("Pnt_HeightDecPlaces")
+        Assert.Equal("HOEHE_Dezimalstellen", prop.DisplayName)
+        S.HMapPnt_HeightDecPlaces = 2
+        Assert.Equal(2S, prop.GetValue(grid.SelectedObject))
+        ' as the grid does it: the value goes through the property, then PropertyValueChanged
+        For Each v As Short In {5S, -1S}
+            prop.SetValue(grid.SelectedObject, v)
+            grid.GetType().GetMethod("OnPropertyValueChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New System.Windows.Forms.PropertyValueChangedEventArgs(grid.SelectedGridItem, 2S)})
+        Next
+        Assert.Equal(5S, S.HMapPnt_HeightDecPlaces)
+    End Sub
+
+    <Fact>
+    Public Sub DevEnvTab_ShowsTheProgramNameAndVersion()
+        AsciiDrawing()
+        Dim ui As UC_HMapDevEnv = TestHost.SharedField(GetType(HMapLoad), "pHMapDevEnvUI")
+        Raise(ui, "OnLoad")
+        ' My.Application.Info names the entry program; BricsCAD's is native, a managed host (here
+        ' the test runner) names itself
+        Dim entry As Reflection.AssemblyName = If(Reflection.Assembly.GetEntryAssembly(), GetType(UC_HMapDevEnv).Assembly).GetName()
+        Dim v As Version = entry.Version
+        Assert.Equal(entry.Name, ui.TXT_DevEnv_AppName.Text)
+        Assert.Equal($"{v.Major}.{v.Minor}.{v.Revision}", ui.TXT_DevEnv_AppVersion.Text)
+    End Sub
+
+    ''' <summary>Answers a file dialog of WinForms on Mono: types the file name and presses Save/Open.</summary>
+    Private Shared Sub ChooseFile(f As System.Windows.Forms.Form, fileName As String)
+        Dim name = f.Controls.OfType(Of System.Windows.Forms.ComboBox).FirstOrDefault(Function(c) c.GetType() Is GetType(System.Windows.Forms.ComboBox) AndAlso c.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDown)
+        If name Is Nothing Then Return
+        name.Text = fileName
+        f.Controls.OfType(Of System.Windows.Forms.Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Runs action; a modal form that it opens (a file dialog, a message box) is handed to onForm
+    ''' once, and closed if onForm leaves it open.
+    ''' </summary>
+    Private Shared Sub WhileModal(action As Action, onForm As Action(Of System.Windows.Forms.Form))
+        Dim known As New HashSet(Of System.Windows.Forms.Form)(System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form))
+        Using t As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+                                       If known.Add(f) AndAlso f.Modal Then
+                                           onForm(f)
+                                           If f.Visible Then f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+            t.Stop()
+        End Using
+    End Sub
+
     ''' <summary>The block references of model space: position and attribute values by tag.</summary>
     Private Shared Function Points(doc As Document) As List(Of (Point3d, Dictionary(Of String, String)))
         Dim res As New List(Of (Point3d, Dictionary(Of String, String)))

@@ -424,4 +424,222 @@ Public Class DrawFunctionTests
         Assert.False(Layer(doc, "XY").IsFrozen)
     End Sub
 
+    ' ------------------------------------------------------------------ #53 catalogue export / import
+
+    Private Shared Sub Click(handler As String)
+        GetType(UC_HMapDrawUI).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ui, {Ui, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub Catalogue_Export_WritesXmlAndReloadsItFromTheFolder()
+        Start()
+        LoadCatalogue(Func("Gerade", "Linien", "Linie", "GR"), Filter("Kataster", "K_*"))
+        Using t As Timer = ProfileDrawTests.OnModal(Sub(f) ProfileDrawTests.FileDialogAccept(f, "Export"))
+            Click("CMD_DrawFunc_ConfigExport_Click")
+        End Using
+        Dim file As String = Settings.TORTERIOAcadAppsPath & "\HMapNET\HMapDrawFunctions\Export.xml"
+        Assert.True(IO.File.Exists(file))
+        Assert.Contains("<FilterString>K_*</FilterString>", IO.File.ReadAllText(file))
+        Assert.Equal("Export.xml", Ui.COMB_HMapDrawMain_ConfigFile.Text)
+        Assert.Equal("Linie", CType(Node("Linien\Gerade").Tag, DrawFunc).FunctionName)
+    End Sub
+
+    <Fact>
+    Public Sub Catalogue_ImportText_ReplacesTheFunctions()
+        Start()
+        LoadCatalogue(Func("Gerade", "Linien", "Linie", "GR"), Filter("Kataster", "K_*"))
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_" & Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllText(file, "Name;TreePosition;-;FunctionName;LayerName;LispString;BlockName" & vbCrLf & """Baum"";Bäume;;Block einfügen;VEG;;BAUM" & vbCrLf & "Kreis;Kreise;;Kreis" & vbCrLf)
+        ' the open dialog, then the message that asks to export the imported data
+        Using t As Timer = ProfileDrawTests.OnModal(Sub(f)
+                                                        If f.Controls.OfType(Of ComboBox).Any() Then ProfileDrawTests.FileDialogAccept(f, file) Else f.DialogResult = DialogResult.OK
+                                                    End Sub, 2)
+            Click("CMD_DrawFunc_ConfigImport_Click")
+        End Using
+        Assert.Null(Node("Linien\Gerade"))
+        Dim baum As DrawFunc = Node("Bäume\Baum").Tag
+        Assert.Equal("BAUM", baum.BlockName)
+        Assert.Equal("VEG", baum.LayerName)
+        Assert.Equal("Kreis", CType(Node("Kreise\Kreis").Tag, DrawFunc).FunctionName)
+        Assert.Equal(1, Ui.DGV_LayerReplaces.Rows.Count)
+    End Sub
+
+    ' ------------------------------------------------------------------ #57 parcel division frame / block
+
+    <Fact>
+    Public Sub TrennstueckRahmen_DrawsTheBoundaryAroundTheInnerPoint()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Rahmen", "Teilung", "Trennstück-Rahmen"), "")
+        ' two parcels side by side: 0..10 and 10..25 wide, 10 high
+        For Each xy As Double() In {({0.0, 0, 25, 0}), ({25.0, 0, 25, 10}), ({25.0, 10, 0, 10}), ({0.0, 10, 0, 0}), ({10.0, 0, 10, 10})}
+            AddEntity(doc, New Line(New Point3d(xy(0), xy(1), 0), New Point3d(xy(2), xy(3), 0)))
+        Next
+        Drag(NewFunc("Trennstück-Rahmen"), New Point3d(15, 5, 0))
+        Dim plines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LWPOLYLINE")
+        Assert.Single(plines)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim pl As Polyline = tr.GetObject(plines(0), OpenMode.ForRead)
+            Assert.True(pl.Closed)
+            Assert.Equal(150.0, pl.Area, 6)
+        End Using
+    End Sub
+
+    ''' <summary>Writes a symbol drawing (a circle and attribute definitions "tag=default") with its .cfg into dir; attributes with a default stay out of the .cfg.</summary>
+    Private Shared Sub WriteSymbol(dir As String, name As String, group As String, ParamArray tagDefaults As String())
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim ents As New List(Of Entity) From {New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)}
+                ents.AddRange(tagDefaults.Select(Function(td) New AttributeDefinition(Point3d.Origin, td.Split("="c).Last(), td.Split("="c)(0), td.Split("="c)(0), ObjectId.Null)))
+                For Each ent As Entity In ents
+                    ms.AppendEntity(ent)
+                    tr.AddNewlyCreatedDBObject(ent, True)
+                Next
+                tr.Commit()
+            End Using
+            db.SaveAs(IO.Path.Combine(dir, name & ".DWG"), DwgVersion.Current)
+        End Using
+        IO.File.WriteAllText(IO.Path.Combine(dir, name & ".cfg"), "GROUP:" & group & vbCrLf & String.Join("", tagDefaults.Where(Function(td) td.EndsWith("=")).Select(Function(td) $"ATT:{td.TrimEnd("="c)}{{V}}{{{td.TrimEnd("="c)}}}{{<{td.TrimEnd("="c)}>}}" & vbCrLf)))
+    End Sub
+
+    ''' <summary>Loads a symbol library from a fresh folder that write fills (with WriteSymbol).</summary>
+    Private Shared Sub LoadSymbols(write As Action(Of String))
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_lib_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        write(dir)
+        Settings.HMapSymbolDir = dir
+        Settings.HMapSymbolDirPreferred = ""
+        Assert.True(HMapSymbols.InitSymbols())
+    End Sub
+
+    ''' <summary>Inserts a library symbol at (x, y) with the given attribute values (tag=value).</summary>
+    Private Shared Function AddSymbol(doc As Document, name As String, x As Double, y As Double, ParamArray tagValues As String()) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite)
+            Dim id As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, ms, HMapSymbols.HMapBlockInfos("TORTERIOKey_" & name).BlockFullName, New Point3d(x, y, 0), doc.Database.Clayer, New Scale3d(1), 0, True)
+            For Each tv As String In tagValues
+                TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, CType(tr.GetObject(id, OpenMode.ForWrite), BlockReference).AttributeCollection, tv.Split("="c)(0), tv.Split("="c)(1), False, False)
+            Next
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub TrennstueckBlock_FillsTheDivisionBlockFromPicksAndLandUseDialog()
+        Dim doc As Document = Start()
+        LoadSymbols(Sub(dir)
+                        WriteSymbol(dir, "GST", "DKM", "GNR=", "GNRUNR=", "KGNR=")
+                        WriteSymbol(dir, "FIG048", "DKM-Nutzung")
+                        WriteSymbol(dir, "FIG040", "DKM-Nutzung")
+                        WriteSymbol(dir, "TRENN", "Teilung", "NR=", "KGNR=", "GNR_AUS=", "GNR_ZU=", "NUTZ_AUS=", "NUTZ_ZU=", "FLAECHE=", "PLINE_HANDLE=", "FLTEXT=<<FLAECHE;0,0>> m²")
+                    End Sub)
+        Settings.HMap_BANUversion = 1
+        AppGlobal.HMapDWGMassstab = 1000
+        LoadCatalogue(Func("Block", "Teilung", "Trennstück-Block", block:="TRENN"), "")
+        Dim pl As New Polyline()
+        For Each p As Point2d In {New Point2d(0, 0), New Point2d(15, 0), New Point2d(15, 10), New Point2d(0, 10)}
+            pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
+        Next
+        pl.Closed = True
+        Dim border As ObjectId = AddEntity(doc, pl)
+        Dim gstAus As ObjectId = AddSymbol(doc, "GST", 5, 5, "GNR=12", "GNRUNR=3", "KGNR=91001")
+        Dim gstZu As ObjectId = AddSymbol(doc, "GST", 30, 5, "GNR=13", "GNRUNR=", "KGNR=91001")
+        Dim useAus As ObjectId = AddSymbol(doc, "FIG048", 6, 2)
+        Dim useZu As ObjectId = AddSymbol(doc, "FIG040", 31, 2)
+        Dim before As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+        ' the land-use dialog gets the picked symbols; Mono's grid moves to its first row when shown,
+        ' so the symbols are typed again (in lower case) to look their codes up; the number is typed
+        Using t As Timer = ProfileDrawTests.OnModal(Sub(f)
+                                                        Dim form As F_BenuetzungsArten = f
+                                                        form.TXT_Nutzungssymbol_AUS.Text = "fig048"
+                                                        form.TXT_Nutzungssymbol_ZU.Text = "fig040"
+                                                        form.TXT_Teilungsnummer.Text = "7"
+                                                        form.CMD_OK.PerformClick()
+                                                    End Sub)
+            Drag(NewFunc("Trennstück-Block", block:="TRENN"), border, gstAus, useAus, gstZu, useZu, New Point3d(4, 4, 0), New Point3d(8, 4, 0))
+        End Using
+        Dim added As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT").Except(before).ToList()
+        Assert.Single(added)
+        Dim a As New Dictionary(Of String, String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each attId As ObjectId In CType(tr.GetObject(added(0), OpenMode.ForRead), BlockReference).AttributeCollection
+                Dim ar As AttributeReference = tr.GetObject(attId, OpenMode.ForRead)
+                a(ar.Tag) = ar.TextString
+            Next
+        End Using
+        Assert.Equal("7", a("NR"))
+        Assert.Equal("91001", a("KGNR"))
+        Assert.Equal("12/3", a("GNR_AUS"))
+        Assert.Equal("13", a("GNR_ZU"))
+        Assert.Equal("1", a("NUTZ_AUS"))
+        Assert.Equal("3", a("NUTZ_ZU"))
+        Assert.Equal(150.0, Val(a("FLAECHE")), 6)
+        Assert.Equal("150.0 m²", a("FLTEXT"))
+        Assert.Equal(Hex(border.Handle.Value), a("PLINE_HANDLE"))
+        ' the point in the area lies away from the block: a leader line joins them
+        Assert.Single(TestHost.ModelSpaceIds(doc, "LINE"))
+    End Sub
+
+    ' ------------------------------------------------------------------ #58 far-target symbol, replace block
+
+    <Fact>
+    Public Sub FernzielEinfDreh_InsertsSymbolTurnedToTargetWithItsNumber()
+        Dim doc As Document = Start()
+        LoadSymbols(Sub(dir)
+                        WriteSymbol(dir, "PKT", "Punkte", "PNR=")
+                        WriteSymbol(dir, "FZ", "Punkte", "ZIEL=")
+                    End Sub)
+        AppGlobal.HMapDWGMassstab = 500
+        LoadCatalogue(Func("Fernziel", "Punkte", "Fernziel Einf Dreh", "FZ", "FZ;ZIEL"), Filter("Alle", "*"))
+        SelectFilterRow(0)
+        Dim base As ObjectId = AddSymbol(doc, "PKT", 2, 3, "PNR=1")
+        Dim target As ObjectId = AddSymbol(doc, "PKT", 12, 13, "PNR=77")
+        Drag(NewFunc("Fernziel Einf Dreh", "FZ", "FZ;ZIEL"), base, target)
+        Dim added As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT").Except({base, target}).ToList()
+        Assert.Single(added)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(added(0), OpenMode.ForRead)
+            Assert.Equal("FZ", br.Name)
+            Assert.Equal(New Point3d(2, 3, 0), br.Position)
+            Assert.Equal(Math.PI / 4, br.Rotation, 6)
+            Assert.Equal(0.5, br.ScaleFactors.X, 6)
+            Dim att As AttributeReference = tr.GetObject(br.AttributeCollection(0), OpenMode.ForRead)
+            Assert.Equal("77", att.TextString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlockErsetzen_SwapsThePickedSymbolOnFilteredLayersKeepingValues()
+        Dim doc As Document = Start()
+        LoadSymbols(Sub(dir)
+                        WriteSymbol(dir, "PKT", "Punkte", "PNR=")
+                        WriteSymbol(dir, "BAUM", "Vegetation", "PNR=")
+                    End Sub)
+        LoadCatalogue(Func("Ersetzen", "Edit", "Block ersetzen", "P1", "BAUM"), Filter("Alle", "*"))
+        SelectFilterRow(0)
+        Dim onP1 As ObjectId = AddSymbol(doc, "PKT", 0, 0, "PNR=5")
+        Dim onX As ObjectId = AddSymbol(doc, "PKT", 5, 0, "PNR=6")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each kv As KeyValuePair(Of ObjectId, String) In {New KeyValuePair(Of ObjectId, String)(onP1, "P1"), New KeyValuePair(Of ObjectId, String)(onX, "X")}
+                Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
+                Dim ltr As New LayerTableRecord With {.Name = kv.Value}
+                lt.Add(ltr)
+                tr.AddNewlyCreatedDBObject(ltr, True)
+                CType(tr.GetObject(kv.Key, OpenMode.ForWrite), Entity).Layer = kv.Value
+            Next
+            tr.Commit()
+        End Using
+        Drag(NewFunc("Block ersetzen", "P1", "BAUM"), onX)
+        Dim names As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "INSERT")
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                Dim att As AttributeReference = tr.GetObject(br.AttributeCollection(0), OpenMode.ForRead)
+                names.Add(br.Name & "/" & br.Layer & "/" & att.TextString)
+            Next
+        End Using
+        Assert.Equal({"BAUM/P1/5", "PKT/X/6"}, names.OrderBy(Function(n) n))
+    End Sub
+
 End Class

@@ -20,65 +20,19 @@ Public Class PointsEditTests
 
     Private Shared ReadOnly Tags As String() = {"PNR", "HOEHE", "LCODE", "KGNR"}
 
-    ''' <summary>The symbol's attribute definitions, one under the other.</summary>
-    Private Shared Sub AddAttDefs(tr As Transaction, btr As BlockTableRecord)
-        For i As Integer = 0 To Tags.Length - 1
-            Dim ad As New AttributeDefinition(New Point3d(1, -i, 0), "", Tags(i), Tags(i), ObjectId.Null)
-            btr.AppendEntity(ad)
-            tr.AddNewlyCreatedDBObject(ad, True)
-        Next
-    End Sub
-
     ''' <summary>A fresh drawing with the plug-in's palette, its document handler and the symbol PKT.</summary>
     Private Shared Function PointDrawing() As Document
         Dim doc As Document = TestHost.NewDrawing()
         HMapLoad.HMapInitialize.InitializeValues_UserInterface()
         If AppGlobal.AcadDocHandler Is Nothing Then AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_pts2_symbols")
-        Directory.CreateDirectory(dir)
-        Using sym As New Database(True, True)
-            Using tr As Transaction = sym.TransactionManager.StartTransaction()
-                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(sym.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                AddAttDefs(tr, ms)
-                tr.Commit()
-            End Using
-            sym.SaveAs(Path.Combine(dir, "PKT.DWG"), DwgVersion.Current)
-        End Using
-        File.WriteAllText(Path.Combine(dir, "PKT.cfg"), "GROUP:Punkte" & vbCrLf & String.Join(vbCrLf, Tags.Select(Function(t) $"ATT:{t}{{V}}{{{t}}}{{<{t}>}}")) & vbCrLf)
-        S.HMapSymbolDir = dir
-        S.HMapSymbolDirPreferred = ""
+        SymbolLibrary.WriteSymbol(SymbolLibrary.NewFolder(), "PKT", "GROUP:Punkte" & vbLf & String.Join(vbLf, Tags.Select(Function(t) $"ATT:{t}{{V}}{{{t}}}{{<{t}>}}")), Tags)
         Assert.True(HMapSymbols.InitSymbols())
         Return doc
     End Function
 
     ''' <summary>Inserts a PKT block at (x, y, z) with its attribute values PNR, HOEHE, LCODE, KGNR.</summary>
     Private Shared Function AddPoint(doc As Document, x As Double, y As Double, z As Double, ParamArray values As String()) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
-            If Not bt.Has("PKT") Then
-                Dim def As New BlockTableRecord With {.Name = "PKT"}
-                bt.Add(def)
-                tr.AddNewlyCreatedDBObject(def, True)
-                AddAttDefs(tr, def)
-            End If
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim br As New BlockReference(New Point3d(x, y, z), bt("PKT"))
-            ms.AppendEntity(br)
-            tr.AddNewlyCreatedDBObject(br, True)
-            Dim i2 As Integer = 0
-            For Each id As ObjectId In CType(tr.GetObject(bt("PKT"), OpenMode.ForRead), BlockTableRecord)
-                Dim ad As AttributeDefinition = TryCast(tr.GetObject(id, OpenMode.ForRead), AttributeDefinition)
-                If ad Is Nothing Then Continue For
-                Dim ar As New AttributeReference()
-                ar.SetAttributeFromBlock(ad, br.BlockTransform)
-                ar.TextString = If(i2 < values.Length, values(i2), "")
-                br.AttributeCollection.AppendAttribute(ar)
-                tr.AddNewlyCreatedDBObject(ar, True)
-                i2 += 1
-            Next
-            tr.Commit()
-            Return br.ObjectId
-        End Using
+        Return SymbolLibrary.AddReference(doc, "PKT", New Point3d(x, y, z), Tags, values)
     End Function
 
     ''' <summary>The attribute value of a tag of a block reference.</summary>

@@ -12,39 +12,11 @@ Public Class PointsSymbolsTests
 
     Private Shared ReadOnly Settings As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
 
-    ''' <summary>Writes a symbol drawing (a circle and the given attribute definitions) with its .cfg.</summary>
-    Private Shared Sub WriteSymbol(dir As String, name As String, cfg As String, ParamArray tags As String())
-        Using db As New Database(True, True)
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
-                Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                Dim c As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
-                ms.AppendEntity(c)
-                tr.AddNewlyCreatedDBObject(c, True)
-                Dim y As Double = 0
-                For Each tag As String In tags
-                    Dim ad As New AttributeDefinition(New Point3d(0.6, y, 0), "", tag, tag, ObjectId.Null) With {.Height = 0.25}
-                    ms.AppendEntity(ad)
-                    tr.AddNewlyCreatedDBObject(ad, True)
-                    y -= 0.3
-                Next
-                tr.Commit()
-            End Using
-            db.SaveAs(IO.Path.Combine(dir, name & ".DWG"), DwgVersion.Current)
-        End Using
-        IO.File.WriteAllText(IO.Path.Combine(dir, name & ".cfg"), cfg.Replace(vbLf, vbCrLf))
-    End Sub
-
     ''' <summary>A symbol library with a height point (PNR, HOEHE, KGNR) and a plain tree symbol; returns its folder.</summary>
     Private Shared Function NewSymbolLibrary() As String
-        Dim root As String = IO.Path.Combine(IO.Path.GetTempPath(), "pts1_" & Guid.NewGuid().ToString("N"))
-        Dim dir As String = IO.Path.Combine(root, "Symbols", "HMap")
-        IO.Directory.CreateDirectory(dir)
-        WriteSymbol(dir, "HP", "GROUP:Punkte" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}" & vbLf & "ATT:KGNR{V}{KGNR}{<KGNR>}", "PNR", "HOEHE", "KGNR")
-        WriteSymbol(dir, "BAUM", "GROUP:Vegetation" & vbLf & "WIPEOUT:1")
-        Settings.TORTERIOAcadAppsPath = root
-        Settings.HMapSymbolDir = "<TORTERIOAcadAppsPath>\Symbols\HMap"
-        Settings.HMapSymbolDirPreferred = ""
+        Dim dir As String = SymbolLibrary.NewFolder()
+        SymbolLibrary.WriteSymbol(dir, "HP", "GROUP:Punkte" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}" & vbLf & "ATT:KGNR{V}{KGNR}{<KGNR>}", "PNR", "HOEHE", "KGNR")
+        SymbolLibrary.WriteSymbol(dir, "BAUM", "GROUP:Vegetation" & vbLf & "WIPEOUT:1")
         Return dir
     End Function
 
@@ -166,8 +138,8 @@ Public Class PointsSymbolsTests
         Dim dir As String = NewSymbolLibrary()
         Dim pref As String = IO.Path.Combine(Settings.TORTERIOAcadAppsPath, "PREF")
         IO.Directory.CreateDirectory(IO.Path.Combine(pref, "DONTUSE"))
-        WriteSymbol(pref, "BAUM", "GROUP:Eigene")
-        WriteSymbol(IO.Path.Combine(pref, "DONTUSE"), "ALT", "GROUP:Alt")
+        SymbolLibrary.WriteSymbol(pref, "BAUM", "GROUP:Eigene")
+        SymbolLibrary.WriteSymbol(IO.Path.Combine(pref, "DONTUSE"), "ALT", "GROUP:Alt")
         Settings.HMapSymbolDirPreferred = "<TORTERIOAcadAppsPath>\Pref"
         Assert.True(HMapSymbols.InitSymbols())
         Assert.Equal("Eigene", HMapSymbols.getPointDef("BAUM").GroupName)

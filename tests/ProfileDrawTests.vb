@@ -198,4 +198,195 @@ Public Class ProfileDrawTests
         Assert.Equal(before(2) + New Vector3d(30, 40, 0), pts(2))
     End Sub
 
+    ' ------------------------------------------------------------------ #46 reassign survey points
+
+    ''' <summary>Loads a symbol library with the height point "HP" (attributes PNR and HOEHE).</summary>
+    Private Shared Sub HeightPointSymbol()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "prof_sym_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                For Each ent As Entity In {New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5), New AttributeDefinition(Point3d.Origin, "", "PNR", "PNR", ObjectId.Null), New AttributeDefinition(Point3d.Origin, "", "HOEHE", "HOEHE", ObjectId.Null)}
+                    ms.AppendEntity(ent)
+                    tr.AddNewlyCreatedDBObject(ent, True)
+                Next
+                tr.Commit()
+            End Using
+            db.SaveAs(IO.Path.Combine(dir, "HP.DWG"), DwgVersion.Current)
+        End Using
+        IO.File.WriteAllText(IO.Path.Combine(dir, "HP.cfg"), "GROUP:Punkte" & vbCrLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbCrLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}" & vbCrLf)
+        TORTERIO.HMap.My.MySettings.Default.HMapSymbolDir = dir
+        TORTERIO.HMap.My.MySettings.Default.HMapSymbolDirPreferred = ""
+        Assert.True(HMapSymbols.InitSymbols())
+    End Sub
+
+    ''' <summary>Inserts the height point HP at (x, y) with the height h in its HOEHE attribute.</summary>
+    Private Shared Function AddHeightPoint(doc As Document, x As Double, y As Double, h As Double) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite)
+            Dim id As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, ms, HMapSymbols.HMapBlockInfos("TORTERIOKey_HP").BlockFullName, New Point3d(x, y, 0), doc.Database.Clayer, New Scale3d(1), 0, True)
+            Dim br As BlockReference = tr.GetObject(id, OpenMode.ForWrite)
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, br.AttributeCollection, "HOEHE", h.ToString(Globalization.CultureInfo.InvariantCulture), False, False)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Profile_ReassignPoints_PickedBlockJoinsAndLeavesTheProfile()
+        Dim doc As Document = Start()
+        HeightPointSymbol()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Dim before As List(Of Point3d) = pts
+        Dim blk As ObjectId = AddHeightPoint(doc, 35, 3, 410)
+        TestHost.Answer(line, blk, "")
+        AppGlobal.reselectProfileBaseBlocks()
+        line = ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        Assert.Equal(4, pts.Count)
+        ' station 35 lies half way between the contours at 20 (400) and 50 (405); its height is 410
+        Assert.Equal((before(0).X + before(1).X) / 2, pts(1).X, 6)
+        Assert.Equal(2.0 * (before(1).Y - before(0).Y), pts(1).Y - pts(0).Y, 6)
+        ' picked again, it leaves the profile
+        TestHost.Answer(line, blk, "")
+        AppGlobal.reselectProfileBaseBlocks()
+        ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        Assert.Equal(3, pts.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Profile_ReassignPoints_BlockOutsideTheSymbolLibraryIsRefused()
+        Dim doc As Document = Start()
+        HeightPointSymbol()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        DefineBlock(doc, "FREMD", "HOEHE")
+        Dim blk As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            blk = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite), "FREMD", New Point3d(35, 3, 0), doc.Database.Clayer, New Scale3d(1), 0, True)
+            tr.Commit()
+        End Using
+        TestHost.Answer(line, blk, "")
+        AppGlobal.reselectProfileBaseBlocks()
+        ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        Assert.Equal(3, pts.Count)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Null(tr.GetObject(blk, OpenMode.ForRead).XData)
+        End Using
+    End Sub
+
+    ' ------------------------------------------------------------------ #47 profile style / freeze
+
+    ''' <summary>The model space entities that carry the profile record "HMapProf" (the profile lines).</summary>
+    Private Shared Function ProfileLines(doc As Document) As List(Of ObjectId)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Return TestHost.ModelSpaceIds(doc).Where(Function(id) tr.GetObject(id, OpenMode.ForRead).GetXDataForApplication("HMapProf") IsNot Nothing).ToList()
+        End Using
+    End Function
+
+    ''' <summary>Value i of the "HMapProf" record of a profile line (8 = X scale, 9 = Y scale).</summary>
+    Private Shared Function ProfileValue(doc As Document, line As ObjectId, i As Integer) As Double
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Return CDbl(tr.GetObject(line, OpenMode.ForRead).GetXDataForApplication("HMapProf").AsArray()(i).Value)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Profile_TransferStyle_TargetTakesTheSourceScale()
+        Dim doc As Document = Start()
+        Dim s As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        Dim scaleY As Double = s.HMapPro_DiagScaleY
+        Dim source As ObjectId
+        Try
+            s.HMapPro_DiagScaleY = scaleY * 2
+            Dim pts As List(Of Point3d) = Nothing
+            source = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Finally
+            s.HMapPro_DiagScaleY = scaleY
+        End Try
+        ' a second axis over the same contours, drawn with the default style further up
+        Dim axis2 As ObjectId = AddPolyline(doc, 0, 5, 100, 5)
+        TestHost.Answer(axis2, "Schnittpunkte", "ALL", "", New Point3d(0, 300, 0))
+        AppGlobal.createHMapProfile()
+        Dim target As ObjectId = ProfileLines(doc).First(Function(id) id <> source)
+        Assert.Equal(scaleY, ProfileValue(doc, target, 9), 6)
+        TestHost.Answer(source, target, "")
+        AppGlobal.transferProfileStyle()
+        Dim lines As List(Of ObjectId) = ProfileLines(doc)
+        Assert.Equal(2, lines.Count)
+        For Each id As ObjectId In lines
+            Assert.Equal(scaleY * 2, ProfileValue(doc, id, 9), 6)
+        Next
+    End Sub
+
+    ''' <summary>Starts a timer that works the next modal dialogs (forms, message boxes, file dialogs), each once it shows.</summary>
+    Friend Shared Function OnModal(work As Action(Of System.Windows.Forms.Form), Optional count As Integer = 1) As System.Windows.Forms.Timer
+        Dim t As New System.Windows.Forms.Timer() With {.Interval = 100}
+        Dim done As New HashSet(Of System.Windows.Forms.Form)
+        AddHandler t.Tick, Sub()
+                               For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
+                                   If f.Visible AndAlso f.Modal AndAlso done.Add(f) Then
+                                       If done.Count = count Then t.Stop()
+                                       work(f)
+                                       Return
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ''' <summary>Types a file name into an open or save file dialog and accepts it.</summary>
+    Friend Shared Sub FileDialogAccept(f As System.Windows.Forms.Form, fileName As String)
+        Dim box As System.Windows.Forms.Control = f.Controls.OfType(Of System.Windows.Forms.ComboBox).First(Function(c) c.GetType() Is GetType(System.Windows.Forms.ComboBox) AndAlso c.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDown)
+        box.Text = fileName
+        f.AcceptButton.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub Profile_Freeze_Yes_DetachesTheProfile()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        TestHost.Answer(line, "")
+        Using t As System.Windows.Forms.Timer = OnModal(Sub(f) f.DialogResult = System.Windows.Forms.DialogResult.Yes)
+            AppGlobal.disableProfile()
+        End Using
+        Assert.Empty(ProfileLines(doc))
+        Assert.Contains(line, TestHost.ModelSpaceIds(doc))
+    End Sub
+
+    <Fact>
+    Public Sub Profile_Freeze_No_KeepsTheProfile()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        TestHost.Answer(line, "")
+        Using t As System.Windows.Forms.Timer = OnModal(Sub(f) f.DialogResult = System.Windows.Forms.DialogResult.No)
+            AppGlobal.disableProfile()
+        End Using
+        Assert.Equal({line}, ProfileLines(doc))
+    End Sub
+
+    ' ------------------------------------------------------------------ #48 profile export to ASCII
+
+    <Fact>
+    Public Sub Profile_ExportToAscii_WritesStationsAndHeights()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Dim dwg As String = IO.Path.Combine(IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "prof_" & Guid.NewGuid().ToString("N"))).FullName, "plan.dwg")
+        doc.Database.SaveAs(dwg, DwgVersion.Current)
+        TestHost.Answer(line, "")
+        ' the save dialog proposes the drawing's name with .txt: a timer accepts it
+        Using t As System.Windows.Forms.Timer = OnModal(Sub(f) f.AcceptButton.PerformClick())
+            AppGlobal.exportProfileToAscii()
+        End Using
+        Dim txt As String = IO.Path.ChangeExtension(dwg, "txt")
+        Assert.True(IO.File.Exists(txt))
+        Dim rows As String() = IO.File.ReadAllLines(txt).Where(Function(l) l.Contains(";")).ToArray()
+        Assert.Equal({"20.000;400.000", "50.000;405.000", "80.000;402.000"}, rows.Skip(1))
+    End Sub
+
 End Class

@@ -1,4 +1,5 @@
-' Drawing scale, signatures (slope, wall, fence, stairs) and dimensions of the HMap tab.
+' Drawing scale (with auto-scaling symbols), signatures (slope, wall, fence, stairs), dimensions
+' (running dimension too) and 2D polylines to 3D by point heights, of the HMap tab.
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -153,6 +154,36 @@ Public Class SignatureDimensionTests
     End Sub
 
     <Fact>
+    Public Sub Rescale_GivesAutoScalingSymbolsTheDrawingScale()
+        Dim doc As Document = Start()
+        Dim dir As String = SymbolLibrary.NewFolder()
+        SymbolLibrary.WriteSymbol(dir, "BAUM", "GROUP:Vegetation" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}", "PNR")
+        SymbolLibrary.WriteSymbol(dir, "FIX", "GROUP:Vegetation" & vbLf & "SCALETOPLANSCALE:0" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}", "PNR")
+        Assert.True(HMapSymbols.InitSymbols())
+        AppGlobal.AcadInsertSimulate(HMapSymbols.getPointDef("BAUM").BlockFullName, True, New Point3d(1, 1, 0))
+        AppGlobal.AcadInsertSimulate(HMapSymbols.getPointDef("FIX").BlockFullName, True, New Point3d(5, 1, 0))
+        ' each symbol's own scale, set in the property grid, is kept with the point
+        Dim ids As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
+        For i As Integer = 0 To 1
+            doc.Editor.SetImpliedSelection({ids(i)})
+            CType(HMapSelection.PGSelectedObjects(0), HMapObjects.HMapBlock).PntSymbScale = 1.5 + i * 0.5
+            HMapSelection.PGPropertyValueChanged(AppGlobal.HMapMainUI.PG_HMapMain)
+        Next
+        Try
+            AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "500"
+            AppGlobal.HMapCommandStartFromInternal("rescalePointsAndDiv")
+        Finally
+            AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "1000"
+        End Try
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim scales As Double() = ids.Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), BlockReference).ScaleFactors.X).ToArray()
+            ' the tree scales with the plan (1.5 at 1:500), the fixed symbol keeps its 2
+            Assert.Equal({0.75, 2.0}, scales)
+            tr.Commit()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TemplateReimport_BringsTheTemplateDefinitionsAndErasesTheCarrier()
         Dim doc As Document = Start()
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmap_sigdim_template.dwt")
@@ -274,6 +305,140 @@ Public Class SignatureDimensionTests
         TestHost.Answer("0,0", "4,0", "4,3", "")
         AppGlobal.createBemRechtWinkelMass()
         Assert.Equal({"4 HMapBem", "3 HMapBem"}, AlignedDims(doc).ToArray)
+    End Sub
+
+    ' ------------------------------------------------------------ running dimension (#40)
+
+    ''' <summary>The ordinate dimensions of model space: measurement, style and layer.</summary>
+    Private Shared Function OrdinateDims(doc As Document) As List(Of String)
+        Dim res As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc)
+                Dim d As OrdinateDimension = TryCast(tr.GetObject(id, OpenMode.ForRead), OrdinateDimension)
+                If d IsNot Nothing Then res.Add(Math.Round(d.Measurement, 6).ToString(Globalization.CultureInfo.InvariantCulture) & " " & CType(tr.GetObject(d.DimensionStyle, OpenMode.ForRead), DimStyleTableRecord).Name & " " & d.Layer)
+            Next
+            tr.Commit()
+        End Using
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub Laufmass_DimensionsAlongTheRunWithBaseAndDirectionSymbols()
+        Dim doc As Document = Start()
+        AppGlobal.HMapDWGMassstab = 1000 ' other tests leave other scales behind
+        AddDimStyle(doc, "HMap_Lauf_01")
+        Dim dir As String = SymbolLibrary.NewFolder()
+        SymbolLibrary.WriteSymbol(dir, "GD_PF1neu", "GROUP:Bemassung")
+        SymbolLibrary.WriteSymbol(dir, "GD_L2Eneu", "GROUP:Bemassung")
+        ' base and direction in world coordinates; further points in the run's coordinate system (Y along the run)
+        TestHost.Answer("2,1", "2,11", "0,3", "")
+        AppGlobal.createBemLaufmass()
+        Assert.Equal({"10 HMap_Lauf_01 HMapBem", "3 HMap_Lauf_01 HMapBem"}, OrdinateDims(doc).ToArray)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim brs As List(Of BlockReference) = TestHost.ModelSpaceIds(doc, "INSERT").Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), BlockReference)).ToList()
+            Assert.Equal({"GD_PF1neu", "GD_L2Eneu"}, brs.Select(Function(b) b.Name).ToArray)
+            Assert.Equal(New Point3d(2, 1, 0), brs(0).Position)
+            Assert.Equal(Math.PI / 2, brs(0).Rotation, 6)
+            Assert.Equal(0.0, brs(1).Rotation, 6)
+            ' the direction symbol sits 0.95 (at 1:1000) back from the first dimension's text
+            Assert.True(brs(1).Position.DistanceTo(New Point3d(2, 10.05, 0)) < 0.000001, brs(1).Position.ToString())
+            tr.Commit()
+        End Using
+        ' the user's coordinate system is back
+        Assert.Equal(New Point3d(1, 1, 0), New Point3d(1, 1, 0).TransformBy(doc.Editor.CurrentUserCoordinateSystem))
+    End Sub
+
+    <Fact>
+    Public Sub Laufmass_WithoutItsDimensionStyle_ReportsAndDrawsNothing()
+        Dim doc As Document = Start()
+        Dim m0 As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        TestHost.Answer("0,0", "10,0", "")
+        AppGlobal.createBemLaufmass()
+        Assert.Empty(OrdinateDims(doc))
+        Assert.Empty(TestHost.ModelSpaceIds(doc, "INSERT"))
+        Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(m0))
+    End Sub
+
+    ' ------------------------------------------------------------ 2D polylines to 3D (#42)
+
+    Private Shared ReadOnly HpTags As String() = {"PNR", "HOEHE"}
+
+    ''' <summary>A fresh drawing with a symbol library holding the height point HP.</summary>
+    Private Shared Function HeightPointDrawing() As Document
+        Dim doc As Document = Start()
+        SymbolLibrary.WriteSymbol(SymbolLibrary.NewFolder(), "HP", "GROUP:Punkte" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}", HpTags)
+        Assert.True(HMapSymbols.InitSymbols())
+        Return doc
+    End Function
+
+    Private Shared Function AddPolyline(doc As Document, ParamArray xy As Double()) As ObjectId
+        Dim pl As New Polyline()
+        For i As Integer = 0 To xy.Length - 1 Step 2
+            pl.AddVertexAt(i \ 2, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
+        Next
+        Return AddEnt(doc, pl)
+    End Function
+
+    ''' <summary>The vertices of the 3D polylines of model space.</summary>
+    Private Shared Function Poly3dVertices(doc As Document) As List(Of Point3d)
+        Dim pts As New List(Of Point3d)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "POLYLINE")
+                For Each vid As ObjectId In CType(tr.GetObject(id, OpenMode.ForRead), Polyline3d)
+                    Dim p As Point3d = CType(tr.GetObject(vid, OpenMode.ForRead), PolylineVertex3d).Position
+                    pts.Add(New Point3d(Math.Round(p.X, 6), Math.Round(p.Y, 6), Math.Round(p.Z, 6)))
+                Next
+            Next
+            tr.Commit()
+        End Using
+        Return pts
+    End Function
+
+    <Fact>
+    Public Sub ProjectPolyTo3D_TakesNearPointHeightsAndInterpolatesTheVertices()
+        Dim doc As Document = HeightPointDrawing()
+        Dim plId As ObjectId = AddPolyline(doc, 0, 0, 10, 0, 10, 10)
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(0, 0.1, 0), HpTags, {"1", "100"})
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(10.2, 10, 0), HpTags, {"2", "120"})
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(5, 3, 0), HpTags, {"3", "999"}) ' beyond the tolerance
+        TestHost.Answer(New ObjectId() {plId}, "", "0.5", "1")
+        KeepSettings({"ProjectTo3DTolerance", "ProjectTo3DSegmentionDist"},
+                     Sub()
+                         HMapLoad.HMapCommands.HMapProjectPolyTo3D()
+                         Assert.Equal(0.5, TORTERIO.HMap.My.MySettings.Default.ProjectTo3DTolerance)
+                     End Sub)
+        Assert.Equal({New Point3d(0, 0, 100), New Point3d(10, 0, 110), New Point3d(10, 10, 120)}, Poly3dVertices(doc))
+        Assert.Single(TestHost.ModelSpaceIds(doc, "LWPOLYLINE")) ' the source stays
+    End Sub
+
+    <Fact>
+    Public Sub ProjectPolyTo3D_ArcIsSegmentedByTheGivenDistance()
+        Dim doc As Document = HeightPointDrawing()
+        Dim arcId As ObjectId = AddEnt(doc, New Arc(Point3d.Origin, 2, 0, Math.PI))
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(2, 0, 0), HpTags, {"1", "10"})
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(-2, 0, 0), HpTags, {"2", "18"})
+        ' half circle of length 6.28, pieces of at most 2: four chords
+        TestHost.Answer(New ObjectId() {arcId}, "", "0.1", "2")
+        KeepSettings({"ProjectTo3DTolerance", "ProjectTo3DSegmentionDist"},
+                     Sub()
+                         AppGlobal.projectPolyTo3D()
+                         Assert.Equal(2.0, TORTERIO.HMap.My.MySettings.Default.ProjectTo3DSegmentionDist)
+                     End Sub)
+        Dim r As Double = Math.Round(Math.Sqrt(2), 6)
+        Assert.Equal({New Point3d(2, 0, 10), New Point3d(r, r, 12), New Point3d(0, 2, 14), New Point3d(-r, r, 16), New Point3d(-2, 0, 18)}, Poly3dVertices(doc))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectPolyTo3D_WithoutHeightAtAnEnd_ReportsAndDrawsNothing()
+        Dim doc As Document = HeightPointDrawing()
+        Dim plId As ObjectId = AddPolyline(doc, 0, 0, 20, 0)
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(0, 0, 0), HpTags, {"1", "10"})
+        SymbolLibrary.AddReference(doc, "HP", New Point3d(10, 0, 0), HpTags, {"2", "20"})
+        Dim m0 As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        TestHost.Answer(New ObjectId() {plId}, "", "0.1", "1")
+        KeepSettings({"ProjectTo3DTolerance", "ProjectTo3DSegmentionDist"}, Sub() AppGlobal.projectPolyTo3D())
+        Assert.Empty(Poly3dVertices(doc))
+        Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(m0))
     End Sub
 
     ' ------------------------------------------------------------ signatures

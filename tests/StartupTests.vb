@@ -159,7 +159,7 @@ Public Class StartupTests
     Public Sub Relay_OfAMissingMethod_ReportsTheFailedCall()
         Loaded()
         Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages)
-        Click(AppGlobal.HMapMainUI.CMD_SkatInt_BmSave)
+        AppGlobal.HMapCommandStartFromInternal("noSuchFunction")
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages) > last)
     End Sub
 
@@ -174,6 +174,128 @@ Public Class StartupTests
         CommandLine.Execute(doc, "(HMapLSP_EventsEnable)")
         Assert.True(AcadDocHandler.EnableEvents)
         Assert.True(TORTERIO.TORTERIOAcadConn.TORTERIOAcDocED.RunningInstance.EnableEvents)
+    End Sub
+
+    ' ------------------------------------------------------------ #5 document events
+
+    ''' <summary>A slope signature between two lines (top y=10, bottom y=0); returns the edges.</summary>
+    Private Shared Function Slope(doc As Document) As ObjectId()
+        Dim top As ObjectId = AddEnt(doc, New Line(New Point3d(0, 10, 0), New Point3d(20, 10, 0)))
+        Dim bottom As ObjectId = AddEnt(doc, New Line(New Point3d(0, 0, 0), New Point3d(20, 0, 0)))
+        TestHost.Answer(top, bottom)
+        AppGlobal.createSigBoesch()
+        Return {top, bottom}
+    End Function
+
+    ''' <summary>The lengths of the lines in the signature block(s).</summary>
+    Private Shared Function SigLineLengths(doc As Document) As List(Of Double)
+        Dim lens As New List(Of Double)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "INSERT")
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                If br.GetXDataForApplication("HMapSig") Is Nothing Then Continue For
+                For Each eid As ObjectId In CType(tr.GetObject(br.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)
+                    Dim ln As Line = TryCast(tr.GetObject(eid, OpenMode.ForRead), Line)
+                    If ln IsNot Nothing Then lens.Add(Math.Round(ln.Length, 6))
+                Next
+            Next
+        End Using
+        Return lens
+    End Function
+
+    Private Shared Function HasHMapXData(doc As Document, id As ObjectId) As Boolean
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim rb As ResultBuffer = tr.GetObject(id, OpenMode.ForRead).XData
+            Return rb IsNot Nothing AndAlso rb.AsArray().Any(Function(tv) tv.TypeCode = 1001 AndAlso tv.Value.ToString().ToUpper().StartsWith("HMAP"))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub MovingASlopeEdge_RedrawsTheSignature()
+        Dim doc As Document = Loaded()
+        Dim edges As ObjectId() = Slope(doc)
+        Assert.Equal(New Double() {10, 5, 10, 5, 10}, SigLineLengths(doc).ToArray)
+        TestHost.Answer(New ObjectId() {edges(1)}, "", "0,0", "0,-10")
+        CommandLine.Execute(doc, "MOVE")
+        Assert.Equal(New Double() {20, 10, 20, 10, 20}, SigLineLengths(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub SelectingASlopeEdge_FillsThePropertySelection()
+        Dim doc As Document = Loaded()
+        Dim edges As ObjectId() = Slope(doc)
+        doc.Editor.SetImpliedSelection(New ObjectId() {edges(0)})
+        Assert.NotNull(AcadDocHandler.HMapSelectedObjects)
+        Dim items As IEnumerable(Of String) = AppGlobal.HMapMainUI.COMB_HMapProperties_SelectedObjects.Items.Cast(Of Object).Select(Function(o) o.ToString())
+        Assert.Contains(items, Function(t) t.StartsWith("HMapSignatur-Böschungen"))
+        Assert.NotNull(HMapSelection.PGSelectedObjects)
+        doc.Editor.SetImpliedSelection(New ObjectId() {})
+        Assert.Null(AcadDocHandler.HMapSelectedObjects)
+    End Sub
+
+    <Fact>
+    Public Sub CopyingASlopeEdge_TheCopyLosesTheHMapXData()
+        Dim doc As Document = Loaded()
+        Dim edges As ObjectId() = Slope(doc)
+        Assert.True(HasHMapXData(doc, edges(0)))
+        Dim before As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
+        TestHost.Answer(New ObjectId() {edges(0)}, "", "0,0", "0,50")
+        CommandLine.Execute(doc, "COPY")
+        Dim copy As ObjectId = TestHost.ModelSpaceIds(doc, "LINE").Except(before).Single()
+        Assert.False(HasHMapXData(doc, copy))
+        Assert.True(HasHMapXData(doc, edges(0)))
+    End Sub
+
+    ' ------------------------------------------------------------ #8 symbols along curves
+
+    ''' <summary>The symbol PKT (with a PNR attribute) in a new symbol folder, read in by HMapReinitSymbols and chosen on the HMap tab.</summary>
+    Private Shared Sub SymbolPKT(doc As Document)
+        SymbolLibrary.WriteSymbol(SymbolLibrary.NewFolder(), "PKT", "GROUP:Punkte" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}", "PNR")
+        CommandLine.Execute(doc, "HMapReinitSymbols")
+        Dim ui As UC_HMapMainUI = AppGlobal.HMapMainUI
+        ui.COMB_AcadBlockCodeGroups.SelectedIndex = -1
+        ui.COMB_AcadBlockCodeGroups.SelectedItem = "Punkte"
+        ui.COMB_AcadBlockCodes.SelectedItem = "PKT"
+        Assert.Equal("PKT", ui.COMB_AcadBlockCodes.Text)
+    End Sub
+
+    Private Shared Function PolyOf3(doc As Document) As ObjectId
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(2, 1), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(10, 1), 0, 0, 0)
+        pl.AddVertexAt(2, New Point2d(10, 5), 0, 0, 0)
+        Return AddEnt(doc, pl)
+    End Function
+
+    Private Shared Function InsertPositions(doc As Document, name As String) As List(Of Point3d)
+        Dim pts As New List(Of Point3d)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc, "INSERT")
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                If br.Name = name Then pts.Add(br.Position)
+            Next
+        End Using
+        Return pts
+    End Function
+
+    <Fact>
+    Public Sub PointOnPoly_InsertsTheCurrentCodeAtEveryVertex()
+        Dim doc As Document = Loaded()
+        SymbolPKT(doc)
+        Dim pl As ObjectId = PolyOf3(doc)
+        TestHost.Answer(New ObjectId() {pl}, "")
+        CommandLine.Execute(doc, "HMapPointOnPoly")
+        Assert.Equal({New Point3d(2, 1, 0), New Point3d(10, 1, 0), New Point3d(10, 5, 0)}, InsertPositions(doc, "PKT").OrderBy(Function(p) p.X * 100 + p.Y).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub PointAlongCurve_InsertsTheNamedBlockAtEveryParameter()
+        Dim doc As Document = Loaded()
+        SymbolPKT(doc)
+        Dim pl As ObjectId = PolyOf3(doc)
+        TestHost.Answer("PKT", New ObjectId() {pl}, "")
+        CommandLine.Execute(doc, "HMapPointAlongCurve")
+        Assert.Equal(3, InsertPositions(doc, "PKT").Count)
     End Sub
 
     ' ------------------------------------------------------------ #11 HMapUpdateAllBlocks
@@ -211,6 +333,7 @@ Public Class StartupTests
         Finally
             S.ModuleUse_Valis = False
             HMapLoad.HMapCommands.HMapUnLoad()
+            ValisApp.pUIValisControl = Nothing ' the unload leaves it behind; other tests build the tab afresh
             TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
         End Try
     End Sub

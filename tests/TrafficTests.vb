@@ -522,7 +522,13 @@ Public Class TrafficTests
     Public Sub BulkScale_ScalesViewsAndSignsAboutTheirMast()
         Dim doc As Document = Start()
         Dim ids As ObjectId() = DrawMastViewSign(doc)
-        Link(ids)
+        ' the parents are found by their IDs (as the database gives them)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each a As String() In {({"0", "MAST_ID", "M1"}), ({"1", "MAST_ID", "M1"}), ({"1", "MASTSICHT_ID", "S1"}), ({"2", "MASTSICHT_ID", "S1"})}
+                TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, CType(tr.GetObject(ids(CInt(a(0))), OpenMode.ForRead), BlockReference).AttributeCollection, a(1), a(2))
+            Next
+            tr.Commit()
+        End Using
         TestHost.Answer("2")
         HMapLoad.HMapCommands.HMapVerkehr_ScaleVzGlobal()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -559,6 +565,46 @@ Public Class TrafficTests
         HMapLoad.HMapCommands.HMapVerkehr_ResetVzIDs()
         Assert.Equal("", Att(doc, sign, "DB_ID"))
         Assert.Equal("OLDID:42|GZ:A-3", Att(doc, sign, "DB_IDSTR"))
+    End Sub
+
+    <Fact>
+    Public Sub Db_DelMasts_ErasesMastsKnownInTheDbWithTheirSigns_MarksMismatches()
+        Dim doc As Document = Start2()
+        Login()
+        Using conn As New Npgsql.NpgsqlConnection("Host=127.0.0.1;Database=hmap_verkehr;Username=hmap;Password=hmap")
+            conn.Open()
+            For Each row As Object() In {({"M1", 10.0}), ({"M2", 30.0})}
+                Using cmd As New Npgsql.NpgsqlCommand("INSERT INTO verk_mast (vs_id, vs_geom2d_x, vs_geom2d_y, block_name) VALUES (@id, @x, 10, 'AL_AL_Mast_allgemein')", conn)
+                    cmd.Parameters.AddWithValue("id", row(0))
+                    cmd.Parameters.AddWithValue("x", row(1))
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+        Symbol("AL_AL_Mast_allgemein", 0.3, "MAST_ID")
+        Dim ids As New List(Of ObjectId)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite)
+            For Each m As Object() In {({"AL_AL_Mast_allgemein", 10.0, "MAST_ID", "M1"}), ({"AL_AL_Mast_allgemein", 30.0, "MAST_ID", "X"}), ({"VT_VZ_205", 12.0, "DB_ID", "42"})}
+                Dim id As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, ms, IO.Path.Combine(SymDir, m(0) & ".dwg"), New Point3d(m(1), 10, 0), doc.Database.Clayer, New Scale3d(1), 0, True)
+                Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
+                TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, br.AttributeCollection, m(2), m(3))
+                ids.Add(id)
+            Next
+            ' the sign's mast reference line ends at mast M1
+            For Each aid As ObjectId In CType(tr.GetObject(ids(2), OpenMode.ForRead), BlockReference).AttributeCollection
+                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForWrite)
+                If ar.Tag.StartsWith("$BlInsLine_MAST;") Then ar.Position = New Point3d(10, 10, 0)
+            Next
+            tr.Commit()
+        End Using
+        HMapLoad.HMapCommands.HMapVerkehr_delMastObjsThatExistsInDB()
+        Assert.Equal({ids(1)}, TestHost.ModelSpaceIds(doc, "INSERT"))
+        Assert.Equal("", Att(doc, ids(1), "MAST_ID"))
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim t As DBText = tr.GetObject(TestHost.ModelSpaceIds(doc, "TEXT").Single, OpenMode.ForRead)
+            Assert.Equal("Datenbank: M2 / AutoCAD: X", t.TextString)
+        End Using
     End Sub
 
 End Class

@@ -97,8 +97,11 @@ Public Class ValisTests
             ps.Visible = True
             ps.Activate(ps.Count - 1)
             System.Windows.Forms.Application.DoEvents()
+            ' Back to the HMap tab (document events on again), palette hidden.
+            ps.Activate(0)
             ps.Visible = False
         End If
+        S.ModuleUse_Valis = False
         Return doc
     End Function
 

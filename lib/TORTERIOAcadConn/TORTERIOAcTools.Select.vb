@@ -103,7 +103,7 @@ Namespace TORTERIO.TORTERIOAcadConn
         ''' </summary>
         Public Function selectMultipleCurves(Doc As Document, Prompt As String, LayerFilter As String, ModelSpaceOnly As Boolean, ClosedOnly As Boolean,
                                              IncludeLines As Boolean, SelectManually As Boolean, UseImplied As Boolean, SingleOnly As Boolean) As ObjectIdCollection
-            Dim types As String = If(IncludeLines, CurveTypes, CurveTypes.Replace("LINE,", ""))
+            Dim types As String = If(IncludeLines, CurveTypes, String.Join(",", CurveTypes.Split(","c).Where(Function(t) t <> "LINE")))
             Dim vals As New List(Of TypedValue) From {New TypedValue(CInt(DxfCode.Start), types)}
             Dim sel As SelectionSet = Nothing
             If UseImplied AndAlso SelectManually Then

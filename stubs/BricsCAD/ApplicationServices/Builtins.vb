@@ -1,6 +1,6 @@
 ' Stand-in for the host's own commands that the plug-in sends to the command line (directly, through
 ' LISP (command ...) or through the automation SendCommand), carried out on the in-memory drawing:
-' INSERT, LAYER, ZOOM, MOVE, ATTSYNC, LINE, PLINE, CIRCLE, ARC, DIMORDINATE, DXFIN, UNDO, REGEN.
+' INSERT, LAYER, ZOOM, MOVE, COPY, ATTSYNC, LINE, PLINE, CIRCLE, ARC, DIMORDINATE, DXFIN, UNDO, REGEN.
 ' Each asks its prompts through the editor, as the host's command-line versions do.
 Imports System.Globalization
 Imports Bricscad.EditorInput
@@ -15,7 +15,7 @@ Namespace Bricscad.ApplicationServices
         End Sub
 
         Friend Shared ReadOnly Commands As New Dictionary(Of String, Action(Of Document))(StringComparer.OrdinalIgnoreCase) From {
-            {"INSERT", AddressOf Insert}, {"LAYER", AddressOf Layer}, {"ZOOM", AddressOf Zoom}, {"MOVE", AddressOf Move},
+            {"INSERT", AddressOf Insert}, {"LAYER", AddressOf Layer}, {"ZOOM", AddressOf Zoom}, {"MOVE", AddressOf Move}, {"COPY", AddressOf Copy},
             {"ATTSYNC", AddressOf AttSync}, {"LINE", AddressOf Line}, {"PLINE", AddressOf PLine}, {"CIRCLE", AddressOf Circle},
             {"ARC", AddressOf Arc}, {"DIMORDINATE", AddressOf DimOrdinate}, {"DXFIN", AddressOf DxfIn},
             {"UNDO", AddressOf Undo}, {"REGEN", Sub(d) d.Editor.Regen()}}
@@ -335,6 +335,28 @@ Namespace Bricscad.ApplicationServices
             Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
                 For Each id As ObjectId In sr.Value.GetObjectIds()
                     CType(tr.GetObject(id, OpenMode.ForWrite), Entity).TransformBy(Matrix3d.Displacement(d))
+                Next
+                tr.Commit()
+            End Using
+        End Sub
+
+        ''' <summary>COPY: objects, base point, second point; each copy (with its XData) is appended to the owner of its original.</summary>
+        Public Shared Sub Copy(doc As Document)
+            Dim ed As Editor = doc.Editor
+            Dim sr As PromptSelectionResult = ed.GetSelection()
+            If sr.Status <> PromptStatus.OK Then Return
+            Dim b As PromptPointResult = ed.GetPoint("Specify base point: ")
+            If b.Status <> PromptStatus.OK Then Return
+            Dim s As PromptPointResult = ed.GetPoint(New PromptPointOptions("Specify second point: ") With {.UseBasePoint = True, .BasePoint = b.Value})
+            If s.Status <> PromptStatus.OK Then Return
+            Dim d As Vector3d = Wcs(doc, s.Value) - Wcs(doc, b.Value)
+            Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                For Each id As ObjectId In sr.Value.GetObjectIds()
+                    Dim ent As Entity = CType(tr.GetObject(id, OpenMode.ForRead), Entity)
+                    Dim c As Entity = CType(ent.Clone(), Entity)
+                    c.TransformBy(Matrix3d.Displacement(d))
+                    CType(tr.GetObject(ent.OwnerId, OpenMode.ForWrite), BlockTableRecord).AppendEntity(c)
+                    tr.AddNewlyCreatedDBObject(c, True)
                 Next
                 tr.Commit()
             End Using

@@ -255,7 +255,12 @@ Namespace Bricscad.ApplicationServices
                     plugin.Invoke(target, Nothing)
                 Else
                     lock = doc.LockDocument()
-                    builtin(doc)
+                    Dim aside As List(Of Teigha.DatabaseServices.Transaction) = doc.Database.TransactionManager.SetAside()
+                    Try
+                        builtin(doc)
+                    Finally
+                        doc.Database.TransactionManager.PutBack(aside)
+                    End Try
                 End If
             Catch ex As TargetInvocationException
                 failed = True

@@ -197,6 +197,20 @@ Namespace Teigha.DatabaseServices
             mDirect.Remove(obj)
         End Sub
 
+        ''' <summary>
+        ''' Sets the open transactions aside while a host command runs: the host's own commands work
+        ''' outside the plug-in's transactions, so their changes stay when those are rolled back.
+        ''' </summary>
+        Friend Function SetAside() As List(Of Transaction)
+            Dim saved As New List(Of Transaction)(mStack)
+            mStack.Clear()
+            Return saved
+        End Function
+
+        Friend Sub PutBack(saved As List(Of Transaction))
+            mStack.InsertRange(0, saved)
+        End Sub
+
         Friend Sub EndTransaction(t As Transaction, commit As Boolean)
             Dim idx = mStack.IndexOf(t)
             If idx < 0 Then Return

@@ -1,0 +1,83 @@
+' The symbol library that several test classes need: symbol drawings (in the stand-in's drawing
+' format) with the .cfg files that HMapSymbols reads, in a folder of their own that becomes the
+' plug-in's symbol folder, and references of such symbols (with attributes) in a test drawing.
+Imports Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+
+Friend Module SymbolLibrary
+
+    ''' <summary>A symbol's entities: a circle and the attribute definitions, one under the other.</summary>
+    Private Sub AddSymbolEntities(tr As Transaction, btr As BlockTableRecord, tags As String())
+        Dim c As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
+        btr.AppendEntity(c)
+        tr.AddNewlyCreatedDBObject(c, True)
+        For i As Integer = 0 To tags.Length - 1
+            Dim ad As New AttributeDefinition(New Point3d(0.6, -0.3 * i, 0), "", tags(i), tags(i), ObjectId.Null) With {.Height = 0.25}
+            btr.AppendEntity(ad)
+            tr.AddNewlyCreatedDBObject(ad, True)
+        Next
+    End Sub
+
+    ''' <summary>Writes a symbol drawing (a circle and the attribute definitions) and its .cfg (lines given with LF).</summary>
+    Friend Sub WriteSymbol(dir As String, name As String, cfg As String, ParamArray tags As String())
+        Using db As New Database(True, True)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+                AddSymbolEntities(tr, tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), tags)
+                tr.Commit()
+            End Using
+            db.SaveAs(IO.Path.Combine(dir, name & ".DWG"), DwgVersion.Current)
+        End Using
+        IO.File.WriteAllText(IO.Path.Combine(dir, name & ".cfg"), cfg.Replace(vbLf, vbCrLf))
+    End Sub
+
+    ''' <summary>
+    ''' A new, empty symbol folder "Symbols\HMap" under a new apps folder; both become the plug-in's
+    ''' settings (no preferred folder). Returns the symbol folder.
+    ''' </summary>
+    Friend Function NewFolder() As String
+        Dim root As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmapsym_" & Guid.NewGuid().ToString("N"))
+        Dim dir As String = IO.Path.Combine(root, "Symbols", "HMap")
+        IO.Directory.CreateDirectory(dir)
+        Dim st As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        st.TORTERIOAcadAppsPath = root
+        st.HMapSymbolDir = "<TORTERIOAcadAppsPath>\Symbols\HMap"
+        st.HMapSymbolDirPreferred = ""
+        Return dir
+    End Function
+
+    ''' <summary>
+    ''' Inserts a reference of the symbol at pos with the attribute values in the order of tags;
+    ''' the block is defined in the drawing (like the symbol drawing) when it is not there yet.
+    ''' </summary>
+    Friend Function AddReference(doc As Document, name As String, pos As Point3d, tags As String(), values As String()) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
+            If Not bt.Has(name) Then
+                Dim def As New BlockTableRecord With {.Name = name}
+                bt.Add(def)
+                tr.AddNewlyCreatedDBObject(def, True)
+                AddSymbolEntities(tr, def, tags)
+            End If
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            Dim br As New BlockReference(pos, bt(name))
+            ms.AppendEntity(br)
+            tr.AddNewlyCreatedDBObject(br, True)
+            Dim i As Integer = 0
+            For Each id As ObjectId In CType(tr.GetObject(bt(name), OpenMode.ForRead), BlockTableRecord)
+                Dim ad As AttributeDefinition = TryCast(tr.GetObject(id, OpenMode.ForRead), AttributeDefinition)
+                If ad Is Nothing Then Continue For
+                Dim ar As New AttributeReference()
+                ar.SetAttributeFromBlock(ad, br.BlockTransform)
+                ar.TextString = If(i < values.Length, values(i), "")
+                br.AttributeCollection.AppendAttribute(ar)
+                tr.AddNewlyCreatedDBObject(ar, True)
+                i += 1
+            Next
+            tr.Commit()
+            Return br.ObjectId
+        End Using
+    End Function
+
+End Module
