@@ -1333,7 +1333,7 @@ Public Class F_Eigentuemer
                 mStrArr(2) &= "; " & pNU(mInt)
 
                 Select Case BaNuCodeVersion
-                    Case 0
+                    Case 0, 1 ' 1: "Version 1 (bis 2012)" as COMB_BANUVersion stores it
                         Select Case pBA(mInt).Trim.ToUpper
                             Case "0"
                                 mStrArr(1) &= "; Bauflächen"
@@ -1605,7 +1605,7 @@ Public Class F_Eigentuemer
                 mStrArr(0) &= NewLineChar & pBA(mInt) & SepChar & pNU(mInt)
 
                 Select Case BaNuCodeVersion
-                    Case 0
+                    Case 0, 1 ' 1: "Version 1 (bis 2012)" as COMB_BANUVersion stores it
                         Select Case pBA(mInt).Trim.ToUpper
                             Case "0"
                                 mStrArr(1) &= NewLineChar & "Bauflächen"

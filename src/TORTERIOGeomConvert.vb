@@ -351,6 +351,9 @@ Public Class TORTERIOGeomConvert
    ''' </summary>
    Private Shared Function getLayernameFromFilename(ByVal Filename As String) As String
 
+      ' The name is cut at "\"; where the system lists paths with another separator (Mono on
+      ' Linux: "/"), it is written as "\".
+      Filename = Filename.Replace(IO.Path.DirectorySeparatorChar, "\"c)
       Dim Lay As String = Filename.Trim.ToUpper.Replace(".GML", "")
       If Lay.Contains("\") Then
          Lay = TORTERIO_StringPart(Lay, -1, "\")

@@ -17,6 +17,13 @@ Public Class TrafficTests
     ''' </summary>
     Private Shared Function Start() As Document
         Dim doc As Document = TestHost.NewDrawing()
+        If Not pReady Then
+            ' a palette shown by an earlier HMapLoad ran its Load without the CARLO folders, which
+            ' switched the traffic module and its panel off: this class builds its own palette
+            HMapLoad.HMapCommands.HMapUnLoad()
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+            M_Declaration.ModuleEnabled_VerkehrDB = True
+        End If
         If AppGlobal.HMapMainUI Is Nothing Then HMapLoad.HMapInitialize.InitializeValues_UserInterface()
         If AppGlobal.AcadDocHandler Is Nothing Then AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
         If pReady Then Return doc
@@ -48,9 +55,13 @@ Public Class TrafficTests
         M_Declaration.ModuleEnabled_VerkehrDB = True
         HMapVerkDB.HMapVerkDBMain.InititalizeValues(SymDir, SymDir, 1)
         IO.Directory.CreateDirectory(IO.Path.Combine(SymDir, "BM"))
-        Dim login As String = IO.Path.Combine(SymDir, "verkdb.cfg")
-        IO.File.WriteAllText(login, "DBConn_UserName=hmap" & vbLf & "DBConn_UserPWD=hmap" & vbLf & "DirectoryUserBM=" & IO.Path.Combine(SymDir, "BM") & vbLf)
-        Environment.SetEnvironmentVariable("HMAPVERK_CONFIG", login)
+        ' the module's config is read once per process (maybe already by an earlier test's palette):
+        ' the login data go in through its own properties, which write them to this file
+        Environment.SetEnvironmentVariable("HMAPVERK_CONFIG", IO.Path.Combine(SymDir, "verkdb.cfg"))
+        HMapVerkDB2.VerkehrConfig.DBConn_ConnectionString = "Host=127.0.0.1;Port=5432;Database=hmap_verkehr"
+        HMapVerkDB2.VerkehrConfig.DBConn_UserName = "hmap"
+        HMapVerkDB2.VerkehrConfig.DBConn_UserPWD = "hmap"
+        HMapVerkDB2.VerkehrConfig.DirectoryUserBM = IO.Path.Combine(SymDir, "BM")
         pReady = True
         Return doc
     End Function
@@ -556,7 +567,8 @@ Public Class TrafficTests
         Dim gz As String = IO.Path.Combine(SymDir, "gz.txt")
         IO.File.WriteAllText(gz, "42;A-3" & vbCrLf & "7;B-1" & vbCrLf)
         TestHost.Answer(gz)
-        Dim errs As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err)
+        ' message IDs count messages of every type: the job's one message is the error
+        Dim errs As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
         HMapLoad.HMapCommands.HMapVerkehr_SetDBIDSTR_fromGZFile()
         Assert.Equal("OLDID:42|GZ:A-3", Att(doc, sign, "DB_IDSTR"))
         ' no sign with DB_ID 7: reported

@@ -1,7 +1,7 @@
 ' The maker's DKM tools (TORTERIO.TORTERIODkmTools.DkmTools), written from their callers:
 ' preparation of cadastral-map (DKM) DXF files before they are read into a drawing.
 Imports System.IO
-Imports System.Text
+Imports Teigha.DatabaseServices
 Imports TORTERIO.TORTERIOTools
 
 Namespace TORTERIO.TORTERIODkmTools
@@ -41,15 +41,15 @@ Namespace TORTERIO.TORTERIODkmTools
         End Sub
 
         ''' <summary>
-        ''' Writes a copy of an ASCII DXF file that holds only its drawing entities, so that
-        ''' reading it in adds the geometry without the file's header variables, tables, block
-        ''' definitions and objects. Block references (INSERT with their attributes) are left
-        ''' out, since their definitions are not carried over; handle, owner and reactor groups
-        ''' are dropped, since they point into the sections left out. The copy goes to the work
-        ''' folder as "name_DKM.dxf"; an existing copy is replaced when AutoReplace is True and
-        ''' otherwise kept, the new one getting a free name ("name_DKM_2.dxf" ...).
-        ''' Returns the copy's full name, or "" when the file is missing, binary, has no entities
-        ''' section or cannot be written (the reason is logged).
+        ''' Writes a copy of a DXF file that holds only its model space entities (with the layers,
+        ''' linetypes and styles they use), so that reading it in adds the geometry without the
+        ''' file's other layouts, unused tables and objects. Block references (INSERT with their
+        ''' attributes) are left out, since their definitions are not carried over. The file is
+        ''' read and written through the host's drawing database. The copy goes to the work folder
+        ''' as "name_DKM.dxf"; an existing copy is replaced when AutoReplace is True and otherwise
+        ''' kept, the new one getting a free name ("name_DKM_2.dxf" ...).
+        ''' Returns the copy's full name, or "" when the file is missing, cannot be read or cannot
+        ''' be written (the reason is logged).
         ''' </summary>
         Public Shared Function reduceToEntities(ByVal FileName As String, ByVal AutoReplace As Boolean) As String
             Try
@@ -58,28 +58,30 @@ Namespace TORTERIO.TORTERIODkmTools
                                                  Nothing, TORTERIOMessaging.MsgTypes.Err)
                     Return ""
                 End If
-                ' Latin-1 maps every byte to one character and back, so texts in any single-byte
-                ' code page come through unchanged.
-                Dim enc As Encoding = Encoding.GetEncoding(28591)
-                Dim lines() As String = File.ReadAllLines(FileName, enc)
-                If lines.Length > 0 AndAlso lines(0).StartsWith("AutoCAD Binary DXF", StringComparison.OrdinalIgnoreCase) Then
-                    TORTERIOMessaging.MessageAdd("Binäre DXF-Dateien werden nicht unterstützt: '" & FileName & "'", "TORTERIO.TORTERIODkmTools.DkmTools.reduceToEntities",
-                                                 Nothing, TORTERIOMessaging.MsgTypes.Err)
-                    Return ""
-                End If
-
-                Dim outLines As New List(Of String)
                 Dim inserts As Integer = 0
-                Dim entities As Integer = 0
-                If Not ExtractEntities(lines, outLines, entities, inserts) Then
-                    TORTERIOMessaging.MessageAdd("Keine ENTITIES-Sektion in DXF-Datei: '" & FileName & "'", "TORTERIO.TORTERIODkmTools.DkmTools.reduceToEntities",
-                                                 Nothing, TORTERIOMessaging.MsgTypes.Err)
-                    Return ""
-                End If
-
-                Directory.CreateDirectory(WorkFolder)
-                Dim target As String = TargetName(FileName, AutoReplace)
-                File.WriteAllLines(target, outLines, enc)
+                Dim target As String
+                Using src As New Database(False, True), dst As New Database(True, True)
+                    src.DxfIn(FileName, Nothing)
+                    Dim ids As New ObjectIdCollection
+                    Using tr As Transaction = src.TransactionManager.StartTransaction()
+                        Dim bt As BlockTable = CType(tr.GetObject(src.BlockTableId, OpenMode.ForRead), BlockTable)
+                        For Each id As ObjectId In CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+                            If TypeOf tr.GetObject(id, OpenMode.ForRead) Is BlockReference Then inserts += 1 Else ids.Add(id)
+                        Next
+                        tr.Commit()
+                    End Using
+                    If ids.Count > 0 Then
+                        Dim msId As ObjectId
+                        Using tr As Transaction = dst.TransactionManager.StartTransaction()
+                            msId = CType(tr.GetObject(dst.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace)
+                            tr.Commit()
+                        End Using
+                        src.WblockCloneObjects(ids, msId, New IdMapping, DuplicateRecordCloning.Ignore, False)
+                    End If
+                    Directory.CreateDirectory(WorkFolder)
+                    target = TargetName(FileName, AutoReplace)
+                    dst.DxfOut(target, 16, DwgVersion.Current)
+                End Using
                 If inserts > 0 Then
                     TORTERIOMessaging.MessageAdd(inserts.ToString & " Blockreferenz(en) beim Aufbereiten von '" & Path.GetFileName(FileName) & "' ausgelassen",
                                                  "TORTERIO.TORTERIODkmTools.DkmTools.reduceToEntities", Nothing, TORTERIOMessaging.MsgTypes.Info)
@@ -90,63 +92,6 @@ Namespace TORTERIO.TORTERIODkmTools
                                              ex, TORTERIOMessaging.MsgTypes.Err)
                 Return ""
             End Try
-        End Function
-
-        ''' <summary>
-        ''' Copies the ENTITIES section of the group-code/value pairs into a minimal DXF (that
-        ''' section and EOF). False if the file has no ENTITIES section.
-        ''' </summary>
-        Private Shared Function ExtractEntities(ByVal lines() As String, ByVal outLines As List(Of String),
-                                                ByRef entityCount As Integer, ByRef insertCount As Integer) As Boolean
-            Dim found As Boolean = False
-            Dim inEntities As Boolean = False
-            Dim skipping As Boolean = False     ' inside an INSERT and its ATTRIB ... SEQEND
-            Dim inReactors As Boolean = False   ' inside a 102 {... } group list
-            outLines.Add("  0") : outLines.Add("SECTION")
-            outLines.Add("  2") : outLines.Add("ENTITIES")
-            Dim i As Integer = 0
-            While i + 1 < lines.Length
-                Dim code As String = lines(i).Trim
-                Dim value As String = lines(i + 1)
-                Dim val As String = value.Trim
-                i += 2
-                If Not inEntities Then
-                    If code = "0" AndAlso val = "SECTION" AndAlso i + 1 < lines.Length AndAlso lines(i).Trim = "2" AndAlso lines(i + 1).Trim = "ENTITIES" Then
-                        inEntities = True
-                        found = True
-                        i += 2
-                    End If
-                    Continue While
-                End If
-                If code = "0" Then
-                    If val = "ENDSEC" Then Exit While
-                    inReactors = False
-                    If val = "INSERT" Then
-                        skipping = True
-                        insertCount += 1
-                        Continue While
-                    End If
-                    If skipping AndAlso (val = "ATTRIB" OrElse val = "SEQEND") Then Continue While
-                    skipping = False
-                    entityCount += 1
-                ElseIf skipping Then
-                    Continue While
-                Else
-                    Select Case code
-                        Case "5", "330", "360"
-                            Continue While
-                        Case "102"
-                            inReactors = val.StartsWith("{")
-                            Continue While
-                    End Select
-                    If inReactors Then Continue While
-                End If
-                outLines.Add(lines(i - 2))
-                outLines.Add(value)
-            End While
-            outLines.Add("  0") : outLines.Add("ENDSEC")
-            outLines.Add("  0") : outLines.Add("EOF")
-            Return found
         End Function
 
         Private Shared Function TargetName(ByVal FileName As String, ByVal AutoReplace As Boolean) As String
