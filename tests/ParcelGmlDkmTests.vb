@@ -418,7 +418,8 @@ Public Class ParcelGmlDkmTests
             Assert.Equal(25.0, pl.Length, 3)
             Assert.Equal(New Point2d(0, 10), pl.GetPoint2dAt(0))
             Assert.Equal(New Point2d(20, 10), pl.GetPoint2dAt(pl.NumberOfVertices - 1))
-            Assert.True(pl.GetPoint2dAt(pl.NumberOfVertices \ 2).Y < 3)
+            ' the sag of a 25 m cable over 20 m: 6.6 m
+            Assert.InRange(pl.GetPoint2dAt(pl.NumberOfVertices \ 2).Y, 3.3, 3.5)
         End Using
     End Sub
 

@@ -233,6 +233,8 @@ Public Class TrafficTests
     Private Shared Sub Login()
         Sql("TRUNCATE verk_mast, verk_betrachtung, verk_vz, verk_attribut, verk_bm")
         AppGlobal.HMapVerkDB2_Login()
+        ' without a login the jobs end in a message box, which would block the run
+        Assert.True(HMapVerkDB2.DBConn.LoginActive)
     End Sub
 
     <Fact>

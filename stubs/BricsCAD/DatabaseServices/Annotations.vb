@@ -446,14 +446,14 @@ Namespace Teigha.DatabaseServices
         Inherits Entity
 
         Friend mCorners As New List(Of V3) From {V3.Zero, V3.Zero, V3.Zero, V3.Zero}
-        Friend mVisible As New List(Of Boolean) From {True, True, True, True}
+        Friend mEdgeVisible As New List(Of Boolean) From {True, True, True, True}
 
         Public Sub New()
         End Sub
 
         Public Sub New(pt0 As Point3d, pt1 As Point3d, pt2 As Point3d, pt3 As Point3d, edge1Visibility As Boolean, edge2Visibility As Boolean, edge3Visibility As Boolean, edge4Visibility As Boolean)
             mCorners = New List(Of V3) From {V3.Of(pt0), V3.Of(pt1), V3.Of(pt2), V3.Of(pt3)}
-            mVisible = New List(Of Boolean) From {edge1Visibility, edge2Visibility, edge3Visibility, edge4Visibility}
+            mEdgeVisible = New List(Of Boolean) From {edge1Visibility, edge2Visibility, edge3Visibility, edge4Visibility}
         End Sub
 
         Public Function GetVertexAt(vertexIndex As Short) As Point3d

@@ -989,7 +989,10 @@ Namespace BricscadApp
     Public Class AcadApplication
         Inherits IAcadApplication
         Friend Sub New()
-            Teigha.DatabaseServices.DBObject.AcadObjectFactory = Function(o) BricscadDb.ComUtil.Wrap(o.ObjectId)
+            ' the model space record is the ModelSpace collection of its drawing
+            Teigha.DatabaseServices.DBObject.AcadObjectFactory = Function(o) If(TypeOf o Is Teigha.DatabaseServices.BlockTableRecord AndAlso
+                                                                                  CType(o, Teigha.DatabaseServices.BlockTableRecord).Name = Teigha.DatabaseServices.BlockTableRecord.ModelSpace,
+                                                                                  CObj(New BricscadDb.AcadModelSpace(o.Database)), BricscadDb.ComUtil.Wrap(o.ObjectId))
         End Sub
     End Class
 
