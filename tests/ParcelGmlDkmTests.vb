@@ -379,7 +379,7 @@ Public Class ParcelGmlDkmTests
         Assert.Empty(TestHost.ModelSpaceIds(doc))
     End Sub
 
-    ' ------------------------------------------------------------------ #74 boundary and catenary polylines
+    ' ------------------------------------------------------------------ #74 boundary polyline (the catenary: LibraryRulesTests)
 
     Private Shared Sub AddLines(doc As Document, ParamArray pts As Double())
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -405,21 +405,6 @@ Public Class ParcelGmlDkmTests
             Assert.True(pl.Closed)
             Assert.Equal(50.0, pl.Area, 6)
             Assert.Equal(4, pl.NumberOfVertices)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub KPoly_DrawsTheHangingCableOfTheGivenLength()
-        Dim doc As Document = Start()
-        TestHost.Answer(New Point3d(0, 10, 0), New Point3d(20, 10, 0), 25.0)
-        CommandLine.Execute(doc, "HMapKPoly")
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim pl As Polyline = tr.GetObject(Assert.Single(TestHost.ModelSpaceIds(doc, "LWPOLYLINE")), OpenMode.ForRead)
-            Assert.Equal(25.0, pl.Length, 3)
-            Assert.Equal(New Point2d(0, 10), pl.GetPoint2dAt(0))
-            Assert.Equal(New Point2d(20, 10), pl.GetPoint2dAt(pl.NumberOfVertices - 1))
-            ' the sag of a 25 m cable over 20 m: 6.6 m
-            Assert.InRange(pl.GetPoint2dAt(pl.NumberOfVertices \ 2).Y, 3.3, 3.5)
         End Using
     End Sub
 
