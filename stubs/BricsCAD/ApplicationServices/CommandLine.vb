@@ -336,12 +336,6 @@ Namespace Bricscad.ApplicationServices
             Return If(sLispFunctions.TryGetValue(name, m), m, Nothing)
         End Function
 
-        ''' <summary>The global names of all plug-in commands found.</summary>
-        Public Shared Function CommandNames() As List(Of String)
-            ScanAssemblies()
-            Return sCommands.Keys.OrderBy(Function(k) k).ToList()
-        End Function
-
         Friend Shared Function InstanceFor(doc As Document, t As Type) As Object
             Dim key As String = doc.GetHashCode().ToString & "|" & t.AssemblyQualifiedName
             Dim o As Object = Nothing

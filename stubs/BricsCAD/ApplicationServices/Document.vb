@@ -104,12 +104,6 @@ Namespace Bricscad.ApplicationServices
             End Get
         End Property
 
-        Friend ReadOnly Property LockCount As Integer
-            Get
-                Return pLockCount
-            End Get
-        End Property
-
         Public ReadOnly Property LockMode As DocumentLockMode
             Get
                 Return If(pLockCount > 0, DocumentLockMode.Write, DocumentLockMode.NotLocked)
@@ -174,23 +168,11 @@ Namespace Bricscad.ApplicationServices
             RaiseEvent LispEnded(Me, EventArgs.Empty)
         End Sub
 
-        ''' <summary>Closes the drawing without saving; returns False when a BeginDocumentClose handler vetoed.</summary>
+        ''' <summary>Closes the drawing without saving.</summary>
         Public Sub CloseAndDiscard()
-            Close(Nothing)
-        End Sub
-
-        ''' <summary>Saves the drawing to the file, then closes it.</summary>
-        Public Sub CloseAndSave(fileName As String)
-            Close(fileName)
-        End Sub
-
-        Private Sub Close(saveAs As String)
             If pDisposed Then Return
-            Dim e As New DocumentBeginCloseEventArgs()
-            RaiseEvent BeginDocumentClose(Me, e)
-            If e.IsVetoed Then Return
+            RaiseEvent BeginDocumentClose(Me, New DocumentBeginCloseEventArgs())
             RaiseEvent CloseWillStart(Me, EventArgs.Empty)
-            If saveAs IsNot Nothing Then pDatabase.SaveAs(saveAs, DwgVersion.Current)
             Application.DocumentManager.RemoveDocument(Me)
             Dispose()
         End Sub
@@ -239,18 +221,6 @@ Namespace Bricscad.ApplicationServices
                         RaiseEvent DocumentActivated(Me, New DocumentCollectionEventArgs(value))
                     End If
                 End Set
-            End Property
-
-            Public ReadOnly Property CurrentDocument As Document
-                Get
-                    Return pActive
-                End Get
-            End Property
-
-            Public ReadOnly Property IsApplicationContext As Boolean
-                Get
-                    Return pActive Is Nothing OrElse pActive.CommandStack.Count = 0
-                End Get
             End Property
 
             Public Function GetDocument(db As Database) As Document
@@ -308,15 +278,6 @@ Namespace Bricscad.ApplicationServices
 
     End Class
 
-    ''' <summary>Extension methods on Document.</summary>
-    Public Module DocumentExtension
-        ''' <summary>The automation document over this drawing.</summary>
-        <Runtime.CompilerServices.Extension>
-        Public Function GetAcadDocument(doc As Document) As Object
-            Return doc.AcadDocument
-        End Function
-    End Module
-
     ''' <summary>Extension methods on the document collection.</summary>
     Public Module DocumentCollectionExtension
         <Runtime.CompilerServices.Extension>
@@ -331,12 +292,6 @@ Namespace Bricscad.ApplicationServices
         Public Function Add(docs As DocumentCollection, templateFileName As String) As Document
             Return docs.Add(templateFileName)
         End Function
-        <Runtime.CompilerServices.Extension>
-        Public Sub CloseAll(docs As DocumentCollection)
-            For Each d As Document In docs.ToList()
-                d.CloseAndDiscard()
-            Next
-        End Sub
     End Module
 
     ''' <summary>The collection of open documents (Application.DocumentManager).</summary>
@@ -377,10 +332,6 @@ Namespace Bricscad.ApplicationServices
 
     Public Class DocumentBeginCloseEventArgs
         Inherits EventArgs
-        Friend IsVetoed As Boolean
-        Public Sub Veto()
-            IsVetoed = True
-        End Sub
     End Class
 
     Public Class DocumentDestroyedEventArgs

@@ -27,6 +27,13 @@ Namespace Teigha.DatabaseServices
             End Get
         End Property
 
+        ''' <summary>The id of the record with this name in the table (table of the naming database), or Null without a database.</summary>
+        Friend Function NamedSymbolId(table As Func(Of Database, ObjectId), name As String) As ObjectId
+            Dim db = NamingDb
+            If db Is Nothing Then Return ObjectId.Null
+            Return db.SymbolId(table(db), name)
+        End Function
+
         Public Property Layer As String
             Get
                 Return mLayer
@@ -46,14 +53,10 @@ Namespace Teigha.DatabaseServices
 
         Public Property LayerId As ObjectId
             Get
-                Dim db = NamingDb
-                If db Is Nothing Then Return ObjectId.Null
-                Return db.LayerTableRecordId(mLayer)
+                Return NamedSymbolId(Function(d) d.LayerTableId, mLayer)
             End Get
             Set(value As ObjectId)
-                Dim r = TryCast(value.Target, LayerTableRecord)
-                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a layer")
-                mLayer = r.Name
+                mLayer = SymbolTableRecord.RecordName(Of LayerTableRecord)(value, "layer")
                 mSetMask = mSetMask Or 1
             End Set
         End Property
@@ -105,14 +108,10 @@ Namespace Teigha.DatabaseServices
 
         Public Property LinetypeId As ObjectId
             Get
-                Dim db = NamingDb
-                If db Is Nothing Then Return ObjectId.Null
-                Return db.SymbolId(db.LinetypeTableId, mLinetype)
+                Return NamedSymbolId(Function(d) d.LinetypeTableId, mLinetype)
             End Get
             Set(value As ObjectId)
-                Dim r = TryCast(value.Target, LinetypeTableRecord)
-                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a linetype")
-                mLinetype = r.Name
+                mLinetype = SymbolTableRecord.RecordName(Of LinetypeTableRecord)(value, "linetype")
                 mSetMask = mSetMask Or 4
             End Set
         End Property

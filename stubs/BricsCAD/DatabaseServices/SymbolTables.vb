@@ -101,6 +101,13 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
+        ''' <summary>The name of the record of type T that the id points at; fails with "not a (what)" when it points at none.</summary>
+        Friend Shared Function RecordName(Of T As SymbolTableRecord)(id As ObjectId, what As String) As String
+            Dim r = TryCast(id.Target, T)
+            If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a " & what)
+            Return r.Name
+        End Function
+
     End Class
 
     Public Class BlockTable
@@ -224,9 +231,7 @@ Namespace Teigha.DatabaseServices
                 Return db.SymbolId(db.LinetypeTableId, mLinetype)
             End Get
             Set(value As ObjectId)
-                Dim r = TryCast(value.Target, LinetypeTableRecord)
-                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a linetype")
-                mLinetype = r.Name
+                mLinetype = SymbolTableRecord.RecordName(Of LinetypeTableRecord)(value, "linetype")
             End Set
         End Property
 

@@ -151,14 +151,10 @@ Namespace Teigha.DatabaseServices
 
         Public Property TextStyleId As ObjectId
             Get
-                Dim db = If(mDb, HostApplicationServices.WorkingDatabase)
-                If db Is Nothing Then Return ObjectId.Null
-                Return db.SymbolId(db.TextStyleTableId, mStyle)
+                Return NamedSymbolId(Function(d) d.TextStyleTableId, mStyle)
             End Get
             Set(value As ObjectId)
-                Dim r = TryCast(value.Target, TextStyleTableRecord)
-                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a text style")
-                mStyle = r.Name
+                mStyle = SymbolTableRecord.RecordName(Of TextStyleTableRecord)(value, "text style")
             End Set
         End Property
 
@@ -301,14 +297,10 @@ Namespace Teigha.DatabaseServices
 
         Public Property TextStyleId As ObjectId
             Get
-                Dim db = If(mDb, HostApplicationServices.WorkingDatabase)
-                If db Is Nothing Then Return ObjectId.Null
-                Return db.SymbolId(db.TextStyleTableId, mStyle)
+                Return NamedSymbolId(Function(d) d.TextStyleTableId, mStyle)
             End Get
             Set(value As ObjectId)
-                Dim r = TryCast(value.Target, TextStyleTableRecord)
-                If r Is Nothing Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "not a text style")
-                mStyle = r.Name
+                mStyle = SymbolTableRecord.RecordName(Of TextStyleTableRecord)(value, "text style")
             End Set
         End Property
 

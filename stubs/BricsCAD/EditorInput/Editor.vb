@@ -91,12 +91,6 @@ Namespace Bricscad.EditorInput
         Public Sub UpdateScreen()
         End Sub
 
-        Public Sub UpdateTiledViewportsFromDatabase()
-        End Sub
-
-        Public Sub UpdateTiledViewportsInDatabase()
-        End Sub
-
         Public Sub PostCommandPrompt()
             WriteMessage(vbLf & "Command: ")
         End Sub

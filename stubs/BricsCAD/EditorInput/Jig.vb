@@ -56,39 +56,6 @@ Namespace Bricscad.EditorInput
         Public Property UseBasePoint As Boolean
     End Class
 
-    Public Class JigPromptDistanceOptions
-        Inherits JigPromptOptions
-        Public Sub New()
-            MyBase.New("")
-        End Sub
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-        Public Property BasePoint As Point3d
-        Public Property UseBasePoint As Boolean
-        Public Property DefaultValue As Double
-    End Class
-
-    Public Class JigPromptAngleOptions
-        Inherits JigPromptDistanceOptions
-        Public Sub New()
-            MyBase.New("")
-        End Sub
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-    End Class
-
-    Public Class JigPromptStringOptions
-        Inherits JigPromptOptions
-        Public Sub New()
-            MyBase.New("")
-        End Sub
-        Public Sub New(message As String)
-            MyBase.New(message)
-        End Sub
-    End Class
-
     Public Class JigPrompts
         Private ReadOnly pEd As Editor
         Friend LastResult As PromptResult
@@ -114,30 +81,6 @@ Namespace Bricscad.EditorInput
 
         Public Function AcquirePoint(message As String) As PromptPointResult
             Return AcquirePoint(New JigPromptPointOptions(message))
-        End Function
-
-        Public Function AcquireDistance(options As JigPromptDistanceOptions) As PromptDoubleResult
-            Dim o As New PromptDistanceOptions(options.Message) With {.UseBasePoint = options.UseBasePoint, .BasePoint = options.BasePoint}
-            CopyKeywords(options, o)
-            Dim r As PromptDoubleResult = pEd.GetDistance(o)
-            LastResult = r
-            Return r
-        End Function
-
-        Public Function AcquireAngle(options As JigPromptAngleOptions) As PromptDoubleResult
-            Dim o As New PromptAngleOptions(options.Message) With {.UseBasePoint = options.UseBasePoint, .BasePoint = options.BasePoint}
-            CopyKeywords(options, o)
-            Dim r As PromptDoubleResult = pEd.GetAngle(o)
-            LastResult = r
-            Return r
-        End Function
-
-        Public Function AcquireString(options As JigPromptStringOptions) As PromptResult
-            Dim o As New PromptStringOptions(options.Message)
-            CopyKeywords(options, o)
-            Dim r As PromptResult = pEd.GetString(o)
-            LastResult = r
-            Return r
         End Function
     End Class
 

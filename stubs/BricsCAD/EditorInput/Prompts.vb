@@ -159,7 +159,6 @@ Namespace Bricscad.EditorInput
         Public Property UseBasePoint As Boolean
         Public Property BasePoint As Point3d
         Public Property UseDashedLine As Boolean
-        Public Property LimitsChecked As Boolean
     End Class
 
     Public Class PromptCornerOptions
@@ -256,7 +255,6 @@ Namespace Bricscad.EditorInput
         Public Property UseBasePoint As Boolean
         Public Property BasePoint As Point3d
         Public Property UseDashedLine As Boolean
-        Public Property UseAngleBase As Boolean
     End Class
 
     Public Class PromptIntegerResult
@@ -289,7 +287,6 @@ Namespace Bricscad.EditorInput
             SetMessageAndKeywords(messageAndKeywords, globalKeywords)
         End Sub
         Public Property AllowNone As Boolean
-        Public Property AllowObjectOnLockedLayer As Boolean
         Friend RejectMessage As String = vbLf & "Invalid selection."
         Friend ReadOnly AllowedClasses As New List(Of KeyValuePair(Of Type, Boolean))
         Public Sub SetRejectMessage(message As String)
@@ -298,9 +295,6 @@ Namespace Bricscad.EditorInput
         ''' <summary>Only entities of this class (exactly, or derived when exactMatch is False) are accepted.</summary>
         Public Sub AddAllowedClass(type As Type, exactMatch As Boolean)
             AllowedClasses.Add(New KeyValuePair(Of Type, Boolean)(type, exactMatch))
-        End Sub
-        Public Sub RemoveAllowedClass(type As Type)
-            AllowedClasses.RemoveAll(Function(k) k.Key Is type)
         End Sub
         Friend Function Accepts(t As Type) As Boolean
             If AllowedClasses.Count = 0 Then Return True
@@ -316,8 +310,6 @@ Namespace Bricscad.EditorInput
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
-        Public Property UseNonInteractivePickPoint As Boolean
-        Public Property NonInteractivePickPoint As Point3d
     End Class
 
     Public Class PromptEntityResult
@@ -357,14 +349,9 @@ Namespace Bricscad.EditorInput
         Public Property MessageForAdding As String
         Public Property MessageForRemoval As String
         Public Property SingleOnly As Boolean
-        Public Property SinglePickInSpace As Boolean
         Public Property AllowDuplicates As Boolean
         Public Property RejectObjectsOnLockedLayers As Boolean
         Public Property RejectPaperspaceViewport As Boolean
-        Public Property RejectObjectsFromNonCurrentSpace As Boolean
-        Public Property AllowSubSelections As Boolean
-        Public Property SelectEverythingInAperture As Boolean
-        Public Property ForceSubSelections As Boolean
         Friend Overrides Function FullMessage() As String
             Return If(String.IsNullOrEmpty(MessageForAdding), Message, MessageForAdding)
         End Function
@@ -391,9 +378,6 @@ Namespace Bricscad.EditorInput
         Public Property InitialDirectory As String = ""
         Public Property InitialFileName As String = ""
         Public Property DialogCaption As String = ""
-        Public Property DialogName As String = ""
-        Public Property PreferCommandLine As Boolean
-        Public Property AllowUrls As Boolean
     End Class
 
     Public Class PromptOpenFileOptions
@@ -402,7 +386,6 @@ Namespace Bricscad.EditorInput
             MyBase.New(message)
         End Sub
         Public Property SearchPath As Boolean
-        Public Property TransferRemoteFiles As Boolean
     End Class
 
     Public Class PromptSaveFileOptions
@@ -410,8 +393,6 @@ Namespace Bricscad.EditorInput
         Public Sub New(message As String)
             MyBase.New(message)
         End Sub
-        Public Property DeriveInitialFilenameFromDrawingName As Boolean
-        Public Property DisplaySaveOptionsMenuItem As Boolean
     End Class
 
     Public Class PromptFileNameResult

@@ -74,9 +74,6 @@ Namespace Bricscad.EditorInput
         Public Sub New(value As TypedValue())
             pValues = If(value, New TypedValue() {})
         End Sub
-        Public Function GetFilter() As TypedValue()
-            Return pValues
-        End Function
 
         ''' <summary>True when the entity passes the filter (every item, with the logical groups).</summary>
         Friend Function Matches(tr As Transaction, ent As Entity) As Boolean

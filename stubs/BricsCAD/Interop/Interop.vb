@@ -129,23 +129,6 @@ Namespace BricscadDb
             End Using
             WithObject(pId, True, Sub(o) o.XData = rb)
         End Sub
-        ''' <summary>Reads the XData of one application ("" = all) into code and value arrays.</summary>
-        Public Sub GetXData(appName As String, ByRef xDataType As Object, ByRef xDataValue As Object)
-            Dim rb As ResultBuffer = WithObject(Of ResultBuffer)(pId, False, Function(o) If(String.IsNullOrEmpty(appName), o.XData, o.GetXDataForApplication(appName)))
-            If rb Is Nothing Then
-                xDataType = Nothing
-                xDataValue = Nothing
-                Return
-            End If
-            Dim tvs As TypedValue() = rb.AsArray()
-            Dim codes(tvs.Length - 1) As Short, vals(tvs.Length - 1) As Object
-            For i As Integer = 0 To tvs.Length - 1
-                codes(i) = CShort(tvs(i).TypeCode)
-                vals(i) = If(TypeOf tvs(i).Value Is Point3d, ToArray(CType(tvs(i).Value, Point3d)), tvs(i).Value)
-            Next
-            xDataType = codes
-            xDataValue = vals
-        End Sub
         Public Sub Delete()
             WithObject(pId, True, Sub(o) o.Erase())
         End Sub
@@ -196,11 +179,6 @@ Namespace BricscadDb
         End Sub
         Public Sub ScaleEntity(basePoint As Object, scaleFactor As Double)
             WithObject(pId, True, Sub(o) CType(o, Entity).TransformBy(Matrix3d.Scaling(scaleFactor, ToPoint(basePoint))))
-        End Sub
-        Public Sub GetBoundingBox(ByRef minPoint As Object, ByRef maxPoint As Object)
-            Dim ext As Extents3d = WithObject(Of Extents3d)(pId, False, Function(o) CType(o, Entity).GeometricExtents)
-            minPoint = ToArray(ext.MinPoint)
-            maxPoint = ToArray(ext.MaxPoint)
         End Sub
         ''' <summary>No graphics to refresh.</summary>
         Public Sub Update()
@@ -303,27 +281,6 @@ Namespace BricscadDb
                 SetScale(0, value)
             End Set
         End Property
-        Public Property YScaleFactor As Double
-            Get
-                Return WithObject(Of Double)(pId, False, Function(o) Br(o).ScaleFactors.Y)
-            End Get
-            Set(value As Double)
-                SetScale(1, value)
-            End Set
-        End Property
-        Public Property ZScaleFactor As Double
-            Get
-                Return WithObject(Of Double)(pId, False, Function(o) Br(o).ScaleFactors.Z)
-            End Get
-            Set(value As Double)
-                SetScale(2, value)
-            End Set
-        End Property
-        Public ReadOnly Property HasAttributes As Boolean
-            Get
-                Return WithObject(Of Boolean)(pId, False, Function(o) Br(o).AttributeCollection.Count > 0)
-            End Get
-        End Property
         ''' <summary>The attribute references, as an array of AcadAttributeReference.</summary>
         Public Function GetAttributes() As Object
             Dim ids As List(Of ObjectId) = WithObject(Of List(Of ObjectId))(pId, False, Function(o)
@@ -415,14 +372,6 @@ Namespace BricscadDb
             Get
                 Return WithObject(Of Double)(pId, False, Function(o) Dm(o).Measurement)
             End Get
-        End Property
-        Public Property TextOverride As String
-            Get
-                Return WithObject(Of String)(pId, False, Function(o) Dm(o).DimensionText)
-            End Get
-            Set(value As String)
-                WithObject(pId, True, Sub(o) Dm(o).DimensionText = value)
-            End Set
         End Property
     End Class
 
@@ -833,14 +782,6 @@ Namespace BricscadApp
                 pDoc.Database.Clayer = value.ObjectIdValue
             End Set
         End Property
-        Public Property ActiveDimStyle As BricscadDb.AcadDimStyle
-            Get
-                Return New BricscadDb.AcadDimStyle(pDoc.Database.Dimstyle)
-            End Get
-            Set(value As BricscadDb.AcadDimStyle)
-                pDoc.Database.Dimstyle = value.ObjectIdValue
-            End Set
-        End Property
         ''' <summary>The UCS in use; setting it makes the named UCS current in the editor.</summary>
         Public Property ActiveUCS As BricscadDb.AcadUCS
             Get
@@ -951,9 +892,6 @@ Namespace BricscadApp
         Public Sub ZoomExtents()
             Builtins.ZoomExtents(Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument)
         End Sub
-        Public Sub ZoomAll()
-            ZoomExtents()
-        End Sub
         Public Sub ZoomWindow(lowerLeft As Object, upperRight As Object)
             Ed().ZoomTo(BricscadDb.ComUtil.ToPoint(lowerLeft), BricscadDb.ComUtil.ToPoint(upperRight))
         End Sub
@@ -978,12 +916,6 @@ Namespace BricscadApp
         Friend Sub OnCommandEnd(name As String)
             RaiseEvent CommandEnd(name)
         End Sub
-        ''' <summary>A file dropped onto the drawing: handlers may cancel the host's own handling (returns True then).</summary>
-        Public Function DropFile(fileName As String) As Boolean
-            Dim cancel As Boolean = False
-            RaiseEvent BeginFileDrop(fileName, cancel)
-            Return cancel
-        End Function
     End Class
 
     Public Class AcadApplication

@@ -109,7 +109,6 @@ Namespace Bricscad.Windows
         End Property
 
         Public Property Style As PaletteSetStyles
-        Public Property KeepFocus As Boolean
 
         Public Property Opacity As Integer
             Get
@@ -349,8 +348,6 @@ Namespace Bricscad.Windows
     ''' <summary>Receives what is dragged into the drawing (Application.DoDragDrop).</summary>
     Public MustInherit Class DropTarget
         Public Overridable Sub OnDragEnter(e As DragEventArgs)
-        End Sub
-        Public Overridable Sub OnDragLeave()
         End Sub
         Public Overridable Sub OnDragOver(e As DragEventArgs)
         End Sub
