@@ -28,19 +28,7 @@ Public Class AsciiConfigTests
         If AppGlobal.AcadDocHandler Is Nothing Then AppGlobal.AcadDocHandler = New AcadDocHandler(Application.DocumentManager)
         Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_ascii_symbols")
         Directory.CreateDirectory(dir)
-        Using sym As New Database(True, True)
-            Using tr As Transaction = sym.TransactionManager.StartTransaction()
-                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(sym.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                For i As Integer = 0 To Tags.Length - 1
-                    Dim ad As New AttributeDefinition(New Point3d(1, -i, 0), "", Tags(i), Tags(i), ObjectId.Null)
-                    ms.AppendEntity(ad)
-                    tr.AddNewlyCreatedDBObject(ad, True)
-                Next
-                tr.Commit()
-            End Using
-            sym.SaveAs(Path.Combine(dir, "APKT.DWG"), DwgVersion.Current)
-        End Using
-        File.WriteAllText(Path.Combine(dir, "APKT.cfg"), "GROUP:Punkte" & vbCrLf & "OUTPUTTOASCII:1" & vbCrLf & String.Join(vbCrLf, Tags.Select(Function(t) $"ATT:{t}{{V}}{{{t}}}{{<{t}>}}")) & vbCrLf)
+        SymbolLibrary.WriteSymbol(dir, "APKT", "GROUP:Punkte" & vbLf & "OUTPUTTOASCII:1" & vbLf & String.Join(vbLf, Tags.Select(Function(t) $"ATT:{t}{{V}}{{{t}}}{{<{t}>}}")), Tags)
         S.HMapSymbolDir = dir
         S.HMapSymbolDirPreferred = ""
         Assert.True(HMapSymbols.InitSymbols())
@@ -162,13 +150,13 @@ Public Class AsciiConfigTests
         S.HMapConfigDirectory_XmlExport = dir
         Dim xml As String = Path.Combine(dir, "export.xml")
         S.HMapPnt_HeightDecPlaces = 4
-        WhileModal(Sub() Click(ui.CMD_ConfigExportToFile), Sub(f) ChooseFile(f, xml))
+        SymbolLibrary.WhileModal(Sub() Click(ui.CMD_ConfigExportToFile), Sub(f) ChooseFile(f, xml))
         Dim doc As New Xml.XmlDocument()
         doc.Load(xml)
         Assert.Equal("4", doc.SelectSingleNode("/HMapAllConfig/ConfigProps_allgemein/Pnt_HeightDecPlaces").InnerText)
 
         S.HMapPnt_HeightDecPlaces = 1
-        WhileModal(Sub() Click(ui.CMD_ConfigImportFromFile), Sub(f) ChooseFile(f, xml))
+        SymbolLibrary.WhileModal(Sub() Click(ui.CMD_ConfigImportFromFile), Sub(f) ChooseFile(f, xml))
         Assert.Equal(4S, S.HMapPnt_HeightDecPlaces)
     End Sub
 
@@ -211,27 +199,6 @@ Public Class AsciiConfigTests
         If name Is Nothing Then Return
         name.Text = fileName
         f.Controls.OfType(Of System.Windows.Forms.Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
-    End Sub
-
-    ''' <summary>
-    ''' Runs action; a modal form that it opens (a file dialog, a message box) is handed to onForm
-    ''' once, and closed if onForm leaves it open.
-    ''' </summary>
-    Private Shared Sub WhileModal(action As Action, onForm As Action(Of System.Windows.Forms.Form))
-        Dim known As New HashSet(Of System.Windows.Forms.Form)(System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form))
-        Using t As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
-                                       If known.Add(f) AndAlso f.Modal Then
-                                           onForm(f)
-                                           If f.Visible Then f.Close()
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-            t.Stop()
-        End Using
     End Sub
 
     ''' <summary>The block references of model space: position and attribute values by tag.</summary>

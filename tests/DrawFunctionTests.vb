@@ -73,26 +73,6 @@ Public Class DrawFunctionTests
         Return New DrawFunc With {.Name = funcName, .TreePosition = "Test", .FunctionName = funcName, .LayerName = layer, .BlockName = block}
     End Function
 
-    Private Shared Function AddEntity(doc As Document, ent As Entity, Optional layer As String = Nothing) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            If layer IsNot Nothing Then
-                Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
-                If Not lt.Has(layer) Then
-                    Dim ltr As New LayerTableRecord With {.Name = layer}
-                    lt.Add(ltr)
-                    tr.AddNewlyCreatedDBObject(ltr, True)
-                End If
-                ent.Layer = layer
-            End If
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     Private Shared Function LayerOf(doc As Document, id As ObjectId) As String
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Return CType(tr.GetObject(id, OpenMode.ForRead), Entity).Layer
@@ -111,27 +91,10 @@ Public Class DrawFunctionTests
 
     ''' <summary>A symbol folder with a point symbol PKT (PNR) and a tree symbol BAUM, loaded as the symbol library.</summary>
     Private Shared Sub PointSymbols()
-        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "drawf_sym_" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(dir)
-        For Each sym As String In {"PKT", "BAUM"}
-            Using db As New Database(True, True)
-                Using tr As Transaction = db.TransactionManager.StartTransaction()
-                    Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    Dim c As New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5)
-                    ms.AppendEntity(c)
-                    tr.AddNewlyCreatedDBObject(c, True)
-                    Dim ad As New AttributeDefinition(New Point3d(1, 0, 0), "", "PNR", "PNR", ObjectId.Null)
-                    ms.AppendEntity(ad)
-                    tr.AddNewlyCreatedDBObject(ad, True)
-                    tr.Commit()
-                End Using
-                db.SaveAs(IO.Path.Combine(dir, sym & ".DWG"), DwgVersion.Current)
-            End Using
-            IO.File.WriteAllText(IO.Path.Combine(dir, sym & ".cfg"), "GROUP:Punkte" & vbCrLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbCrLf)
-        Next
-        Settings.HMapSymbolDir = dir
-        Settings.HMapSymbolDirPreferred = ""
-        Assert.True(HMapSymbols.InitSymbols())
+        LoadSymbols(Sub(dir)
+                        WriteSymbol(dir, "PKT", "Punkte", "PNR=")
+                        WriteSymbol(dir, "BAUM", "Punkte", "PNR=")
+                    End Sub)
     End Sub
 
     ''' <summary>Inserts a PKT point with its number and the line code of the survey (XData "HMapPoint", entry 14).</summary>
@@ -276,9 +239,9 @@ Public Class DrawFunctionTests
         Dim doc As Document = Start()
         LoadCatalogue(Func("DKM", "DKM", "DKM_to_ÖCAD"), Filter("ÖCAD", "OE_????_?"))
         SelectFilterRow(0)
-        Dim ln As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(5, 0, 0)), "GR")
-        Dim txt As ObjectId = AddEntity(doc, New DBText With {.TextString = "12", .Height = 1}, "GST")
-        Dim keep As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(0, 5, 0)), "LONG")
+        Dim ln As ObjectId = SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(5, 0, 0)), "GR")
+        Dim txt As ObjectId = SymbolLibrary.AddEntity(doc, New DBText With {.TextString = "12", .Height = 1}, "GST")
+        Dim keep As ObjectId = SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(0, 5, 0)), "LONG")
         Drag(NewFunc("DKM_to_ÖCAD"))
         Assert.Equal("OE_GR___L", LayerOf(doc, ln))
         Assert.Equal("OE_GST__T", LayerOf(doc, txt))
@@ -290,8 +253,8 @@ Public Class DrawFunctionTests
         Dim doc As Document = Start()
         LoadCatalogue(Func("DKM", "DKM", "DKM_to_PRILEVEX"), Filter("P", "*"))
         SelectFilterRow(0)
-        Dim ln As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(5, 0, 0)) With {.ColorIndex = 1}, "KG")
-        AddEntity(doc, New Line(Point3d.Origin, New Point3d(0, 5, 0)), "GR")
+        Dim ln As ObjectId = SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(5, 0, 0)) With {.ColorIndex = 1}, "KG")
+        SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(0, 5, 0)), "GR")
         Drag(NewFunc("DKM_to_PRILEVEX"))
         Dim layers As List(Of String) = TestHost.ModelSpaceIds(doc, "LINE").Select(Function(id) LayerOf(doc, id)).ToList()
         Assert.Equal(3, layers.Count)
@@ -311,7 +274,7 @@ Public Class DrawFunctionTests
         AppGlobal.HMapDWGMassstab = 1000
         LoadCatalogue(Func("Löschen", "DKM", "DKM-Element-Löschen", "DEL", "BAUM"), Filter("Alle", "*"))
         SelectFilterRow(0)
-        Dim ln As ObjectId = AddEntity(doc, New Line(Point3d.Origin, New Point3d(10, 0, 0)), "GR")
+        Dim ln As ObjectId = SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(10, 0, 0)), "GR")
         Drag(NewFunc("DKM-Element-Löschen", "DEL", "BAUM"), ln, "")
         Assert.Equal("DELL", LayerOf(doc, ln))
         Dim markers As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT")
@@ -331,8 +294,8 @@ Public Class DrawFunctionTests
     Public Sub BreakLines_SplitsBothCurvesAtTheirCrossing()
         Dim doc As Document = Start()
         LoadCatalogue(Func("Brechen", "Edit", "Kreuzende L brechen"), "")
-        Dim a As ObjectId = AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
-        Dim b As ObjectId = AddEntity(doc, New Line(New Point3d(4, -5, 0), New Point3d(4, 5, 0)))
+        Dim a As ObjectId = SymbolLibrary.AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
+        Dim b As ObjectId = SymbolLibrary.AddEntity(doc, New Line(New Point3d(4, -5, 0), New Point3d(4, 5, 0)))
         Drag(NewFunc("Kreuzende L brechen"), a, b)
         Dim lines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LINE")
         Assert.Equal(4, lines.Count)
@@ -347,7 +310,7 @@ Public Class DrawFunctionTests
     Public Sub BreakLines_SameCurveTwice_IsRefused()
         Dim doc As Document = Start()
         LoadCatalogue(Func("Brechen", "Edit", "Kreuzende L brechen"), "")
-        Dim a As ObjectId = AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
+        Dim a As ObjectId = SymbolLibrary.AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
         Drag(NewFunc("Kreuzende L brechen"), a, a)
         Assert.Equal({a}, TestHost.ModelSpaceIds(doc, "LINE"))
     End Sub
@@ -361,7 +324,7 @@ Public Class DrawFunctionTests
             pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
         Next
         pl.Closed = True
-        AddEntity(doc, pl, "FL")
+        SymbolLibrary.AddEntity(doc, pl, "FL")
         Drag(NewFunc("Band"), TestHost.ModelSpaceIds(doc)(0), "Gefüllt")
         Dim hatches As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "HATCH")
         Assert.Single(hatches)
@@ -409,9 +372,9 @@ Public Class DrawFunctionTests
     Public Sub LayerState_FreezesAndThawsByTickedFilterRows()
         Dim doc As Document = Start()
         LoadCatalogue("", Filter("Kataster", "K_*") & Filter("Kanal", "KM_*") & Filter("Rest", "X*"))
-        AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "K_GR")
-        AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "KM_WI")
-        AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "XY")
+        SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "K_GR")
+        SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "KM_WI")
+        SymbolLibrary.AddEntity(doc, New Line(Point3d.Origin, New Point3d(1, 1, 0)), "XY")
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             CType(tr.GetObject(Layer(doc, "KM_WI").ObjectId, OpenMode.ForWrite), LayerTableRecord).IsFrozen = True
             tr.Commit()
@@ -472,7 +435,7 @@ Public Class DrawFunctionTests
         LoadCatalogue(Func("Rahmen", "Teilung", "Trennstück-Rahmen"), "")
         ' two parcels side by side: 0..10 and 10..25 wide, 10 high
         For Each xy As Double() In {({0.0, 0, 25, 0}), ({25.0, 0, 25, 10}), ({25.0, 10, 0, 10}), ({0.0, 10, 0, 0}), ({10.0, 0, 10, 10})}
-            AddEntity(doc, New Line(New Point3d(xy(0), xy(1), 0), New Point3d(xy(2), xy(3), 0)))
+            SymbolLibrary.AddEntity(doc, New Line(New Point3d(xy(0), xy(1), 0), New Point3d(xy(2), xy(3), 0)))
         Next
         Drag(NewFunc("Trennstück-Rahmen"), New Point3d(15, 5, 0))
         Dim plines As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "LWPOLYLINE")
@@ -542,7 +505,7 @@ Public Class DrawFunctionTests
             pl.AddVertexAt(pl.NumberOfVertices, p, 0, 0, 0)
         Next
         pl.Closed = True
-        Dim border As ObjectId = AddEntity(doc, pl)
+        Dim border As ObjectId = SymbolLibrary.AddEntity(doc, pl)
         Dim gstAus As ObjectId = AddSymbol(doc, "GST", 5, 5, "GNR=12", "GNRUNR=3", "KGNR=91001")
         Dim gstZu As ObjectId = AddSymbol(doc, "GST", 30, 5, "GNR=13", "GNRUNR=", "KGNR=91001")
         Dim useAus As ObjectId = AddSymbol(doc, "FIG048", 6, 2)

@@ -1,5 +1,7 @@
 ' Every form, user control and palette tab of the program opens: built (its designer reads its
 ' resources), shown without a modal loop (its Load runs), then closed, with no exception on the way.
+' Forms that a job test opens and closes (F_BenuetzungsArten, F_Eigentuemer, F_GmlToDXF,
+' F_HMapScaleListEdit, UC_ValisMain) are left to those tests.
 Imports System.Windows.Forms
 Imports TORTERIO.HMap
 
@@ -7,10 +9,6 @@ Public Class FormsTests
 
     <Theory>
     <InlineData("F_AsciiImport_PntSelect")>
-    <InlineData("F_BenuetzungsArten")>
-    <InlineData("F_Eigentuemer")>
-    <InlineData("F_GmlToDXF")>
-    <InlineData("F_HMapScaleListEdit")>
     <InlineData("F_ValisEnvironment")>
     <InlineData("F_ValisObjectCreate")>
     <InlineData("F_ValisObjectTypeSelect")>
@@ -20,7 +18,6 @@ Public Class FormsTests
     <InlineData("UC_HMapAGMainUI")>
     <InlineData("UC_HMapAG01")>
     <InlineData("UC_ValisObjectCreate")>
-    <InlineData("UC_ValisMain")>
     <InlineData("UC_HMapMainUI")>
     <InlineData("UC_HMapDrawUI")>
     <InlineData("UC_HMapAsciiInOut")>

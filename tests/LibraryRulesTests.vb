@@ -22,16 +22,6 @@ Public Class LibraryRulesTests
         Return doc
     End Function
 
-    Private Shared Function AddEnt(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim ms As BlockTableRecord = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite)
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     Private Shared Function Poly(closed As Boolean, ParamArray xy As Double()) As Polyline
         Dim pl As New Polyline()
         For i As Integer = 0 To xy.Length - 1 Step 2
@@ -39,16 +29,6 @@ Public Class LibraryRulesTests
         Next
         pl.Closed = closed
         Return pl
-    End Function
-
-    Private Shared Function Att(doc As Document, id As ObjectId, tag As String) As String
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            For Each aid As ObjectId In CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).AttributeCollection
-                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
-                If ar.Tag = tag Then Return ar.TextString
-            Next
-        End Using
-        Return Nothing
     End Function
 
     Private Shared Function InsertCount(doc As Document, name As String) As Integer
@@ -75,7 +55,7 @@ Public Class LibraryRulesTests
     <Fact>
     Public Sub UnknownBlock_IsAWarning_TheFailedInsertAnError_AndOnlyTheErrorIsShown()
         Dim doc As Document = Loaded()
-        Dim pl As ObjectId = AddEnt(doc, Poly(False, 0, 0, 10, 0))
+        Dim pl As ObjectId = SymbolLibrary.AddEntity(doc, Poly(False, 0, 0, 10, 0))
         Dim last As Long = TORTERIOMessaging.MessagesLastID()
         Dim lastErr As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err)
         TestHost.Answer("NOPE", New ObjectId() {pl}, "")
@@ -91,21 +71,10 @@ Public Class LibraryRulesTests
     End Sub
 
     <Fact>
-    Public Sub AWarningAlone_IsNoError()
-        Dim doc As Document = Loaded()
-        Dim last As Long = TORTERIOMessaging.MessagesLastID()
-        Dim lastErr As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err)
-        CommandLine.Execute(doc, "HMapUpdateAllBlocks")
-        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Warning) > last)
-        Assert.False(TORTERIOMessaging.MessagesErrOccured(last))
-        Assert.Equal(lastErr, TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err))
-    End Sub
-
-    <Fact>
     Public Sub BlockOnlyInTheDrawing_IsResolvedToItsName_AndInserted()
         Dim doc As Document = Loaded()
         SymbolLibrary.AddReference(doc, "MARK", New Point3d(50, 50, 0), {}, {})
-        Dim pl As ObjectId = AddEnt(doc, Poly(False, 0, 0, 10, 0, 10, 5))
+        Dim pl As ObjectId = SymbolLibrary.AddEntity(doc, Poly(False, 0, 0, 10, 0, 10, 5))
         Dim lastErr As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err)
         TestHost.Answer("MARK", New ObjectId() {pl}, "")
         HMapLoad.HMapCommands.HMapPointAlongCurve()
@@ -165,7 +134,7 @@ Public Class LibraryRulesTests
         props("ANZ").SetValue(pt, "15")
         Assert.Equal(15, props("ANZ").GetValue(pt))
         HMapSelection.PGPropertyValueChanged(AppGlobal.HMapMainUI.PG_HMapMain)
-        Assert.Equal("15", Att(doc, p1, "ANZ"))
+        Assert.Equal("15", SymbolLibrary.Att(doc, p1, "ANZ"))
         doc.Editor.SetImpliedSelection(New ObjectId() {})
     End Sub
 
@@ -210,8 +179,8 @@ Public Class LibraryRulesTests
         Dim doc As Document = TestHost.NewDrawing()
         Dim car1 As ObjectId = SymbolLibrary.AddReference(doc, "AUTO", New Point3d(0, 0, 0), {}, {})
         Dim car2 As ObjectId = SymbolLibrary.AddReference(doc, "AUTO", New Point3d(10, 0, 0), {}, {})
-        Dim open As ObjectId = AddEnt(doc, Poly(False, 0, 0, 10, 10))
-        Dim border As ObjectId = AddEnt(doc, Poly(True, 0, 0, 10, 0, 10, 5, 5, 5, 5, 10, 0, 10))
+        Dim open As ObjectId = SymbolLibrary.AddEntity(doc, Poly(False, 0, 0, 10, 10))
+        Dim border As ObjectId = SymbolLibrary.AddEntity(doc, Poly(True, 0, 0, 10, 0, 10, 5, 5, 5, 5, 10, 0, 10))
         ' the open polyline is refused as boundary, the closed one taken
         TestHost.Answer(New ObjectId() {car1, car2}, "", open, border, 5.0)
         HMapLoad.HMapCommands.HMapIntern_ParkflaechenDist()

@@ -47,36 +47,6 @@ Public Class ParcelGmlDkmTests
         Return doc
     End Function
 
-    ''' <summary>
-    ''' Runs action; each modal form that opens meanwhile (also one opened from another) is handed
-    ''' to onForm once, outside the timer's tick, and closed if onForm leaves it open.
-    ''' </summary>
-    Private Shared Sub WhileModal(action As Action, onForm As Action(Of WinForms.Form))
-        Dim known As New HashSet(Of WinForms.Form)(WinForms.Application.OpenForms.Cast(Of WinForms.Form))
-        Using t As New WinForms.Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As WinForms.Form In WinForms.Application.OpenForms.Cast(Of WinForms.Form).ToList()
-                                       If f.Modal AndAlso f.Visible AndAlso known.Add(f) Then
-                                           f.BeginInvoke(New Action(Sub()
-                                                                        onForm(f)
-                                                                        If f.Visible Then f.Close()
-                                                                    End Sub))
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-            t.Stop()
-        End Using
-    End Sub
-
-    ''' <summary>Answers a file dialog of WinForms on Mono: types the file name and presses Save/Open.</summary>
-    Private Shared Sub ChooseFile(f As WinForms.Form, fileName As String)
-        Dim box = f.Controls.OfType(Of WinForms.ComboBox).First(Function(c) c.GetType() Is GetType(WinForms.ComboBox) AndAlso c.DropDownStyle = WinForms.ComboBoxStyle.DropDown)
-        box.Text = fileName
-        f.AcceptButton.PerformClick()
-    End Sub
-
     ''' <summary>The block references of model space with their attribute values by tag.</summary>
     Private Shared Function Inserts(doc As Document) As List(Of (Name As String, Layer As String, Pos As Point3d, Atts As Dictionary(Of String, String)))
         Dim res As New List(Of (String, String, Point3d, Dictionary(Of String, String)))
@@ -147,10 +117,10 @@ Public Class ParcelGmlDkmTests
         S.HMap_BANUversion = 2
         Dim nodesBefore As Integer = -1, nodes As Integer = -1, okUnchecked As Boolean = True
         Dim warnId As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Warning)
-        WhileModal(Sub() HMapLoad.HMapCommands.HMap_GstEigentuemer(),
+        SymbolLibrary.WhileModal(Sub() HMapLoad.HMapCommands.HMap_GstEigentuemer(),
                    Sub(f)
                        Dim fe As F_Eigentuemer = TryCast(f, F_Eigentuemer)
-                       If fe Is Nothing Then ChooseFile(f, gst) : Return
+                       If fe Is Nothing Then ProfileDrawTests.FileDialogAccept(f, gst) : Return
                        nodesBefore = fe.TREE_GstEzEigentuemer.Nodes.Count
                        fe.CMD_FileSelect_GstToEZ.PerformClick()
                        nodes = fe.TREE_GstEzEigentuemer.Nodes.Count
@@ -184,7 +154,7 @@ Public Class ParcelGmlDkmTests
         S.HMap_GstBeschriftung_FileName_GstToEz = gst
         ' typed: the MOVE text that the command sends waits till it ends; the user picks the place
         TestHost.Answer(New Point3d(150, 250, 0))
-        WhileModal(Sub() CommandLine.Execute(doc, "HMap_GstEigentuemer"),
+        SymbolLibrary.WhileModal(Sub() CommandLine.Execute(doc, "HMap_GstEigentuemer"),
                    Sub(f)
                        Dim fe As F_Eigentuemer = CType(f, F_Eigentuemer)
                        fe.CHK_ReplaceToManualPosition.Checked = True
@@ -232,7 +202,7 @@ Public Class ParcelGmlDkmTests
         S.HMap_GstBeschriftung_FileName_GstToEz = gst
         S.HMap_GstBeschriftung_BlockName = "NOLABEL"
         Dim errId As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err)
-        WhileModal(Sub() HMapLoad.HMapCommands.HMap_GstEigentuemer(), Sub(f) CType(f, F_Eigentuemer).CMD_OK.PerformClick())
+        SymbolLibrary.WhileModal(Sub() HMapLoad.HMapCommands.HMap_GstEigentuemer(), Sub(f) CType(f, F_Eigentuemer).CMD_OK.PerformClick())
         Assert.True(TORTERIOMessaging.MessagesErrOccured(errId))
         Assert.Single(Inserts(doc))
     End Sub
@@ -271,10 +241,10 @@ Public Class ParcelGmlDkmTests
         WriteGml(Path.Combine(src, "tile_01.gml"), "0 0 1;10 0 2;0 10 3;0 0 1", "10 0 2;10 10 4;0 10 3;10 0 2")
         Dim dxf As String = Path.Combine(NewDir("gmlout_"), "terrain.dxf")
         S.GMLImport_SourceFolder = src
-        WhileModal(Sub() HMapLoad.HMapCommands.TORTERIOGeomToTriangles_importFromGML(),
+        SymbolLibrary.WhileModal(Sub() HMapLoad.HMapCommands.TORTERIOGeomToTriangles_importFromGML(),
                    Sub(f)
                        Dim fg As F_GmlToDXF = TryCast(f, F_GmlToDXF)
-                       If fg Is Nothing Then ChooseFile(f, dxf) : Return
+                       If fg Is Nothing Then ProfileDrawTests.FileDialogAccept(f, dxf) : Return
                        fg.CMD_DestDxfFilename_Select.PerformClick()
                        fg.CMD_Execute.PerformClick()
                    End Sub)
@@ -360,7 +330,7 @@ Public Class ParcelGmlDkmTests
         Dim doc As Document = Start()
         Dim dxf As String = DkmDxf()
         Dim ok As Boolean
-        WhileModal(Sub() ok = AppGlobal.AcadInsertSimulate(dxf, False, Nothing, True, ""), Sub(f) f.DialogResult = WinForms.DialogResult.Yes)
+        SymbolLibrary.WhileModal(Sub() ok = AppGlobal.AcadInsertSimulate(dxf, False, Nothing, True, ""), Sub(f) f.DialogResult = WinForms.DialogResult.Yes)
         Assert.True(ok)
         Assert.Empty(TestHost.ModelSpaceIds(doc, "INSERT"))
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -374,7 +344,7 @@ Public Class ParcelGmlDkmTests
         Dim doc As Document = Start()
         Dim dxf As String = DkmDxf()
         Dim ok As Boolean = True
-        WhileModal(Sub() ok = AppGlobal.AcadInsertSimulate(dxf, False, Nothing, True, ""), Sub(f) f.DialogResult = WinForms.DialogResult.No)
+        SymbolLibrary.WhileModal(Sub() ok = AppGlobal.AcadInsertSimulate(dxf, False, Nothing, True, ""), Sub(f) f.DialogResult = WinForms.DialogResult.No)
         Assert.False(ok)
         Assert.Empty(TestHost.ModelSpaceIds(doc))
     End Sub

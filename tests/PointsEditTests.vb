@@ -35,18 +35,6 @@ Public Class PointsEditTests
         Return SymbolLibrary.AddReference(doc, "PKT", New Point3d(x, y, z), Tags, values)
     End Function
 
-    ''' <summary>The attribute value of a tag of a block reference.</summary>
-    Private Shared Function Att(doc As Document, id As ObjectId, tag As String) As String
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim br As BlockReference = tr.GetObject(id, OpenMode.ForRead)
-            For Each aid As ObjectId In br.AttributeCollection
-                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
-                If ar.Tag = tag Then Return ar.TextString
-            Next
-        End Using
-        Return Nothing
-    End Function
-
     Private Shared Function Pos(doc As Document, id As ObjectId) As Point3d
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Return CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).Position
@@ -61,16 +49,6 @@ Public Class PointsEditTests
             Next
         End Using
         Return False
-    End Function
-
-    Private Shared Function AddEntity(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
-            CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord).AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return ent.ObjectId
-        End Using
     End Function
 
     Private Shared Sub Preset(pnr As String)
@@ -91,8 +69,8 @@ Public Class PointsEditTests
         Preset("A7")
         TestHost.Answer("Mehrfach", New ObjectId() {p1, p2}, "")
         AppGlobal.renumPoints()
-        Assert.Equal("A7", Att(doc, p1, "PNR"))
-        Assert.Equal("A8", Att(doc, p2, "PNR"))
+        Assert.Equal("A7", SymbolLibrary.Att(doc, p1, "PNR"))
+        Assert.Equal("A8", SymbolLibrary.Att(doc, p2, "PNR"))
         Assert.Equal("A9", S.AppForm_Point_VorgabePNR)
     End Sub
 
@@ -100,13 +78,13 @@ Public Class PointsEditTests
     Public Sub RenumberPoints_Einzel_SkipsBlocksThatAreNoPointSymbol()
         Dim doc As Document = PointDrawing()
         Dim p1 As ObjectId = AddPoint(doc, 0, 0, 0, "1")
-        Dim other As ObjectId = AddEntity(doc, New DBPoint(New Point3d(3, 3, 0)))
+        Dim other As ObjectId = SymbolLibrary.AddEntity(doc, New DBPoint(New Point3d(3, 3, 0)))
         Dim p2 As ObjectId = AddPoint(doc, 5, 0, 0, "2")
         Preset("09")
         TestHost.Answer("Einzel", p2, other, p1)
         AppGlobal.renumPoints()
-        Assert.Equal("09", Att(doc, p2, "PNR"))
-        Assert.Equal("10", Att(doc, p1, "PNR"))
+        Assert.Equal("09", SymbolLibrary.Att(doc, p2, "PNR"))
+        Assert.Equal("10", SymbolLibrary.Att(doc, p1, "PNR"))
     End Sub
 
     <Fact>
@@ -118,14 +96,14 @@ Public Class PointsEditTests
         Dim pl As New Polyline()
         pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
         pl.AddVertexAt(1, New Point2d(30, 0), 0, 0, 0)
-        Dim plId As ObjectId = AddEntity(doc, pl)
+        Dim plId As ObjectId = SymbolLibrary.AddEntity(doc, pl)
         Preset("100")
         S.HMapPnt_Renumber_MaxDistToPoly = 0
         TestHost.Answer("Polylinie", plId, "1")
         AppGlobal.renumPoints()
-        Assert.Equal("100", Att(doc, a, "PNR"))
-        Assert.Equal("101", Att(doc, b, "PNR"))
-        Assert.Equal("1", Att(doc, far, "PNR"))
+        Assert.Equal("100", SymbolLibrary.Att(doc, a, "PNR"))
+        Assert.Equal("101", SymbolLibrary.Att(doc, b, "PNR"))
+        Assert.Equal("1", SymbolLibrary.Att(doc, far, "PNR"))
         Assert.Equal(1.0, S.HMapPnt_Renumber_MaxDistToPoly)
     End Sub
 
@@ -138,8 +116,8 @@ Public Class PointsEditTests
         TestHost.Answer("Mehrfach", New ObjectId() {p1}, "")
         AppGlobal.renumPoints()
         AppGlobal.HMapMainUI.CHK_Point_KGNrUsed.Checked = False
-        Assert.Equal("5", Att(doc, p1, "PNR"))
-        Assert.Equal("1234", Att(doc, p1, "KGNR"))
+        Assert.Equal("5", SymbolLibrary.Att(doc, p1, "PNR"))
+        Assert.Equal("1234", SymbolLibrary.Att(doc, p1, "KGNR"))
         Assert.Equal("6@1234", S.AppForm_Point_VorgabePNR)
     End Sub
 
@@ -152,7 +130,7 @@ Public Class PointsEditTests
         TestHost.Answer("Mehrfach", New ObjectId() {p1}, "")
         AppGlobal.renumPoints()
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages) > before)
-        Assert.Equal("1", Att(doc, p1, "PNR"))
+        Assert.Equal("1", SymbolLibrary.Att(doc, p1, "PNR"))
         Assert.Equal(3, Bricscad.EditorInput.Editor.Answers.Count)
     End Sub
 
@@ -244,7 +222,7 @@ Public Class PointsEditTests
         Dim t As ObjectId = AddPoint(doc, 5, 5, 0, "4", "0")
         TestHost.Answer(New ObjectId() {b1, b2, b3}, "", t)
         AppGlobal.interpolatePoints()
-        Assert.Equal(15.0, Val(Att(doc, t, "HOEHE")), 3)
+        Assert.Equal(15.0, Val(SymbolLibrary.Att(doc, t, "HOEHE")), 3)
     End Sub
 
     <Fact>
@@ -255,7 +233,7 @@ Public Class PointsEditTests
         Dim t As ObjectId = AddPoint(doc, 1, 0, 0, "3", "0")
         TestHost.Answer(New ObjectId() {b1, b2}, "", t)
         AppGlobal.interpolatePoints()
-        Assert.Equal(12.5, Val(Att(doc, t, "HOEHE")), 3)
+        Assert.Equal(12.5, Val(SymbolLibrary.Att(doc, t, "HOEHE")), 3)
     End Sub
 
     <Fact>
@@ -267,7 +245,7 @@ Public Class PointsEditTests
         TestHost.Answer(New ObjectId() {b1}, "", t)
         AppGlobal.interpolatePoints()
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages) > before)
-        Assert.Equal("0", Att(doc, t, "HOEHE"))
+        Assert.Equal("0", SymbolLibrary.Att(doc, t, "HOEHE"))
     End Sub
 
     ' ---------------------------------------------------------------- #17 zero heights off/on

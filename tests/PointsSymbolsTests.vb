@@ -1,5 +1,5 @@
 ' Survey point symbols: inserting a symbol (palette drag), reloading and listing the symbol library,
-' CAD points to symbols, draw order, readable texts, block rotation, DKM attributes and scaling.
+' CAD points to symbols, draw order, readable texts, block rotation and DKM symbol scaling (DKM attributes shown: StartupTests' relay test).
 ' Each test builds a small symbol library of its own in a temporary folder (symbol drawings in the
 ' stand-in's drawing format, with the .cfg files that HMapSymbols reads).
 Imports Bricscad.ApplicationServices
@@ -77,18 +77,6 @@ Public Class PointsSymbolsTests
         Assert.Equal("A10", Settings.AppForm_Point_VorgabePNR)
         Assert.Equal(layerId, doc.Database.Clayer)
     End Sub
-
-    ''' <summary>Adds an entity to model space and returns its id.</summary>
-    Private Shared Function Add(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
 
     ''' <summary>Inserts a library symbol the way the drop does (no drop point prompt) at pt.</summary>
     Private Shared Function InsertSymbol(doc As Document, name As String, pt As Point3d) As ObjectId
@@ -176,7 +164,7 @@ Public Class PointsSymbolsTests
     Public Sub DrawOrder_BringsWipeoutSymbolsToTheTop()
         Dim doc As Document = SymbolDrawing()
         Dim tree As ObjectId = InsertSymbol(doc, "BAUM", New Point3d(5, 5, 0))
-        Dim line As ObjectId = Add(doc, New Line(New Point3d(0, 5, 0), New Point3d(10, 5, 0)))
+        Dim line As ObjectId = SymbolLibrary.AddEntity(doc, New Line(New Point3d(0, 5, 0), New Point3d(10, 5, 0)))
         AppGlobal.setHMapSymbDrawOrder()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
@@ -190,8 +178,8 @@ Public Class PointsSymbolsTests
     <Fact>
     Public Sub TextLesbar_TurnsUpsideDownTexts()
         Dim doc As Document = SymbolDrawing()
-        Dim down As ObjectId = Add(doc, New DBText With {.TextString = "unten", .Position = New Point3d(0, 0, 0), .Height = 1, .Rotation = Math.PI})
-        Dim up As ObjectId = Add(doc, New DBText With {.TextString = "oben", .Position = New Point3d(0, 5, 0), .Height = 1, .Rotation = 0.3})
+        Dim down As ObjectId = SymbolLibrary.AddEntity(doc, New DBText With {.TextString = "unten", .Position = New Point3d(0, 0, 0), .Height = 1, .Rotation = Math.PI})
+        Dim up As ObjectId = SymbolLibrary.AddEntity(doc, New DBText With {.TextString = "oben", .Position = New Point3d(0, 5, 0), .Height = 1, .Rotation = 0.3})
         HMapLoad.HMapCommands.HMapTextLesbar()
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Assert.Equal(0.0, Math.Sin(CType(tr.GetObject(down, OpenMode.ForRead), DBText).Rotation), 6)
@@ -222,37 +210,6 @@ Public Class PointsSymbolsTests
     End Sub
 
     <Fact>
-    Public Sub DkmAttVisible_ShowsHiddenAttributesOfDkmBlocks()
-        Dim doc As Document = TestHost.NewDrawing()
-        Dim brId As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
-            Dim def As New BlockTableRecord With {.Name = "FIG003"}
-            bt.Add(def)
-            tr.AddNewlyCreatedDBObject(def, True)
-            Dim ad As New AttributeDefinition(Point3d.Origin, "12", "NR", "NR", ObjectId.Null) With {.Invisible = True}
-            def.AppendEntity(ad)
-            tr.AddNewlyCreatedDBObject(ad, True)
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim br As New BlockReference(New Point3d(1, 1, 0), def.ObjectId)
-            brId = ms.AppendEntity(br)
-            tr.AddNewlyCreatedDBObject(br, True)
-            Dim ar As New AttributeReference()
-            ar.SetAttributeFromBlock(ad, br.BlockTransform)
-            br.AttributeCollection.AppendAttribute(ar)
-            tr.AddNewlyCreatedDBObject(ar, True)
-            tr.Commit()
-        End Using
-        HMapLoad.HMapCommands.HMapDkmAttVisible()
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim br As BlockReference = tr.GetObject(brId, OpenMode.ForRead)
-            Assert.False(CType(tr.GetObject(br.AttributeCollection(0), OpenMode.ForRead), AttributeReference).Invisible)
-            Dim def As BlockTableRecord = tr.GetObject(br.BlockTableRecord, OpenMode.ForRead)
-            Assert.False(def.Cast(Of ObjectId).Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).OfType(Of AttributeDefinition).Single().Invisible)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub DkmSymbScaleable_ScalesSymbolsToThePlanScale()
         Dim doc As Document = SymbolDrawing()
         AppGlobal.HMapDWGMassstab = 1000
@@ -267,8 +224,8 @@ Public Class PointsSymbolsTests
     <Fact>
     Public Sub CadPoints_BecomeDefaultSymbolsWithTheirHeight()
         Dim doc As Document = SymbolDrawing()
-        Add(doc, New DBPoint(New Point3d(1, 2, 3.5)))
-        Add(doc, New DBPoint(New Point3d(4, 5, 6)))
+        SymbolLibrary.AddEntity(doc, New DBPoint(New Point3d(1, 2, 3.5)))
+        SymbolLibrary.AddEntity(doc, New DBPoint(New Point3d(4, 5, 6)))
         Settings.AppForm_AsciiInOut_DefaultSymbolName = "HP"
         Settings.HMapAsciiInOut_ImportIncludeNoPNR = True
         Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut

@@ -16,23 +16,12 @@ Public Class ProfileDrawTests
         Return doc
     End Function
 
-    Private Shared Function AddEntity(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     Private Shared Function AddPolyline(doc As Document, ParamArray xy As Double()) As ObjectId
         Dim pl As New Polyline()
         For i As Integer = 0 To xy.Length - 1 Step 2
             pl.AddVertexAt(pl.NumberOfVertices, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
         Next
-        Return AddEntity(doc, pl)
+        Return SymbolLibrary.AddEntity(doc, pl)
     End Function
 
     ''' <summary>A block definition with a circle and attribute definitions of the given tags.</summary>
@@ -75,7 +64,7 @@ Public Class ProfileDrawTests
         Dim heights As Double() = {400, 405, 402}
         Dim xs As Double() = {20, 50, 80}
         For i As Integer = 0 To 2
-            AddEntity(doc, New Line(New Point3d(xs(i), -10, heights(i)), New Point3d(xs(i), 10, heights(i))))
+            SymbolLibrary.AddEntity(doc, New Line(New Point3d(xs(i), -10, heights(i)), New Point3d(xs(i), 10, heights(i))))
         Next
         Return axis
     End Function
@@ -202,22 +191,7 @@ Public Class ProfileDrawTests
 
     ''' <summary>Loads a symbol library with the height point "HP" (attributes PNR and HOEHE).</summary>
     Private Shared Sub HeightPointSymbol()
-        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "prof_sym_" & Guid.NewGuid().ToString("N"))
-        IO.Directory.CreateDirectory(dir)
-        Using db As New Database(True, True)
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim ms As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                For Each ent As Entity In {New Circle(Point3d.Origin, Vector3d.ZAxis, 0.5), New AttributeDefinition(Point3d.Origin, "", "PNR", "PNR", ObjectId.Null), New AttributeDefinition(Point3d.Origin, "", "HOEHE", "HOEHE", ObjectId.Null)}
-                    ms.AppendEntity(ent)
-                    tr.AddNewlyCreatedDBObject(ent, True)
-                Next
-                tr.Commit()
-            End Using
-            db.SaveAs(IO.Path.Combine(dir, "HP.DWG"), DwgVersion.Current)
-        End Using
-        IO.File.WriteAllText(IO.Path.Combine(dir, "HP.cfg"), "GROUP:Punkte" & vbCrLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbCrLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}" & vbCrLf)
-        TORTERIO.HMap.My.MySettings.Default.HMapSymbolDir = dir
-        TORTERIO.HMap.My.MySettings.Default.HMapSymbolDirPreferred = ""
+        SymbolLibrary.WriteSymbol(SymbolLibrary.NewFolder(), "HP", "GROUP:Punkte" & vbLf & "ATT:PNR{V}{PNR}{<PNR>}" & vbLf & "ATT:HOEHE{V}{HOEHE}{<HOEHE|D|0.00>}", "PNR", "HOEHE")
         Assert.True(HMapSymbols.InitSymbols())
     End Sub
 

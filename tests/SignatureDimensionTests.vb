@@ -33,19 +33,8 @@ Public Class SignatureDimensionTests
         End Try
     End Sub
 
-    Private Shared Function AddEnt(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     Private Shared Function AddLine(doc As Document, x1 As Double, y1 As Double, x2 As Double, y2 As Double) As ObjectId
-        Return AddEnt(doc, New Line(New Point3d(x1, y1, 0), New Point3d(x2, y2, 0)))
+        Return SymbolLibrary.AddEntity(doc, New Line(New Point3d(x1, y1, 0), New Point3d(x2, y2, 0)))
     End Function
 
     ''' <summary>The model space entities that carry XData of the application.</summary>
@@ -137,7 +126,7 @@ Public Class SignatureDimensionTests
         Dim doc As Document = Start()
         AddDimStyle(doc, "HMAP_TEST")
         AddDimStyle(doc, "OTHER")
-        Dim dimId As ObjectId = AddEnt(doc, New AlignedDimension(Point3d.Origin, New Point3d(5, 0, 0), New Point3d(2.5, 1, 0), "", doc.Database.Dimstyle))
+        Dim dimId As ObjectId = SymbolLibrary.AddEntity(doc, New AlignedDimension(Point3d.Origin, New Point3d(5, 0, 0), New Point3d(2.5, 1, 0), "", doc.Database.Dimstyle))
         Try
             AppGlobal.HMapMainUI.COMB_DWGProperties_MassStab.Text = "500"
             AppGlobal.HMapCommandStartFromInternal("rescalePointsAndDiv")
@@ -290,7 +279,7 @@ Public Class SignatureDimensionTests
         pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
         pl.AddVertexAt(1, New Point2d(4, 0), 0, 0, 0)
         pl.AddVertexAt(2, New Point2d(4, 3), 0, 0, 0)
-        TestHost.Answer(AddEnt(doc, pl))
+        TestHost.Answer(SymbolLibrary.AddEntity(doc, pl))
         KeepSettings({"HMapDim_StyleNameSperrmass"}, Sub()
                                                          ChooseSperrmassStyle(1)
                                                          AppGlobal.createBemSperrmassOnCurve()
@@ -376,7 +365,7 @@ Public Class SignatureDimensionTests
         For i As Integer = 0 To xy.Length - 1 Step 2
             pl.AddVertexAt(i \ 2, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
         Next
-        Return AddEnt(doc, pl)
+        Return SymbolLibrary.AddEntity(doc, pl)
     End Function
 
     ''' <summary>The vertices of the 3D polylines of model space.</summary>
@@ -414,7 +403,7 @@ Public Class SignatureDimensionTests
     <Fact>
     Public Sub ProjectPolyTo3D_ArcIsSegmentedByTheGivenDistance()
         Dim doc As Document = HeightPointDrawing()
-        Dim arcId As ObjectId = AddEnt(doc, New Arc(Point3d.Origin, 2, 0, Math.PI))
+        Dim arcId As ObjectId = SymbolLibrary.AddEntity(doc, New Arc(Point3d.Origin, 2, 0, Math.PI))
         SymbolLibrary.AddReference(doc, "HP", New Point3d(2, 0, 0), HpTags, {"1", "10"})
         SymbolLibrary.AddReference(doc, "HP", New Point3d(-2, 0, 0), HpTags, {"2", "18"})
         ' half circle of length 6.28, pieces of at most 2: four chords

@@ -50,16 +50,6 @@ Public Class StartupTests
         End Using
     End Function
 
-    Private Shared Function AddEnt(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim ms As BlockTableRecord = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite)
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     ' ------------------------------------------------------------ #1 start through the host
 
     <Fact>
@@ -112,11 +102,11 @@ Public Class StartupTests
     <Fact>
     Public Sub PaletteButton_RelaysThroughHMapCommand()
         Dim doc As Document = Loaded()
-        Dim att As ObjectId
+        Dim att As ObjectId, defId As ObjectId
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
             Dim def As New BlockTableRecord With {.Name = "FIG003"}
-            bt.Add(def)
+            defId = bt.Add(def)
             tr.AddNewlyCreatedDBObject(def, True)
             Dim ad As New AttributeDefinition(Point3d.Origin, "", "GNR", "GNR", ObjectId.Null) With {.Invisible = True}
             def.AppendEntity(ad)
@@ -135,8 +125,11 @@ Public Class StartupTests
 
         Click(AppGlobal.HMapMainUI.CMD_DKMAttsVisible)
 
+        ' the relayed HMapDkmAttVisible shows the attribute and its definition
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Assert.False(CType(tr.GetObject(att, OpenMode.ForRead), AttributeReference).Invisible)
+            Dim def As BlockTableRecord = tr.GetObject(defId, OpenMode.ForRead)
+            Assert.False(def.Cast(Of ObjectId).Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).OfType(Of AttributeDefinition).Single().Invisible)
         End Using
     End Sub
 
@@ -180,8 +173,8 @@ Public Class StartupTests
 
     ''' <summary>A slope signature between two lines (top y=10, bottom y=0); returns the edges.</summary>
     Private Shared Function Slope(doc As Document) As ObjectId()
-        Dim top As ObjectId = AddEnt(doc, New Line(New Point3d(0, 10, 0), New Point3d(20, 10, 0)))
-        Dim bottom As ObjectId = AddEnt(doc, New Line(New Point3d(0, 0, 0), New Point3d(20, 0, 0)))
+        Dim top As ObjectId = SymbolLibrary.AddEntity(doc, New Line(New Point3d(0, 10, 0), New Point3d(20, 10, 0)))
+        Dim bottom As ObjectId = SymbolLibrary.AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(20, 0, 0)))
         TestHost.Answer(top, bottom)
         AppGlobal.createSigBoesch()
         Return {top, bottom}
@@ -264,7 +257,7 @@ Public Class StartupTests
         pl.AddVertexAt(0, New Point2d(2, 1), 0, 0, 0)
         pl.AddVertexAt(1, New Point2d(10, 1), 0, 0, 0)
         pl.AddVertexAt(2, New Point2d(10, 5), 0, 0, 0)
-        Return AddEnt(doc, pl)
+        Return SymbolLibrary.AddEntity(doc, pl)
     End Function
 
     Private Shared Function InsertPositions(doc As Document, name As String) As List(Of Point3d)
@@ -304,10 +297,14 @@ Public Class StartupTests
     Public Sub UpdateAllBlocks_WithoutTheMasterFolder_ReportsAndChangesNothing()
         Dim doc As Document = Loaded()
         Dim before As Integer = TestHost.ModelSpaceIds(doc).Count
-        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Attention)
+        Dim last As Long = TORTERIOMessaging.MessagesLastID()
+        Dim lastErr As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err)
         CommandLine.Execute(doc, "HMapUpdateAllBlocks")
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Attention) > last)
         Assert.Equal(before, TestHost.ModelSpaceIds(doc).Count)
+        ' the message log's rule: a warning alone is no error
+        Assert.False(TORTERIOMessaging.MessagesErrOccured(last))
+        Assert.Equal(lastErr, TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err))
     End Sub
 
     ' ------------------------------------------------------------ VALIS tab

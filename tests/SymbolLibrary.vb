@@ -1,6 +1,8 @@
 ' The symbol library that several test classes need: symbol drawings (in the stand-in's drawing
 ' format) with the .cfg files that HMapSymbols reads, in a folder of their own that becomes the
-' plug-in's symbol folder, and references of such symbols (with attributes) in a test drawing.
+' plug-in's symbol folder, and references of such symbols (with attributes) in a test drawing;
+' with the set-up that the test classes share: entities added to model space, attribute values
+' read back, modal dialogs worked while a job runs.
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -79,5 +81,60 @@ Friend Module SymbolLibrary
             Return br.ObjectId
         End Using
     End Function
+
+    ''' <summary>Adds an entity to model space (on the layer, made when missing, if one is given); returns its id.</summary>
+    Friend Function AddEntity(doc As Document, ent As Entity, Optional layer As String = Nothing) As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
+            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            If layer IsNot Nothing Then
+                Dim lt As LayerTable = tr.GetObject(doc.Database.LayerTableId, OpenMode.ForWrite)
+                If Not lt.Has(layer) Then
+                    Dim ltr As New LayerTableRecord With {.Name = layer}
+                    lt.Add(ltr)
+                    tr.AddNewlyCreatedDBObject(ltr, True)
+                End If
+                ent.Layer = layer
+            End If
+            Dim id As ObjectId = ms.AppendEntity(ent)
+            tr.AddNewlyCreatedDBObject(ent, True)
+            tr.Commit()
+            Return id
+        End Using
+    End Function
+
+    ''' <summary>The value of the attribute with the tag of a block reference (Nothing without one).</summary>
+    Friend Function Att(doc As Document, id As ObjectId, tag As String) As String
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each aid As ObjectId In CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).AttributeCollection
+                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
+                If ar.Tag = tag Then Return ar.TextString
+            Next
+        End Using
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Runs action; each modal form that opens meanwhile (also one opened from another) is handed
+    ''' to onForm once, outside the timer's tick, and closed if onForm leaves it open.
+    ''' </summary>
+    Friend Sub WhileModal(action As Action, onForm As Action(Of System.Windows.Forms.Form))
+        Dim known As New HashSet(Of System.Windows.Forms.Form)(System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form))
+        Using t As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+                                       If f.Modal AndAlso f.Visible AndAlso known.Add(f) Then
+                                           f.BeginInvoke(New Action(Sub()
+                                                                        onForm(f)
+                                                                        If f.Visible Then f.Close()
+                                                                    End Sub))
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+            t.Stop()
+        End Using
+    End Sub
 
 End Module

@@ -88,17 +88,6 @@ Public Class TrafficTests
         End Using
     End Sub
 
-    Private Shared Function AddEntity(doc As Document, ent As Entity) As ObjectId
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead)
-            Dim ms As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim id As ObjectId = ms.AppendEntity(ent)
-            tr.AddNewlyCreatedDBObject(ent, True)
-            tr.Commit()
-            Return id
-        End Using
-    End Function
-
     Private Shared Function Pline(ParamArray xy As Double()) As Polyline
         Dim pl As New Polyline()
         For i As Integer = 0 To xy.Length - 1 Step 2
@@ -117,17 +106,6 @@ Public Class TrafficTests
             Next
         End Using
         Return res
-    End Function
-
-    Private Shared Function Att(doc As Document, brId As ObjectId, tag As String) As String
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim br As BlockReference = tr.GetObject(brId, OpenMode.ForRead)
-            For Each aid As ObjectId In br.AttributeCollection
-                Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
-                If ar.Tag = tag Then Return ar.TextString
-            Next
-        End Using
-        Return Nothing
     End Function
 
     Private Shared Function Sql(text As String) As Object
@@ -155,13 +133,19 @@ Public Class TrafficTests
         Return ids.ToArray
     End Function
 
-    <Fact>
-    Public Sub MarkingLine_DrawsBothEdgesOfTheLineType()
-        Dim doc As Document = Start()
-        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
+    ''' <summary>A line marking of the type "Leitlinie" drawn along a polyline (0,0)-(10,0); returns the polyline.</summary>
+    Private Shared Function MarkingLine(doc As Document) As ObjectId
+        Dim id As ObjectId = SymbolLibrary.AddEntity(doc, Pline(0, 0, 10, 0))
         AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
         TestHost.Answer(New ObjectId() {id}, "")
         AppGlobal.addVerkehrObj_Linie()
+        Return id
+    End Function
+
+    <Fact>
+    Public Sub MarkingLine_DrawsBothEdgesOfTheLineType()
+        Dim doc As Document = Start()
+        MarkingLine(doc)
         Dim lines As New List(Of Double)
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             For Each eid As ObjectId In TestHost.ModelSpaceIds(doc)
@@ -185,7 +169,7 @@ Public Class TrafficTests
         Dim arrow As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT").Single
         Dim sq As Polyline = Pline(0, 0, 10, 0, 10, 10, 0, 10)
         sq.Closed = True
-        Dim border As ObjectId = AddEntity(doc, sq)
+        Dim border As ObjectId = SymbolLibrary.AddEntity(doc, sq)
         TestHost.Answer(border, arrow)
         AppGlobal.addVerkehrObj_Flaeche()
         Assert.Contains("VT_BM_FILL@VT_F2", Blocks(doc))
@@ -248,20 +232,26 @@ Public Class TrafficTests
         Assert.False(AppGlobal.HMapMainUI.CMD_SkatInt_VzSave.Enabled)
     End Sub
 
-    <Fact>
-    Public Sub Db_SaveGivesIdsAndLinksChildrenByTheirReferenceLines()
-        Dim doc As Document = Start()
+    ''' <summary>Mast, view and sign, linked and saved to the emptied database (as the palette does).</summary>
+    Private Shared Function SavedMastViewSign(doc As Document) As ObjectId()
         Dim ids As ObjectId() = DrawMastViewSign(doc)
         Link(ids)
         Login()
         AppGlobal.HMapVerkDB2_VzSave()
-        Dim mastId As String = Att(doc, ids(0), "MAST_ID")
+        Return ids
+    End Function
 
-        Dim viewId As String = Att(doc, ids(1), "MASTSICHT_ID")
-        Dim signId As String = Att(doc, ids(2), "DB_ID")
+    <Fact>
+    Public Sub Db_SaveGivesIdsAndLinksChildrenByTheirReferenceLines()
+        Dim doc As Document = Start()
+        Dim ids As ObjectId() = SavedMastViewSign(doc)
+        Dim mastId As String = SymbolLibrary.Att(doc, ids(0), "MAST_ID")
+
+        Dim viewId As String = SymbolLibrary.Att(doc, ids(1), "MASTSICHT_ID")
+        Dim signId As String = SymbolLibrary.Att(doc, ids(2), "DB_ID")
         Assert.NotEqual("", mastId)
-        Assert.Equal(mastId, Att(doc, ids(1), "MAST_ID"))
-        Assert.Equal(viewId, Att(doc, ids(2), "MASTSICHT_ID"))
+        Assert.Equal(mastId, SymbolLibrary.Att(doc, ids(1), "MAST_ID"))
+        Assert.Equal(viewId, SymbolLibrary.Att(doc, ids(2), "MASTSICHT_ID"))
         Assert.Equal(CLng(1), Sql("SELECT count(*) FROM verk_vz WHERE vz_id = '" & signId & "' AND bt_id = '" & viewId & "' AND vs_id = '" & mastId & "'"))
         Assert.Equal("VT_VZ_101", Sql("SELECT block_name FROM verk_vz WHERE vz_id = '" & signId & "'"))
     End Sub
@@ -269,28 +259,22 @@ Public Class TrafficTests
     <Fact>
     Public Sub Db_QueryDrawsTheSavedObjectsWithTheirIds()
         Dim doc As Document = Start()
-        Dim ids As ObjectId() = DrawMastViewSign(doc)
-        Link(ids)
-        Login()
-        AppGlobal.HMapVerkDB2_VzSave()
-        Dim signId As String = Att(doc, ids(2), "DB_ID")
+        Dim ids As ObjectId() = SavedMastViewSign(doc)
+        Dim signId As String = SymbolLibrary.Att(doc, ids(2), "DB_ID")
         Dim doc2 As Document = Start()
         AppGlobal.HMapVerkDB2_VZQueryFromDB()
         Dim b As List(Of String) = Blocks(doc2)
         Assert.Equal(3, b.Count)
         Assert.Contains("VT_VZ_101@VT_VZ", b)
-        Dim sign As ObjectId = TestHost.ModelSpaceIds(doc2, "INSERT").Single(Function(i) Att(doc2, i, "DB_ID") = signId)
-        Assert.Equal(Att(doc, ids(2), "MAST_ID"), Att(doc2, sign, "MAST_ID"))
+        Dim sign As ObjectId = TestHost.ModelSpaceIds(doc2, "INSERT").Single(Function(i) SymbolLibrary.Att(doc2, i, "DB_ID") = signId)
+        Assert.Equal(SymbolLibrary.Att(doc, ids(2), "MAST_ID"), SymbolLibrary.Att(doc2, sign, "MAST_ID"))
         Assert.Equal(3, TestHost.ModelSpaceIds(doc2, "LINE").Count)
     End Sub
 
     <Fact>
     Public Sub Db_DeleteRemovesTheSelectedSign()
         Dim doc As Document = Start()
-        Dim ids As ObjectId() = DrawMastViewSign(doc)
-        Link(ids)
-        Login()
-        AppGlobal.HMapVerkDB2_VzSave()
+        Dim ids As ObjectId() = SavedMastViewSign(doc)
         TestHost.Answer(New ObjectId() {ids(2)}, "")
         AppGlobal.HMapVerkDB2_VZDelete()
         Assert.Equal(CLng(0), Sql("SELECT count(*) FROM verk_vz"))
@@ -305,10 +289,7 @@ Public Class TrafficTests
     <Fact>
     Public Sub Db_MarkingRoutes_SaveSelectAndDeleteTheMarking()
         Dim doc As Document = Start()
-        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
-        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
-        TestHost.Answer(New ObjectId() {id}, "")
-        AppGlobal.addVerkehrObj_Linie()
+        MarkingLine(doc)
         Login()
         Route("HMapVerkDB_BmSave")
         Assert.Equal(CLng(2), Sql("SELECT count(*) FROM verk_bm WHERE bm_kind = 'HMapVerkehrLinie' AND type_id = '1'"))
@@ -369,10 +350,7 @@ Public Class TrafficTests
     <Fact>
     Public Sub MarkingToBlock_ReplacesThePartsByOneBlockAndWritesItsFile()
         Dim doc As Document = Start()
-        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
-        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
-        TestHost.Answer(New ObjectId() {id}, "")
-        AppGlobal.addVerkehrObj_Linie()
+        MarkingLine(doc)
         AppGlobal.convertBM2BLOCK()
         Dim name As String = Blocks(doc).Single.Split("@"c)(0)
         Assert.StartsWith("BM_HMapVerkehrLinie", name)
@@ -383,10 +361,7 @@ Public Class TrafficTests
     <Fact>
     Public Sub MarkingDissolve_All_ErasesTheEdgeLinesAndKeepsTheBaseLine()
         Dim doc As Document = Start()
-        Dim id As ObjectId = AddEntity(doc, Pline(0, 0, 10, 0))
-        AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_Linien_Typ.Text = "Leitlinie"
-        TestHost.Answer(New ObjectId() {id}, "")
-        AppGlobal.addVerkehrObj_Linie()
+        Dim id As ObjectId = MarkingLine(doc)
         Assert.Equal(3, TestHost.ModelSpaceIds(doc).Count)
         TestHost.Answer("ALL", "")
         AppGlobal.explodeBM1()
@@ -474,7 +449,7 @@ Public Class TrafficTests
                 End Using
                 curves(i).Layer = layers(i)
             End If
-            ids.Add(AddEntity(doc, curves(i)))
+            ids.Add(SymbolLibrary.AddEntity(doc, curves(i)))
         Next
         Return ids.ToArray
     End Function
@@ -516,7 +491,7 @@ Public Class TrafficTests
         ' all boundaries more than 4.2 m apart: stalls 2.5 m wide, one vehicle in each
         Assert.Equal(8, Blocks(doc).Where(Function(x) x.StartsWith("PKW@")).Count)
         Dim count As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT")(Blocks(doc).FindIndex(Function(x) x.StartsWith("FzgAnzahl@")))
-        Assert.Equal("8", Att(doc, count, "ZAHL"))
+        Assert.Equal("8", SymbolLibrary.Att(doc, count, "ZAHL"))
 
         Dim region As Polyline = Pline(0, 0, 10, 0, 10, 5, 0, 5)
         region.Closed = True
@@ -528,7 +503,7 @@ Public Class TrafficTests
         End Using
         TestHost.Answer(New ObjectId() {counter}, "")
         HMapLoad.HMapCommands.HMapVerkehr_ParkflaechenAnzahlPerRegion()
-        Assert.Equal("Anzahl: 4", Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg;"))
+        Assert.Equal("Anzahl: 4", SymbolLibrary.Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg;"))
     End Sub
 
     <Fact>
@@ -565,20 +540,20 @@ Public Class TrafficTests
             tr.Commit()
         End Using
         HMapLoad.HMapCommands.HMapVerkehr_SaveOldIDs()
-        Assert.Equal("OLDID:42", Att(doc, sign, "DB_IDSTR"))
+        Assert.Equal("OLDID:42", SymbolLibrary.Att(doc, sign, "DB_IDSTR"))
         Dim gz As String = IO.Path.Combine(SymDir, "gz.txt")
         IO.File.WriteAllText(gz, "42;A-3" & vbCrLf & "7;B-1" & vbCrLf)
         TestHost.Answer(gz)
         ' message IDs count messages of every type: the job's one message is the error
         Dim errs As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
         HMapLoad.HMapCommands.HMapVerkehr_SetDBIDSTR_fromGZFile()
-        Assert.Equal("OLDID:42|GZ:A-3", Att(doc, sign, "DB_IDSTR"))
+        Assert.Equal("OLDID:42|GZ:A-3", SymbolLibrary.Att(doc, sign, "DB_IDSTR"))
         ' no sign with DB_ID 7: reported
         Assert.Equal(errs + 1, TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err))
         HMapLoad.HMapCommands.HMapVerkehr_SaveOldIDs()
         HMapLoad.HMapCommands.HMapVerkehr_ResetVzIDs()
-        Assert.Equal("", Att(doc, sign, "DB_ID"))
-        Assert.Equal("OLDID:42|GZ:A-3", Att(doc, sign, "DB_IDSTR"))
+        Assert.Equal("", SymbolLibrary.Att(doc, sign, "DB_ID"))
+        Assert.Equal("OLDID:42|GZ:A-3", SymbolLibrary.Att(doc, sign, "DB_IDSTR"))
     End Sub
 
     <Fact>
@@ -614,7 +589,7 @@ Public Class TrafficTests
         End Using
         HMapLoad.HMapCommands.HMapVerkehr_delMastObjsThatExistsInDB()
         Assert.Equal({ids(1)}, TestHost.ModelSpaceIds(doc, "INSERT"))
-        Assert.Equal("", Att(doc, ids(1), "MAST_ID"))
+        Assert.Equal("", SymbolLibrary.Att(doc, ids(1), "MAST_ID"))
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim t As DBText = tr.GetObject(TestHost.ModelSpaceIds(doc, "TEXT").Single, OpenMode.ForRead)
             Assert.Equal("Datenbank: M2 / AutoCAD: X", t.TextString)
