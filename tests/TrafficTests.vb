@@ -108,10 +108,13 @@ Public Class TrafficTests
         Return res
     End Function
 
-    Private Shared Function Sql(text As String) As Object
+    Private Shared Function Sql(text As String, ParamArray values As Object()) As Object
         Using conn As New Npgsql.NpgsqlConnection("Host=127.0.0.1;Database=hmap_verkehr;Username=hmap;Password=hmap")
             conn.Open()
             Using cmd As New Npgsql.NpgsqlCommand(text, conn)
+                For i As Integer = 0 To values.Length - 1
+                    cmd.Parameters.AddWithValue("p" & i.ToString, values(i))
+                Next
                 Return cmd.ExecuteScalar()
             End Using
         End Using
@@ -252,8 +255,8 @@ Public Class TrafficTests
         Assert.NotEqual("", mastId)
         Assert.Equal(mastId, SymbolLibrary.Att(doc, ids(1), "MAST_ID"))
         Assert.Equal(viewId, SymbolLibrary.Att(doc, ids(2), "MASTSICHT_ID"))
-        Assert.Equal(CLng(1), Sql("SELECT count(*) FROM verk_vz WHERE vz_id = '" & signId & "' AND bt_id = '" & viewId & "' AND vs_id = '" & mastId & "'"))
-        Assert.Equal("VT_VZ_101", Sql("SELECT block_name FROM verk_vz WHERE vz_id = '" & signId & "'"))
+        Assert.Equal(CLng(1), Sql("SELECT count(*) FROM verk_vz WHERE vz_id = @p0 AND bt_id = @p1 AND vs_id = @p2", signId, viewId, mastId))
+        Assert.Equal("VT_VZ_101", Sql("SELECT block_name FROM verk_vz WHERE vz_id = @p0", signId))
     End Sub
 
     <Fact>
