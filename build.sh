@@ -59,7 +59,8 @@ PY
   start)
     build
     shift
-    with_display mono "$OUT/bin/BricsCADHost/Debug/BricsCADHost.exe" "$OUT/bin/TORTERIOHMap/Debug/TORTERIOHMap.dll" "$@"
+    # the plug-in from the built install root (its data beside it, see README "Install data")
+    with_display mono "$OUT/bin/BricsCADHost/Debug/BricsCADHost.exe" "$OUT/bin/TORTERIOHMap/install/HMapNET/BricsCAD/TORTERIOHMap.dll" "$@"
     ;;
   *) echo "usage: $0 [build|test|start]" >&2; exit 2 ;;
 esac

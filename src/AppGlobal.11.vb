@@ -277,7 +277,7 @@ Partial Public Class AppGlobal
                 Dim addPointManual As Boolean = True
                 Do While cont
 
-                    ' Each prompt step runs in its own transaction, which is disposed at the end
+                    ' Each prompt step runs in its own transaction, which is committed at the end
                     ' of the step.
                     trans = ddoc.Database.TransactionManager.StartTransaction
                     If addPointManual Then
@@ -310,12 +310,15 @@ Partial Public Class AppGlobal
                         ElseIf entResult.Status = PromptStatus.OK Then
                             Dim ent As ObjectId = entResult.ObjectId
                             Dim pt As Point3d = entResult.PickedPoint
+                            profile.ManualPointRemove(pt)
+                            profile.saveCacheData(trans, ddoc, False, True)
                         Else
                             cont = False
                         End If
                     End If
 
                     If Not trans Is Nothing Then
+                        trans.Commit()
                         trans.Dispose()
                         trans = Nothing
                     End If

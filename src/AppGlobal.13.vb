@@ -37,12 +37,12 @@ Partial Public Class AppGlobal
         End Try
     End Sub
 
-    Public Shared Sub HMapVerkDB2_VzSave()
+    Public Shared Sub HMapVerkDB2_VzSave(Optional OnlyBM As Boolean = False)
         Dim blnEvents As Boolean = AcadDocHandler.EnableEvents
         Try
             If HMapVerkDB2.DBConn.LoginActive Then
                 AcadDocHandler.EnableEvents = False
-                HMapVerkDB2.DBConn.saveToDB()
+                HMapVerkDB2.DBConn.saveToDB(OnlyBM)
             End If
         Catch ex As System.Exception
             If ex.Message <> "" Then MsgBox("Sichern in VerkehrDB fehlerhaft, Abbruch" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
@@ -52,12 +52,12 @@ Partial Public Class AppGlobal
         End Try
     End Sub
 
-    Public Shared Sub HMapVerkDB2_VZDelete()
+    Public Shared Sub HMapVerkDB2_VZDelete(Optional OnlyBM As Boolean = False)
         Dim blnEvents As Boolean = AcadDocHandler.EnableEvents
         Try
             If HMapVerkDB2.DBConn.LoginActive Then
                 AcadDocHandler.EnableEvents = False
-                HMapVerkDB2.DBConn.deleteFromDB()
+                HMapVerkDB2.DBConn.deleteFromDB(OnlyBM)
             End If
         Catch ex As System.Exception
             If ex.Message <> "" Then MsgBox("Löschen in VerkehrDB fehlerhaft, Abbruch" & vbCrLf & ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical)
@@ -68,7 +68,7 @@ Partial Public Class AppGlobal
     End Sub
 
     ' Routes of the DB panel under the version-1 names; the version-2 functions do the work
-    ' (saving and deleting take road markings along with the signs).
+    ' (saving and deleting of signs take road markings along; the marking routes take markings alone).
     Public Shared Sub HMapVerkDB_VZQueryFromDB()
         HMapVerkDB2_VZQueryFromDB()
     End Sub
@@ -79,10 +79,10 @@ Partial Public Class AppGlobal
         HMapVerkDB2_VZDelete()
     End Sub
     Public Shared Sub HMapVerkDB_BmSave()
-        HMapVerkDB2_VzSave()
+        HMapVerkDB2_VzSave(True)
     End Sub
     Public Shared Sub HMapVerkDB_BmDelete()
-        HMapVerkDB2_VZDelete()
+        HMapVerkDB2_VZDelete(True)
     End Sub
     Public Shared Sub HMapVerkDB_showMessagesSkatInt()
         TORTERIOTools.TORTERIOMessaging.MessagesShow(0, TORTERIOTools.TORTERIOMessaging.MsgTypes.AllMessages, Nothing, False, False)
@@ -316,7 +316,7 @@ Partial Public Class AppGlobal
         Dim ThisDrawing As BrxAp.DocumentLock = Nothing
         Try
             ThisDrawing = actdoc.LockDocument
-            Dim srcDir As String = "C:\WORK\TORTERIOAcadAppsBaseNET\Symbols\HMap\MUSTER"
+            Dim srcDir As String = HMapDirName("<TORTERIOAcadAppsPath>\Symbols\HMap\MUSTER")
             TORTERIO.TORTERIOAcadConn.TORTERIOAcadTools_BlockTools.BlockDefUpdate(actdoc.Database, srcDir, True, True)
 
 

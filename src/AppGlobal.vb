@@ -66,7 +66,7 @@ Partial Public Class AppGlobal
         ' "<TORTERIOAcadAppsBase>" (22 characters) keeps everything after a prefix of that
         ' length, Length + 2 also drops the character following it, since the settings path
         ' already ends with "\". Other paths are returned unchanged.
-        If DirName.ToUpper.StartsWith("<ISHACADAPPSPATH>") Then
+        If DirName.ToUpper.StartsWith("<TORTERIOAcadAppsPath>".ToUpper) Then
             If My.Settings.TORTERIOAcadAppsPath.EndsWith("\") Then
                 Return My.Settings.TORTERIOAcadAppsPath & Mid(DirName, "<TORTERIOAcadAppsBase>".Length + 2)
             Else
@@ -183,9 +183,9 @@ Partial Public Class AppGlobal
             pAcadSave_UndoSet = True
             If boRet AndAlso Not NoCommand AndAlso (pHMapLastCommand Is Nothing OrElse pHMapLastCommand.Length = 0) Then boRet = False
             ' In command mode the editor must be busy with HMapCommand itself, the command
-            ' queued by HMapCommandStartFromInternal; an idle editor or any other command in
-            ' progress stops the start.
-            If boRet AndAlso Not NoCommand AndAlso (AcadDocHandler.AcadDocED.IsQuiescent OrElse AcadDocHandler.AcadDoc.CommandInProgress.ToUpper <> "HMapCommand".ToUpper) Then boRet = False
+            ' queued by HMapCommandStartFromInternal, or with AutografCommand, which calls it; an
+            ' idle editor or any other command in progress stops the start.
+            If boRet AndAlso Not NoCommand AndAlso (AcadDocHandler.AcadDocED.IsQuiescent OrElse (AcadDocHandler.AcadDoc.CommandInProgress.ToUpper <> "HMapCommand".ToUpper AndAlso AcadDocHandler.AcadDoc.CommandInProgress.ToUpper <> "AutografCommand".ToUpper)) Then boRet = False
             If boRet = True Then
                 ' Saved only when all checks pass; HMapCommandAfterEnd restores them.
                 pAcadSave_CurrentLayer = AcadDocHandler.AcadDocCOM.ActiveLayer.Name

@@ -903,9 +903,9 @@ Public Class F_Eigentuemer
                 pGstEigentuemerRegisterArt = FieldsStr(14)
                 pGstEigentuemerRegisterCode = FieldsStr(15)
                 pGstEigentuemerWohnstrasse = TORTERIO_StringPart(FieldsStr(16), 0, ",")
-                ' The PLZ part is field 16 from the character after the street part's length
-                ' onward, not trimmed.
-                pGstEigentuemerWohnortPlz = Mid(FieldsStr(16), pGstEigentuemerWohnstrasse.Length + 1)
+                ' The PLZ part is field 16 from the character after the comma that ends the
+                ' street part onward, not trimmed.
+                pGstEigentuemerWohnortPlz = Mid(FieldsStr(16), pGstEigentuemerWohnstrasse.Length + 2)
 
             Catch ex As Exception
                 Throw New Exception("Ungültige Zeile in Datei Einlagezahl>Eigentümer (" & Join(FieldsStr, ",") & ")")

@@ -74,7 +74,9 @@ Public Class F_ValisObjectCreate
 
         ' The creation type is chosen by the full type name of the property grid's object. The
         ' transaction is committed only when the matching doAction returns a collection.
-        Dim vTypeName As String = UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject.GetType.FullName
+        ' Types without creation properties leave the grid empty; their combo text names them in
+        ' the message below.
+        Dim vTypeName As String = If(UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject Is Nothing, UC_ValisObjectCreate1.GisTypeName, UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject.GetType.FullName)
         If vTypeName = GetType(HMapValis2.HMapValis_GisPoint.creationProperties).FullName Then
           Dim mySelection As HMapValis2.HMapValis_GisPoint.creationProperties = UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject
           Dim rv As Teigha.DatabaseServices.ObjectIdCollection = mySelection.doAction(doc.Editor, tr, btr, scale)
@@ -99,7 +101,7 @@ Public Class F_ValisObjectCreate
         Else
           ' For an unsupported type nothing is committed, so the transaction is discarded in
           ' Finally.
-          TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("GIS-Objekttyp '" & UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject.GetType.Name & "' noch nicht unterstützt.", Nothing, , , Nothing)
+          TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("GIS-Objekttyp '" & vTypeName & "' noch nicht unterstützt.", Nothing, , , Nothing)
           errorInWork = False
         End If
         If errorInWork Then tr.Commit()

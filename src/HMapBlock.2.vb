@@ -80,7 +80,7 @@ Partial Public Class HMapObjects
                     'Blockname in echten Blocknamen wandeln
                     Dim SymbPath As String = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockNameToFullName( _
                         TrAct, AcDoc, value, _
-                        New String() {Replace(My.Settings.HMapSymbolDirPreferred.ToUpper, "<ISHACADAPPSPATH>", My.Settings.TORTERIOAcadAppsPath), Replace(My.Settings.HMapSymbolDir, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath)}, _
+                        New String() {Replace(My.Settings.HMapSymbolDirPreferred, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text), Replace(My.Settings.HMapSymbolDir, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath)}, _
                         True)
 
                     'Block tauschen

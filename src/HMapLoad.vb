@@ -908,6 +908,7 @@ Public Class HMapLoad
 
                         End If
                     Next
+                    TrActive.Commit()
                 Else
                     TORTERIOAcConn.AcSendMessage("Keine Linienzüge selektiert", True, False, True)
                 End If
@@ -2029,6 +2030,7 @@ Public Class HMapLoad
                         End If
                     Next
                     Debug.Print(pCountInvalid.ToString & " fehlerhafte Flächen aus gesamt " & pPolyArrayList.Count.ToString)
+                    TrActive.Commit()
                 Else
 
                 End If

@@ -93,8 +93,8 @@ Partial Public Class HMapObjects
 #Region "Database-Operations"
 
         ''' <summary>
-        ''' Detaches the drawing entities from this object. The main line and block reference are
-        ''' re-tagged with the key name alone, leaving no entity-type entry after it. Display lines
+        ''' Detaches the drawing entities from this object. The main line, curves 2 to 4 and the block
+        ''' reference are re-tagged with the key name alone, leaving no entity-type entry. Display lines
         ''' are either erased or re-tagged the same way in both the key record and the HMapSig
         ''' record. pDispLines must already be loaded by getAllGeom. Errors are swallowed.
         ''' </summary>
@@ -106,6 +106,9 @@ Partial Public Class HMapObjects
                 Dim xDatVal2() As Object = {"HMapSig"}
                 If pLineObjID.IsValid Then CType(getObjectByObjectID(TrAct, pLineObjID, OpenMode.ForWrite).AcadObject, AcadEntity).SetXData(xDatType, xDatVal)
                 If pBlRefObjID.IsValid Then CType(getObjectByObjectID(TrAct, pBlRefObjID, OpenMode.ForWrite).AcadObject, AcadEntity).SetXData(xDatType, xDatVal)
+                If pCurveID2.IsValid Then CType(getObjectByObjectID(TrAct, pCurveID2, OpenMode.ForWrite).AcadObject, AcadEntity).SetXData(xDatType, xDatVal)
+                If pCurveID3.IsValid Then CType(getObjectByObjectID(TrAct, pCurveID3, OpenMode.ForWrite).AcadObject, AcadEntity).SetXData(xDatType, xDatVal)
+                If pCurveID4.IsValid Then CType(getObjectByObjectID(TrAct, pCurveID4, OpenMode.ForWrite).AcadObject, AcadEntity).SetXData(xDatType, xDatVal)
                 If Not pDispLines Is Nothing AndAlso pDispLines.Count > 0 Then
                     If EraseSigLines Then
                         ' Erased IDs stay in pDispLines; call getAllGeom with ReInit before using

@@ -190,10 +190,10 @@ Partial Public Class HMapObjects
                     'Anzahl Fahrzeuge Parkplatz (0..n, aber nicht Orthogonal)
                     Dim FzgAnzPosi As Point3d = pl1Curve.GetPointAtDist(line2Width / 2)
                     Dim MSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
-                    ' Replace the apps-path placeholder in the configured folder setting. The
-                    ' check is made on upper-case strings.
-                    Dim bkFullPath1 As String = Replace(My.MySettings.Default.HMapSymbolDir.ToUpper, "<TORTERIOAcadAppsPath>".ToUpper, My.MySettings.Default.TORTERIOAcadAppsPath.ToUpper)
-                    Dim bkFullPath2 As String = Replace(My.MySettings.Default.HMapSymbolDirPreferred.ToUpper, "<TORTERIOAcadAppsPath>".ToUpper, My.MySettings.Default.TORTERIOAcadAppsPath)
+                    ' Replace the apps-path placeholder in the configured folder setting,
+                    ' ignoring its case.
+                    Dim bkFullPath1 As String = Replace(My.MySettings.Default.HMapSymbolDir, "<TORTERIOAcadAppsPath>", My.MySettings.Default.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)
+                    Dim bkFullPath2 As String = Replace(My.MySettings.Default.HMapSymbolDirPreferred, "<TORTERIOAcadAppsPath>", My.MySettings.Default.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)
                     If Not My.Computer.FileSystem.DirectoryExists(bkFullPath1) Then
                         TORTERIOTools.TORTERIOMessaging.MessageAdd("Directory (für BlockName: Anzahl Fzg-Beschriftung) existiert nicht: '" & bkFullPath1 & "'", "TORTERIO.HMap.HMapObjects.HMapVerkParkplatzFlaeche.createDispElements", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                     Else
@@ -339,8 +339,8 @@ Partial Public Class HMapObjects
                             End If
                         End If
                         If createNumbbBlock Then
-                            Dim bkFullPath1 As String = Replace(My.MySettings.Default.HMapSymbolDir.ToUpper, "<TORTERIOAcadAppsPath>".ToUpper, My.MySettings.Default.TORTERIOAcadAppsPath.ToUpper)
-                            Dim bkFullPath2 As String = Replace(My.MySettings.Default.HMapSymbolDirPreferred.ToUpper, "<TORTERIOAcadAppsPath>".ToUpper, My.MySettings.Default.TORTERIOAcadAppsPath.ToUpper)
+                            Dim bkFullPath1 As String = Replace(My.MySettings.Default.HMapSymbolDir, "<TORTERIOAcadAppsPath>", My.MySettings.Default.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)
+                            Dim bkFullPath2 As String = Replace(My.MySettings.Default.HMapSymbolDirPreferred, "<TORTERIOAcadAppsPath>", My.MySettings.Default.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)
                             Dim bkFullName As String = TORTERIOAcTools.BlockNameToFullName(TrAct, AcadDoc, Me.pTypePlatzNummerBlock, {bkFullPath2, bkFullPath1}, True)
                             If bkFullName IsNot Nothing AndAlso bkFullName.Trim.Length > 0 Then
                                 strPlatzNummerBlock = bkFullName

@@ -554,7 +554,7 @@ Partial Public Class HMapObjects
                     .HMapPro_AxisTicsXInterval = pTicsXInterval
                     .HMapPro_AxisTicsXShow = pTicsXShow
                     .HMapPro_AxisTicsYInterval = pTicsYInterval
-                    .HMapPro_AxisTicsYShow = pTicsXShow
+                    .HMapPro_AxisTicsYShow = pTicsYShow
                     .HMapPro_BlrefShow = pBlRefShow
                     .HMapPro_DiagScaleAll = pScaleAll
                     .HMapPro_DiagScaleX = pScaleX

@@ -24,8 +24,8 @@ Partial Public Class HMapObjects
                 pAxisTextYScale = My.Settings.HMapPro_AxisTextYScale
                 pTicsXInterval = My.Settings.HMapPro_AxisTicsXInterval
                 pTicsXShow = My.Settings.HMapPro_AxisTicsXShow
-                pTicsXInterval = My.Settings.HMapPro_AxisTicsYInterval
-                pTicsXShow = My.Settings.HMapPro_AxisTicsYShow
+                pTicsYInterval = My.Settings.HMapPro_AxisTicsYInterval
+                pTicsYShow = My.Settings.HMapPro_AxisTicsYShow
                 pBlRefShow = My.Settings.HMapPro_BlrefShow
                 pScaleAll = My.Settings.HMapPro_DiagScaleAll
                 pScaleX = My.Settings.HMapPro_DiagScaleX
@@ -85,7 +85,7 @@ Partial Public Class HMapObjects
                 pAxisTextXScale = ProfObj.pAxisTextXScale : pAxisTextYScale = ProfObj.pAxisTextYScale
                 pTicsXInterval = ProfObj.pTicsXInterval : pTicsXShow = ProfObj.pTicsXShow
 
-                pTicsXInterval = ProfObj.pTicsXInterval : pTicsXShow = ProfObj.pTicsXShow
+                pTicsYInterval = ProfObj.pTicsYInterval : pTicsYShow = ProfObj.pTicsYShow
 
                 pBlRefShow = ProfObj.pBlRefShow
                 pScaleAll = ProfObj.pScaleAll : pScaleX = ProfObj.pScaleX : pScaleY = ProfObj.pScaleY
@@ -139,11 +139,37 @@ Partial Public Class HMapObjects
             End If
         End Function
 
+        ''' <summary>
+        ''' Adds the point picked in the diagram as a station of this profile (station and height
+        ''' from its place in the diagram). False when its station is taken already.
+        ''' </summary>
         Public Function ManualPointAdd(ByRef TrAct As Transaction, ByRef AcadDoc As Document, ByRef PntCAD As Point3d) As Boolean
+            Dim ProfPnt As New HMapProfilePoint(TrAct, AcadDoc, PntCAD, ObjectId.Null, Me)
+            If ProfPnt.isValid AndAlso Not pStations.ContainsKey(ProfPnt.Dist0) Then
+                pStations.Add(ProfPnt.Dist0, ProfPnt)
+                Return True
+            End If
+            Return False
         End Function
 
+        ''' <summary>
+        ''' Removes the manually added station (no block, terrain model or curve behind it) whose
+        ''' diagram point lies nearest to Pnt. False when the profile has none.
+        ''' </summary>
         Public Function ManualPointRemove(ByRef Pnt As Point3d) As Boolean
-
+            Dim NearSta As Double, NearDist As Double = Double.MaxValue
+            For Each kvp As KeyValuePair(Of Double, HMapProfilePoint) In pStations
+                Dim VertexPnt As Point3d
+                If kvp.Value.PntType = ProfEntityType.unknown AndAlso kvp.Value.getVertexCoord(Me, VertexPnt) AndAlso VertexPnt.DistanceTo(Pnt) < NearDist Then
+                    NearSta = kvp.Key : NearDist = VertexPnt.DistanceTo(Pnt)
+                End If
+            Next
+            If NearDist < Double.MaxValue Then
+                pStations.Remove(NearSta)
+                Return True
+            End If
+            TORTERIOMessaging.MessageAdd("kein manuell hinzugefügter Punkt im Profil", "TORTERIO.HMap.HMapObjects.HMapProfile.ManualPointRemove")
+            Return False
         End Function
 
 #End Region

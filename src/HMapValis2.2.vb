@@ -395,6 +395,11 @@ Partial Public Class HMapValis2
                                 Dim dbData As HMapValis_DbData = HMapValis_DbData.getGisDataFromEntity(TrAct, sourceEnt, HMapValis_GisPoint.getGisTableName)
                                 Dim valObjClass As HMapValis_GisPoint = New HMapValis_GisPoint(dbData, objid)
                                 If valObjClass IsNot Nothing Then val_base_objs.Add(valObjClass)
+                            Case GetType(ValisDoc.ValisPunkt).Name
+                                ' Derselbe GIS-Punkt, wie ihn die Abfrage zeichnet: am Element hängt das ValisPunkt-Objekt
+                                ' statt der Zeile, die Zeile kommt daher aus der Punktliste (nur Punkte aus der Datenbank).
+                                Dim pntRow As DataRow = ValisApp.getValisDocCurrent(False).getValisPunktList.addRowsFromIDs(eed_ID.ToString).Rows.Find(eed_ID)
+                                If pntRow IsNot Nothing Then val_base_objs.Add(New HMapValis_GisPoint(New HMapValis_DbData(pntRow), objid))
                             Case GetType(HMapValis_GisLine).Name
                                 Dim dbData As HMapValis_DbData = HMapValis_DbData.getGisDataFromEntity(TrAct, sourceEnt, HMapValis_GisLine.getGisTableName)
                                 Dim valObjClass As HMapValis_GisLine = New HMapValis_GisLine(dbData, objid)
@@ -449,7 +454,16 @@ Partial Public Class HMapValis2
                                 ' Data is read under the requested table name, not under the
                                 ' table stored in the xdata. The element was selected through
                                 ' the per-table application name for GisTableName.
-                                Dim dbData As HMapValis_DbData = HMapValis_DbData.getGisDataFromEntity(TrAct, sourceEnt, GisTableName)
+                                Dim dbData As HMapValis_DbData
+                                If eed_ClassType = GetType(ValisDoc.ValisPunkt).Name Then
+                                    ' A point as the query draws it: its row comes from the point list, as above.
+                                    Dim pntRow As DataRow = ValisApp.getValisDocCurrent(False).getValisPunktList.addRowsFromIDs(eed_ID.ToString).Rows.Find(eed_ID)
+                                    If pntRow Is Nothing Then Continue For
+                                    dbData = New HMapValis_DbData(pntRow)
+                                    eed_ClassType = GetType(HMapValis_GisPoint).Name
+                                Else
+                                    dbData = HMapValis_DbData.getGisDataFromEntity(TrAct, sourceEnt, GisTableName)
+                                End If
 
                                 ' Keyed by the ID read from the entity's data. A second
                                 ' element with the same ID is skipped, so the first one in

@@ -133,6 +133,89 @@ Partial Public Class HMapValis2
 
         End Function
 
+        ''' <summary>
+        ''' Neue Zeile eines GIS-Objekts, das noch nicht in der Datenbank ist: ID ist die kleinste ID der
+        ''' Tabelle - 1 (immer negativ), die Grunddaten wie bei updateDatabase der Punkte (PLAN 3 wird im
+        ''' Modellbereich dargestellt). Die Zeile wird noch nicht in TB eingefügt.
+        ''' </summary>
+        Friend Shared Function newGisDbRow(ByRef TB As DataTable, ByVal LayerID As Integer) As DataRow
+            Dim MinID As Object = TB.Compute("MIN(ID)", "")
+            Dim NewRow As DataRow = TB.NewRow
+            NewRow("ID") = If(IsDBNull(MinID), 0, Min(0, Convert.ToInt32(MinID))) - 1
+            NewRow("LAYER") = LayerID
+            NewRow("PROJEKTION") = 3
+            NewRow("VERSION") = 4
+            NewRow("PLAN") = 3
+            For Each ColName As String In {"USER", "LAST_USER", "PUBL_USER1", "PUBL_USER2", "OBJ_REF", "REF", "DEL_STATUS"}
+                NewRow(ColName) = 0
+            Next
+            For Each ColName As String In {"DATE", "LAST_UPDATE", "PUBL_DATE1", "PUBL_DATE2"}
+                NewRow(ColName) = Now
+            Next
+            Return NewRow
+        End Function
+
+        ''' <summary>
+        ''' Schreibt die Zeile des geänderten Objekts per UPDATE seiner ID in die GIS-Tabelle, alle Werte
+        ''' als Parameter: die Spalten, deren Wert vom gespeicherten abweicht (ohne ID, SDO und VARRAYs und
+        ''' ohne Spalten, die die Zeile in anderem Typ führt). Bei Punkten kommen X/Y und SDO aus der Lage
+        ''' des Punktblocks (verschobene Punkte).
+        ''' </summary>
+        Public Function updateDatabaseRow(ByRef TrAct As Transaction, ByRef Ent As Entity, ResetConnection As Boolean, outputErrMsg As Boolean) As Boolean
+            Dim retValue As Boolean = False
+
+            Try
+                Dim DbRow As DataRow = GisDbDataRow
+                Dim PointObj As BlockReference = If(TypeOf Me Is HMapValis_GisPoint, TryCast(Ent, BlockReference), Nothing)
+                If PointObj IsNot Nothing Then
+                    DbRow("X") = PointObj.Position.X
+                    DbRow("Y") = PointObj.Position.Y
+                End If
+
+                Dim TabCols As DataTable = ValisDbConnect.getData("SELECT * FROM " & GisDbTableName & " WHERE 1 = 0", False, False, GisDbTableName, ResetConnection, False, outputErrMsg)
+                Dim OraConn As Oracle.DataAccess.Client.OracleConnection = ValisDbConnect.getDbConn(ResetConnection, False, outputErrMsg).OraConn
+                If OraConn.State <> ConnectionState.Open Then OraConn.Open()
+                Try
+                    Using OraCmd As New Oracle.DataAccess.Client.OracleCommand("", OraConn), SelCmd As New Oracle.DataAccess.Client.OracleCommand("SELECT * FROM " & GisDbTableName & " WHERE ID = :PARAM_ID", OraConn)
+                        OraCmd.BindByName = True
+                        Dim SqlSet As New List(Of String)
+                        SelCmd.Parameters.Add(New Oracle.DataAccess.Client.OracleParameter("PARAM_ID", ID))
+                        Using DbRdr As Oracle.DataAccess.Client.OracleDataReader = SelCmd.ExecuteReader()
+                            If DbRdr.Read() Then
+                                For Each TabCol As DataColumn In TabCols.Columns
+                                    Dim ColName As String = TabCol.ColumnName.ToUpper
+                                    If ColName = "ID" OrElse ColName = "SDO" OrElse TabCol.DataType.IsArray OrElse Not DbRow.Table.Columns.Contains(ColName) Then Continue For
+                                    If DbRow.Table.Columns(ColName).DataType IsNot TabCol.DataType OrElse Object.Equals(DbRdr(TabCol.ColumnName), DbRow(ColName)) Then Continue For
+                                    OraCmd.Parameters.Add(New Oracle.DataAccess.Client.OracleParameter("PARAM_" & SqlSet.Count.ToString, DbRow(ColName)))
+                                    SqlSet.Add("""" & ColName & """ = :PARAM_" & SqlSet.Count.ToString)
+                                Next
+                            End If
+                        End Using
+                        If PointObj IsNot Nothing Then
+                            Dim SdoParam As Oracle.DataAccess.Client.OracleParameter = OraCmd.Parameters.Add("PARAM_SDO", Oracle.DataAccess.Client.OracleDbType.Object)
+                            SdoParam.UdtTypeName = "MDSYS.SDO_GEOMETRY"
+                            SdoParam.Value = HMapValisDbConnector.TORTERIOOraDefs.SdoGeometry.fromSpatialGeom(HMapValis2_GeomToOracle.convertPntToOraObj(PointObj.Position.X, PointObj.Position.Y))
+                            SqlSet.Add("SDO = :PARAM_SDO")
+                        End If
+                        If SqlSet.Count > 0 Then
+                            OraCmd.Parameters.Add(New Oracle.DataAccess.Client.OracleParameter("PARAM_ID", ID))
+                            OraCmd.CommandText = "UPDATE " & GisDbTableName & " SET " & String.Join(", ", SqlSet) & " WHERE ID = :PARAM_ID"
+                            retValue = OraCmd.ExecuteNonQuery() > 0
+                        Else
+                            retValue = True
+                        End If
+                    End Using
+                Finally
+                    OraConn.Close()
+                End Try
+
+            Catch ex As System.Exception
+                TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error saving back to database", ex)
+            End Try
+
+            Return retValue
+        End Function
+
     End Class
 
 

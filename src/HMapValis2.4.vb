@@ -27,7 +27,7 @@ Partial Public Class HMapValis2
 
             Dim retValue As Boolean = True
 
-            Dim PKode As String = "CCCCCC"
+            Dim PKode As String = GisDbDataRow("CODE").ToString
             Try
 
                 If (GisDbDataTable IsNot Nothing) AndAlso (GisDbDataTable IsNot Nothing) Then
@@ -288,6 +288,17 @@ Partial Public Class HMapValis2
                 Dim GEOMT As String = "XXX"
                 Dim PKode As String = "XXX" '(hat es in Punktliste ? Sonst Code Kurve)
                 Dim GisTableName As String = getGisTableName()
+                Dim PntListRow As DataRow = ValisApp.getValisDocCurrent(False).getValisPunktList.addRowsFromIDs("-1").Rows.Find(ID)
+                If PntListRow IsNot Nothing AndAlso Not IsDBNull(PntListRow("CODE")) Then
+                    PKode = PntListRow("CODE").ToString
+                Else
+                    For Each LineItem As HMapValis_GisLine In HMapValis_GisLine.getItems(Ent.Database, TrAct).Values
+                        If LineItem.PunktListe.Contains(ID) Then
+                            PKode = LineItem.CODE
+                            Exit For
+                        End If
+                    Next
+                End If
 
                 ' CType throws if Ent is not a BlockReference. The Catch below then reports it and
                 ' the method returns False.
@@ -658,7 +669,61 @@ Partial Public Class HMapValis2
                 Dim RetIDs As New ObjectIdCollection
                 Dim PromptKeyWordList As List(Of String) = Nothing
 
+                ' Je gezeigter Position (Erstellen neuer Punkte) bzw. je gewähltem Punkt/Block (Selektieren
+                ' bestehender Objekte) ein neuer Valis-PUNKT, bis die Eingabe mit Enter/Esc endet
+                Do
+                    Dim PntPos As Point3d
+                    If CreationType = 0 Then
+                        Dim PE_PromptOption As New PromptEntityOptions(vbCrLf & "Bestehenden Punkt/Block wählen: ")
+                        PE_PromptOption.SetRejectMessage("Gewähltes Objekt ist kein Punkt/Block")
+                        PE_PromptOption.AddAllowedClass(GetType(DBPoint), True)
+                        PE_PromptOption.AddAllowedClass(GetType(BlockReference), True)
+                        Dim PE_PromptResult As PromptEntityResult = AcadDocED.GetEntity(PE_PromptOption)
+                        If PE_PromptResult.Status <> PromptStatus.OK Then Exit Do
+                        Dim SelEnt As Entity = TrAct.GetObject(PE_PromptResult.ObjectId, OpenMode.ForRead)
+                        PntPos = If(TypeOf SelEnt Is DBPoint, CType(SelEnt, DBPoint).Position, CType(SelEnt, BlockReference).Position)
+                    Else
+                        Dim PP_PromptResult As PromptPointResult = AcadDocED.GetPoint(vbCrLf & "Punkt zeigen: ")
+                        If PP_PromptResult.Status <> PromptStatus.OK Then Exit Do
+                        PntPos = PP_PromptResult.Value
+                    End If
+                    Dim NewPntID As Integer
+                    Dim NewBlkID As ObjectId = createPoint(TrAct, DestSpace, DwgScale, PntPos, NewPntID)
+                    If NewBlkID.IsValid Then RetIDs.Add(NewBlkID)
+                Loop
+
                 Return RetIDs
+            End Function
+
+            ''' <summary>
+            ''' Neuer Valis-PUNKT an PntPos mit den Werten dieser Eigenschaften: die Zeile kommt in die
+            ''' Punktliste des ValisDoc (negative ID = noch nicht in der Datenbank) und wird gezeichnet wie
+            ''' bei der Abfrage, mit dem 'changedFlag'. Liefert den Punktblock, NewPntID die ID der Zeile.
+            ''' </summary>
+            Friend Function createPoint(ByRef TrAct As Teigha.DatabaseServices.Transaction,
+                                        ByRef DestSpace As Teigha.DatabaseServices.BlockTableRecord,
+                                        DwgScale As Double, PntPos As Point3d, ByRef NewPntID As Integer) As ObjectId
+                Dim ValisDocAct As ValisDoc = ValisApp.getValisDocCurrent(True)
+                Dim PntTB As DataTable = ValisDocAct.getValisPunktList.addRowsFromIDs("-1")
+                Dim PntRow As DataRow = HMapValis_GisObjBase.newGisDbRow(PntTB, LayerID)
+                NewPntID = Convert.ToInt32(PntRow("ID"))
+                PntRow("CODE") = Code.ToString
+                PntRow("MODE") = Mode
+                PntRow("X") = PntPos.X
+                PntRow("Y") = PntPos.Y
+                PntRow("Z") = PntPos.Z
+                PntRow("XN") = XN
+                PntRow("YN") = YN
+                PntRow("RN") = RN
+                PntRow("XH") = XH
+                PntRow("YH") = YH
+                PntRow("RH") = RH
+                PntRow("NR") = pNrStart
+                PntTB.Rows.Add(PntRow)
+
+                Dim NewPnt As New ValisDoc.ValisPunkt(ValisDocAct, PntRow)
+                If NewPnt.drawGisObjectInCAD(TrAct, DestSpace, "", Nothing, DwgScale / 1000.0, True) = 1 Then Return NewPnt.GisBlRefID
+                Return ObjectId.Null
             End Function
         End Class
 

@@ -84,6 +84,61 @@ Partial Public Class HMapValis2
         Dim requiredLayerNames As List(Of String) = Nothing
 
         Dim outValisPntDict As Generic.Dictionary(Of Integer, HMapValis_GisPoint) = HMapValis_GisPoint.getItems(AcadDocED.Document, TrAct)
+
+        ' Die Scheitelpunkte: von einem gewählten Linienzug (Selektieren bestehender Objekte) oder
+        ' gezeigt, bis die Eingabe endet (Erstellen neuer Linienzüge)
+        Dim vertexPnts As New List(Of Point3d)
+        If CreationType = 0 Then
+          Dim selOpts As New PromptEntityOptions(vbCrLf & "Bestehenden Linienzug wählen: ")
+          selOpts.SetRejectMessage("Gewähltes Objekt ist keine Polylinie")
+          selOpts.AddAllowedClass(GetType(Polyline), True)
+          Dim selRes As PromptEntityResult = AcadDocED.GetEntity(selOpts)
+          If selRes.Status = PromptStatus.OK Then
+            Dim selLine As Polyline = TrAct.GetObject(selRes.ObjectId, OpenMode.ForRead)
+            For idx As Integer = 0 To selLine.NumberOfVertices - 1
+              vertexPnts.Add(selLine.GetPoint3dAt(idx))
+            Next
+          End If
+        Else
+          Do
+            Dim pntRes As PromptPointResult = AcadDocED.GetPoint(vbCrLf & If(vertexPnts.Count = 0, "Startpunkt zeigen: ", "Nächsten Punkt zeigen: "))
+            If pntRes.Status <> PromptStatus.OK Then Exit Do
+            vertexPnts.Add(pntRes.Value)
+          Loop
+        End If
+        If vertexPnts.Count < 2 Then Return retListIDs
+
+        ' Je Scheitelpunkt die ID eines Valis-PUNKTs: ein bestehender Punkt der Punktliste an dieser
+        ' Lage (Erstellung (Punkt) = Selektieren bestehender Objekte), sonst ein neuer Punkt
+        Dim pntTB As DataTable = ValisApp.getValisDocCurrent(True).getValisPunktList.addRowsFromIDs("-1")
+        Dim pntIDs As New List(Of String)
+        For Each vertexPnt As Point3d In vertexPnts
+          Dim pntID As Integer = 0
+          If CreationType_PUNKT = 0 Then
+            For Each pntRow As DataRow In pntTB.Rows
+              If Not IsDBNull(pntRow("X")) AndAlso New Point2d(Convert.ToDouble(pntRow("X")), Convert.ToDouble(pntRow("Y"))).GetDistanceTo(New Point2d(vertexPnt.X, vertexPnt.Y)) < 0.001 Then
+                pntID = Convert.ToInt32(pntRow("ID"))
+                Exit For
+              End If
+            Next
+          End If
+          If pntID = 0 Then
+            Dim newBlkID As ObjectId = pPointCreation.createPoint(TrAct, DestSpace, DwgScale, vertexPnt, pntID)
+            If newBlkID.IsValid Then retListIDs.Add(newBlkID)
+          End If
+          pntIDs.Add(pntID.ToString)
+        Next
+
+        ' Die Linie: Zeile in der GRAFIK-Tabelle (negative ID = noch nicht in der Datenbank), gezeichnet
+        ' wie bei der Abfrage, mit dem 'changedFlag'
+        Dim lineTB As DataTable = ValisDbConnect.addRowsToGRAFIKfromIDs("-1")
+        Dim lineRow As DataRow = HMapValis_GisObjBase.newGisDbRow(lineTB, LayerID)
+        lineRow("CODE") = CodeLine
+        lineRow("PUNKT_ID") = String.Join(",", pntIDs)
+        lineTB.Rows.Add(lineRow)
+        Dim newLine As New HMapValis_GisLine(New HMapValis_DbData(lineRow))
+        If newLine.drawGisObjectInCAD(TrAct, DestSpace, Nothing, True) = 1 Then retListIDs.Add(newLine.ObjID)
+
         Return retListIDs
       End Function
 

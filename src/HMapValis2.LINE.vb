@@ -179,9 +179,13 @@ Partial Public Class HMapValis2
                 TmpPunktBlk = New Polyline(PunktListe.Count)
                 TmpPunktBlk.LayerId = TmpSegLay
 
+                ' je Punkt-ID ein Scheitelpunkt, Koordinaten aus der Punktzeile (Punktliste des ValisDoc)
+                Dim TmpPunktTB As System.Data.DataTable = ValisDbConnect.addRowsToPUNKTfromGRAFIK(GisDbDataTable)
                 Dim TmpCounter As Integer = 0
                 For Each pktID In PunktListe
-
+                    Dim TmpPunktRow As System.Data.DataRow = TmpPunktTB.Rows.Find(pktID)
+                    TmpPunktBlk.AddVertexAt(TmpCounter, New Point2d(Convert.ToDouble(TmpPunktRow("X")), Convert.ToDouble(TmpPunktRow("Y"))), 0, 0, 0)
+                    TmpCounter += 1
                 Next
 
                 ' The polyline must be appended to the space and registered with the transaction

@@ -517,6 +517,42 @@ Partial Public Class HMapValis2
 
             Public Function doAction(ByRef AcadDocED As Bricscad.EditorInput.Editor, ByRef TrAct As Teigha.DatabaseServices.Transaction, ByRef DestSpace As Teigha.DatabaseServices.BlockTableRecord, ByVal DwgScale As Double) As Teigha.DatabaseServices.ObjectIdCollection
                 Dim pColl As New Teigha.DatabaseServices.ObjectIdCollection
+                ' Je Beschriftung den Text (Vorgabe: TEXT dieser Eigenschaften) und die Position fragen, bis
+                ' die Eingabe endet. Die Zeile kommt in die Beschriftungstabelle (negative ID = noch nicht in
+                ' der Datenbank) und wird gezeichnet wie bei der Abfrage, mit dem 'changedFlag'.
+                Do
+                    Dim pTextOpt As New Bricscad.EditorInput.PromptStringOptions(ControlChars.Lf + "Text: ")
+                    pTextOpt.AllowSpaces = True
+                    pTextOpt.DefaultValue = TEXT
+                    pTextOpt.UseDefaultValue = True
+                    Dim pTextRes As Bricscad.EditorInput.PromptResult = AcadDocED.GetString(pTextOpt)
+                    If pTextRes.Status <> Bricscad.EditorInput.PromptStatus.OK OrElse String.IsNullOrEmpty(pTextRes.StringResult) Then Exit Do
+                    Dim pPosRes As Bricscad.EditorInput.PromptPointResult = AcadDocED.GetPoint(ControlChars.Lf + "Position zeigen: ")
+                    If pPosRes.Status <> Bricscad.EditorInput.PromptStatus.OK Then Exit Do
+                    TEXT = pTextRes.StringResult
+
+                    Dim pTB As DataTable = ValisDbConnect.addRowsToBESCHRIFTUNGfromIDs("-1")
+                    Dim pRow As DataRow = HMapValis_GisObjBase.newGisDbRow(pTB, LayerID)
+                    pRow("CODE") = Code
+                    pRow("TEXT") = TEXT
+                    pRow("X") = pPosRes.Value.X
+                    pRow("Y") = pPosRes.Value.Y
+                    pRow("ROT") = pRot
+                    pRow("HJUST") = HJust
+                    pRow("VJUST") = VJust
+                    pRow("XOFFSET") = XOffset
+                    pRow("YOFFSET") = YOffset
+                    pRow("PATH") = PATH
+                    pRow("GAP") = GAP
+                    pRow("LINESPACE") = LINESPACE
+                    pRow("LINEPATH") = pLinePath
+                    pRow("DASTART") = 0
+                    pRow("DARST_ART") = DarstArt.toInteger
+                    pTB.Rows.Add(pRow)
+
+                    Dim pGisObj As New HMapValis_GisBeschriftung(New HMapValis_DbData(pRow))
+                    If pGisObj.drawGisObjectInCAD(TrAct, DestSpace, "", Nothing, DwgScale / 1000.0, True) = 1 Then pColl.Add(pGisObj.ObjID)
+                Loop
                 Return pColl
             End Function
 

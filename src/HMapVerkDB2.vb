@@ -350,9 +350,9 @@ Namespace HMapVerkDB2
         ''' signs with their attributes (insert or update), road markings per group (replaced).
         ''' Objects without an ID get one from the database, written into their ID attribute;
         ''' children linked by their reference line take over their parent's ID. With
-        ''' SaveToDB_onlyColor grey symbols are left out.
+        ''' SaveToDB_onlyColor grey symbols are left out. OnlyBM writes the road markings alone.
         ''' </summary>
-        Public Shared Sub saveToDB()
+        Public Shared Sub saveToDB(Optional OnlyBM As Boolean = False)
             Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Dim nObj As Integer = 0, nBM As Integer = 0, nSkip As Integer = 0
             Using docLock As DocumentLock = doc.LockDocument()
@@ -360,7 +360,7 @@ Namespace HMapVerkDB2
                     Dim objs As VerkehrObjects = VerkehrObjFunctions.getObjectsFromDWG(doc, tr, True, False)
                     Using conn As NpgsqlConnection = openConnection()
                         Using tx As NpgsqlTransaction = conn.BeginTransaction()
-                            For Each kd As VerkKindDef In VerkKindDef.All
+                            For Each kd As VerkKindDef In If(OnlyBM, {}, VerkKindDef.All)
                                 For Each o As VerkehrObj_Base In objs.VerkehrObjArr
                                     If o.KindDef IsNot kd Then Continue For
                                     If VerkehrConfig.SaveToDB_onlyColor AndAlso o.isGreySymbol2D = VerkehrObj_Base.GreyState.greysymbol Then
@@ -444,9 +444,10 @@ Namespace HMapVerkDB2
         ''' <summary>
         ''' Asks for traffic objects in the active drawing and removes their rows (with their
         ''' attributes and, for road markings, their whole group) from the database. With
-        ''' DeleteFromDB_byEndDate the rows get today's end date instead.
+        ''' DeleteFromDB_byEndDate the rows get today's end date instead. OnlyBM leaves out all
+        ''' but the road markings.
         ''' </summary>
-        Public Shared Sub deleteFromDB()
+        Public Shared Sub deleteFromDB(Optional OnlyBM As Boolean = False)
             Dim doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Dim opts As New PromptSelectionOptions()
             opts.MessageForAdding = "Verkehrsobjekte zum Löschen aus der VerkehrDB wählen: "
@@ -463,7 +464,7 @@ Namespace HMapVerkDB2
                             Dim doneGroups As New HashSet(Of String)
                             For Each o As VerkehrObj_Base In objs.VerkehrObjArr
                                 If Not selected.Contains(o.GeomObjID) Then Continue For
-                                If o.KindDef IsNot Nothing Then
+                                If o.KindDef IsNot Nothing AndAlso Not OnlyBM Then
                                     If o.ObjID = "" Then Continue For
                                     Dim kd As VerkKindDef = o.KindDef
                                     If byEndDate Then

@@ -555,7 +555,7 @@ Public Class UC_HMapDrawUI
         If pLastDroppedDrawFunc.LayerName.Length = 0 Then
           LayerData = TORTERIOAcTools.getLayerDef(TrAct, AcadDoc.Database, CType(TORTERIOAcConn.AcadDocCOM.ActiveLayer, BricscadDb.IAcadLayer).Name, OpenMode.ForRead)
         Else
-          If Not UC.DGV_LayerReplaces.SelectedRows Is Nothing Then
+          If UC.DGV_LayerReplaces.SelectedRows.Count > 0 Then
             ' Combines the "Ersetzung" of the selected filter row with the function's LayerName;
             ' see getCombinedLayerName.
             Dim NewLayerName As String = UC.getCombinedLayerName

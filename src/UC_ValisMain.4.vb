@@ -192,6 +192,20 @@ Partial Public Class UC_ValisMain
                 dLock = aDoc.LockDocument()
                 tr = aDoc.Database.TransactionManager.StartTransaction()
 
+                ' Valis-PUNKT wählen (wie beim Bearbeiten), die neue Lage fragen, den Punktblock
+                ' dorthin verschieben und mit dem 'changedFlag' markieren
+                Dim ValisPointObj = valisdoc.ValisPunkt.SelectItemInModelSpace(AcadDoc:=aDoc, TrAct:=tr)
+                If ValisPointObj IsNot Nothing Then
+                    Dim PntBlkRef As BlockReference = tr.GetObject(ValisPointObj.GisBlRefID, OpenMode.ForWrite)
+                    Dim PP_PromptOption As New Bricscad.EditorInput.PromptPointOptions(vbCrLf & "Neue Lage zeigen: ")
+                    PP_PromptOption.BasePoint = PntBlkRef.Position
+                    PP_PromptOption.UseBasePoint = True
+                    Dim PP_PromptResult = aDoc.Editor.GetPoint(PP_PromptOption)
+                    If PP_PromptResult.Status = Bricscad.EditorInput.PromptStatus.OK Then
+                        PntBlkRef.TransformBy(Teigha.Geometry.Matrix3d.Displacement(New Teigha.Geometry.Vector3d(PP_PromptResult.Value.X - PntBlkRef.Position.X, PP_PromptResult.Value.Y - PntBlkRef.Position.Y, 0)))
+                        If ValisApp.getValisDocCurrent(False).setEED_changedFlag(aDoc.Database, tr, PntBlkRef) Then tr.Commit()
+                    End If
+                End If
 
             Catch ex As Exception
                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error selecting ValisPUNKT", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
@@ -515,6 +529,27 @@ Partial Public Class UC_ValisMain
             If objIdCol IsNot Nothing AndAlso objIdCol.Count > 0 Then
                 dLock = aDoc.LockDocument()
                 tr = aDoc.Database.TransactionManager.StartTransaction()
+                ' Jedes markierte GIS-Objekt in seine Tabelle schreiben: neue Punkte (negative ID) über
+                ' updateDatabase, geänderte Zeilen über ein UPDATE ihrer ID; gespeicherte verlieren das
+                ' 'changedFlag'
+                Dim objIDs(objIdCol.Count - 1) As ObjectId
+                objIdCol.CopyTo(objIDs, 0)
+                For Each ValObj As HMapValis2.HMapValis_GisObjBase In HMapValis2.HMapValis_GisObjBase.getValisObjectDataRecordsFromGeometry(tr, objIDs)
+                    Dim ValEnt As Entity = tr.GetObject(ValObj.ObjID, OpenMode.ForWrite)
+                    Dim isSaved As Boolean = False
+                    If ValObj.ID < 0 AndAlso TypeOf ValObj Is HMapValis2.HMapValis_GisPoint Then
+                        isSaved = CType(ValObj, HMapValis2.HMapValis_GisPoint).updateDatabase(tr, ValEnt, True, False, False, True)
+                    ElseIf ValObj.ID > 0 Then
+                        isSaved = ValObj.updateDatabaseRow(tr, ValEnt, False, True)
+                    Else
+                        TORTERIOTools.TORTERIOMessaging.MessageAdd2("Neues Objekt in '" & ValObj.GisDbTableName & "' kann noch nicht gespeichert werden", , TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+                    End If
+                    If isSaved Then
+                        ValObj.setEED_changedFlag_CLEAR(aDoc.Database, tr, ValEnt)
+                        i += 1
+                    End If
+                Next
+                TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(i.ToString & " Objekte gespeichert")
                 If isTransactionOK = True Then
                     tr.Commit()
                 End If

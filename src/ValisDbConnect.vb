@@ -343,13 +343,13 @@ Public Class ValisDbConnect
     End Function
 
     ''' <summary>
-    ''' Opens the connection once to test it. Only exception messages logged after lastMsgID are
-    ''' shown afterwards.
+    ''' Opens a new connection once to test it, never the shared one, whose settings the input
+    ''' boxes are bound to. Only exception messages logged after lastMsgID are shown afterwards.
     ''' </summary>
     Friend Shared Function connectionCheck(UserName As String, Pwd As String, IP As String, Port As String, SID As String, HMapIsInitializing As Boolean, sendErrMsg As Boolean) As Boolean
         Dim retVal As Boolean = False
         Dim lastMsgID As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(MsgTypes.Exception)
-        Dim testConn As ValisDbConnect = getDbConn(UserName, Pwd, IP, Port, SID, False, False, False)
+        Dim testConn As ValisDbConnect = getDbConn(UserName, Pwd, IP, Port, SID, True, False, False)
         If Not testConn Is Nothing AndAlso testConn.isValid Then
             Try
                 testConn.pOraConn.Open()
@@ -574,9 +574,9 @@ Public Class ValisDbConnect
                 SqlStr = SqlStr & " WHERE " & getSdoFilterSql(gisTableName, WindowCoords)
             End If
             Dim newCachedTab As DataTable = getData(SqlStr, False, True, gisTableName, False, False, True)
-            ' If the query returns no rows, the cache stays Nothing and the table name is not
-            ' updated, so the next call queries the database again.
-            If Not newCachedTab Is Nothing AndAlso newCachedTab.Rows.Count > 0 Then
+            ' A query without rows gives the empty table, as for the polygons. Only a failed
+            ' query leaves the cache Nothing.
+            If Not newCachedTab Is Nothing Then
                 newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
                 newCachedTab.AcceptChanges()
 
@@ -875,6 +875,15 @@ Public Class ValisDbConnect
     End Sub
 
     Friend Shared Function addRowsToPUNKTfromGRAFIK(ByRef SourceTable As DataTable) As DataTable
+        ' Die Punkte der Linien (PUNKT_ID) kommen in die Punktliste des aktuellen ValisDoc. ID -1
+        ' gibt auch ohne Linien eine Tabelle mit den PUNKT-Spalten.
+        Dim IDs As New List(Of String) From {"-1"}
+        If Not SourceTable Is Nothing Then
+            For Each sRow As DataRow In SourceTable.Rows
+                If Not String.IsNullOrWhiteSpace(sRow.Item("PUNKT_ID").ToString) Then IDs.Add(sRow.Item("PUNKT_ID").ToString)
+            Next
+        End If
+        Return ValisApp.getValisDocCurrent(False).getValisPunktList.addRowsFromIDs(String.Join(",", IDs))
     End Function
 
     Friend Shared Function existsIDinPUNKT(ID As Integer) As Boolean

@@ -30,6 +30,16 @@ Partial Public Class ValisDoc
 
         Dim tGisBlRefID As ObjectId = ObjectId.Null
 
+        ''' <summary>
+        ''' Punktblock in der Zeichnung, gesetzt beim Zeichnen und beim Wählen (nicht serialisiert)
+        ''' </summary>
+        <Browsable(False), XmlIgnore>
+        Public ReadOnly Property GisBlRefID As ObjectId
+            Get
+                GisBlRefID = tGisBlRefID
+            End Get
+        End Property
+
 
 #Region "drawGisObjectInCAD() / crearteUpdateGisPoint()"
 
@@ -141,6 +151,7 @@ Partial Public Class ValisDoc
 
                                 Dim tmpObj = getGisDataFromEntity(TrAct, tmpBlockRef, eedTableName)
                                 If tmpObj IsNot Nothing Then
+                                    tmpObj.tGisBlRefID = tmpBlockRef.ObjectId
                                     Return tmpObj
                                 Else
                                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("Kein gültiges Element gewählt, nicht ident zu Valis-PUNKT", True, False, True)

@@ -181,6 +181,22 @@ Public Class AsciiConfigTests
     End Sub
 
     <Fact>
+    Public Sub EditSettings_FolderUnderTheAppsPath_WarnsOnlyWhenMissing()
+        AsciiDrawing()
+        SymbolLibrary.NewFolder()
+        Dim ui As UC_HMapConfig = TestHost.SharedField(GetType(HMapLoad), "pHMapConfigUI")
+        ui.COMB_HMapProperties.SelectedIndex = 1
+        ui.COMB_HMapProperties.SelectedIndex = 0
+        Dim grid As System.Windows.Forms.PropertyGrid = ui.PG_HMapProperties
+        Dim prop As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject)("SymbolDir")
+        Dim warnings As New List(Of String)
+        For Each dir As String In {"<TORTERIOAcadAppsPath>\Symbols\Fehlt", "<TORTERIOAcadAppsPath>\Symbols\HMap"}
+            SymbolLibrary.WhileModal(Sub() prop.SetValue(grid.SelectedObject, dir), Sub(f) warnings.Add(dir))
+        Next
+        Assert.Equal({"<TORTERIOAcadAppsPath>\Symbols\Fehlt"}, warnings)
+    End Sub
+
+    <Fact>
     Public Sub DevEnvTab_ShowsTheProgramNameAndVersion()
         AsciiDrawing()
         Dim ui As UC_HMapDevEnv = TestHost.SharedField(GetType(HMapLoad), "pHMapDevEnvUI")

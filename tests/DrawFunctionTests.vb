@@ -223,12 +223,30 @@ Public Class DrawFunctionTests
     End Sub
 
     <Fact>
+    Public Sub Drag_DrawFunctions_DrawOnTheLayerTheyMakeCurrent()
+        Dim doc As Document = Start()
+        LoadCatalogue(Func("Gerade", "Linien", "Linie", "*GR_L"), Filter("Kataster", "K_??_*"))
+        SelectFilterRow(0)
+        Drag(NewFunc("Linie", "*GR_L"), New Point3d(0, 0, 0), New Point3d(10, 5, 0), "")
+        Drag(NewFunc("Polylinie", "*GR_P"), New Point3d(0, 0, 0), New Point3d(10, 5, 0), "")
+        Drag(NewFunc("Kreis", "*GR_K"), New Point3d(0, 0, 0), "2")
+        Drag(NewFunc("Bogen", "*GR_B"), New Point3d(0, 0, 0), New Point3d(5, 5, 0), New Point3d(10, 0, 0))
+        Assert.Equal({"K_GR_L", "K_GR_P", "K_GR_K", "K_GR_B"}, {"LINE", "LWPOLYLINE", "CIRCLE", "ARC"}.Select(Function(t) LayerOf(doc, TestHost.ModelSpaceIds(doc, t).Single())).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Drag_WithoutFilterRow_ReportsAndDrawsNothing()
         Dim doc As Document = Start()
         LoadCatalogue(Func("Gerade", "Linien", "Linie", "GR"), "")
-        Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All)
-        Drag(NewFunc("Linie", "GR"), New Point3d(0, 0, 0), New Point3d(10, 5, 0), "")
-        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All) > last)
+        Dim out As New IO.StringWriter()
+        Dim old As IO.TextWriter = Bricscad.EditorInput.Editor.Output
+        Bricscad.EditorInput.Editor.Output = out
+        Try
+            Drag(NewFunc("Linie", "GR"), New Point3d(0, 0, 0), New Point3d(10, 5, 0), "")
+        Finally
+            Bricscad.EditorInput.Editor.Output = old
+        End Try
+        Assert.Contains("Bitte im Layerfilter die Gruppenzeile aktivieren", out.ToString())
         Assert.Empty(TestHost.ModelSpaceIds(doc, "LINE"))
     End Sub
 

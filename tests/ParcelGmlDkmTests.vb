@@ -79,7 +79,7 @@ Public Class ParcelGmlDkmTests
             Using tr As Transaction = db.TransactionManager.StartTransaction()
                 Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, db, OpenMode.ForWrite)
                 Dim i As Integer = 0
-                For Each tagText In {("OWNERS", "<<FAMNAME;1>> <<VORNAME;1>>\P<<FAMNAME;2>> <<VORNAME;2>>\P<<FAMNAME;3>> <<VORNAME;3>>"), ("EZ", "EZ <<EZ>> GST <<GNRFULL>>"), ("USE", "<<BATEXT>>")}
+                For Each tagText In {("OWNERS", "<<FAMNAME;1>> <<VORNAME;1>>\P<<FAMNAME;2>> <<VORNAME;2>>\P<<FAMNAME;3>> <<VORNAME;3>>"), ("EZ", "EZ <<EZ>> GST <<GNRFULL>>"), ("USE", "<<BATEXT>>"), ("ADR", "<<STRASSE;1>>\P<<PLZ;1>>")}
                     Dim ad As New AttributeDefinition(New Point3d(0, -i, 0), tagText.Item2, tagText.Item1, tagText.Item1, ObjectId.Null) With {.Height = 0.5}
                     ms.AppendEntity(ad)
                     tr.AddNewlyCreatedDBObject(ad, True)
@@ -142,6 +142,8 @@ Public Class ParcelGmlDkmTests
         Assert.Equal("Huber Anna\PMaier Hans", lbl.Atts("OWNERS"))
         Assert.Equal("EZ 12 GST 123/4", lbl.Atts("EZ"))
         Assert.Equal("Bauflächen", lbl.Atts("USE"))
+        ' the first owner's street, and the postcode and town after the comma that ends it
+        Assert.Equal("Weg 2\P 4020 Linz", lbl.Atts("ADR"))
         ' parcel 88 has owners but no parcel number block in the drawing
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Warning) > warnId)
     End Sub
@@ -152,8 +154,10 @@ Public Class ParcelGmlDkmTests
         Dim doc As Document = ParcelDrawing(gst, ez)
         S.HMap_GstBeschriftung_FileName_EzToEigentuemer = ez
         S.HMap_GstBeschriftung_FileName_GstToEz = gst
+        SymbolLibrary.AddReference(doc, "GNR", New Point3d(300, 400, 0), {"GNR", "GNRUNR", "KGNR"}, {"88", "", "45001"})
         ' typed: the MOVE text that the command sends waits till it ends; the user picks the place
         TestHost.Answer(New Point3d(150, 250, 0))
+        TestHost.Answer(New Point3d(350, 450, 0))
         SymbolLibrary.WhileModal(Sub() CommandLine.Execute(doc, "HMap_GstEigentuemer"),
                    Sub(f)
                        Dim fe As F_Eigentuemer = CType(f, F_Eigentuemer)
@@ -161,7 +165,21 @@ Public Class ParcelGmlDkmTests
                        fe.CMD_OK.PerformClick()
                    End Sub)
         Assert.True(S.HMap_GstBeschriftung_BlockPosReassign)
-        Assert.Equal(New Point3d(150, 250, 0), Inserts(doc).Single(Function(b) b.Name = "EIG").Pos)
+        ' each (getpoint) asks the user, not the next label's text queued after it
+        Assert.Equal({New Point3d(150, 250, 0), New Point3d(350, 450, 0)}, Inserts(doc).Where(Function(b) b.Name = "EIG").Select(Function(b) b.Pos).OrderBy(Function(p) p.X).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub OwnerLabels_MultiLineAttribute_TakesTheOwners()
+        Dim gst As String = Nothing, ez As String = Nothing
+        Dim doc As Document = ParcelDrawing(gst, ez)
+        S.HMap_GstBeschriftung_FileName_EzToEigentuemer = ez
+        S.HMap_GstBeschriftung_FileName_GstToEz = gst
+        ' the label block's owner attribute is a multi-line one (its text in the drawing's own form)
+        Dim eig As String = Path.Combine(S.TORTERIOAcadAppsPath, "Symbols", "HMap", "EIG.dwg")
+        File.WriteAllText(eig, New Text.RegularExpressions.Regex("mMText = ~").Replace(File.ReadAllText(eig), "mMText = @Teigha.DatabaseServices.MText<mContents=""<<FAMNAME;1>> <<VORNAME;1>>\\P<<FAMNAME;2>> <<VORNAME;2>>"">", 1))
+        SymbolLibrary.WhileModal(Sub() HMapLoad.HMapCommands.HMap_GstEigentuemer(), Sub(f) CType(f, F_Eigentuemer).CMD_OK.PerformClick())
+        Assert.Equal("Huber Anna\PMaier Hans", Inserts(doc).Single(Function(b) b.Name = "EIG").Atts("OWNERS"))
     End Sub
 
     ''' <summary>Text at 1-based columns of a fixed-width line.</summary>
@@ -375,6 +393,18 @@ Public Class ParcelGmlDkmTests
             Assert.True(pl.Closed)
             Assert.Equal(50.0, pl.Area, 6)
             Assert.Equal(4, pl.NumberOfVertices)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BPoly_PointBesideAnIsland_DrawsTheSurroundingOutline()
+        Dim doc As Document = Start()
+        AddLines(doc, 0, 0, 10, 0, 10, 0, 10, 10, 10, 10, 0, 10, 0, 10, 0, 0)
+        SymbolLibrary.AddEntity(doc, New Circle(New Point3d(7, 5, 0), Vector3d.ZAxis, 1))
+        TestHost.Answer(New Point3d(2, 5, 0))
+        CommandLine.Execute(doc, "HMapBPoly")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(100.0, CType(tr.GetObject(Assert.Single(TestHost.ModelSpaceIds(doc, "LWPOLYLINE")), OpenMode.ForRead), Polyline).Area, 6)
         End Using
     End Sub
 

@@ -137,6 +137,20 @@ Public Class PointsSymbolsTests
     End Sub
 
     <Fact>
+    Public Sub PointAlongCurve_InsertsASymbolFromAGroupSubfolder()
+        Dim doc As Document = SymbolDrawing()
+        Dim group As String = IO.Path.Combine(Settings.TORTERIOAcadAppsPath, "Symbols", "HMap", "Vegetation")
+        IO.Directory.CreateDirectory(group)
+        SymbolLibrary.WriteSymbol(group, "STRAUCH", "GROUP:Vegetation")
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(10, 0), 0, 0, 0)
+        TestHost.Answer("STRAUCH", New ObjectId() {SymbolLibrary.AddEntity(doc, pl)}, "")
+        HMapLoad.HMapCommands.HMapPointAlongCurve()
+        Assert.Equal(2, TestHost.ModelSpaceIds(doc, "INSERT").Count)
+    End Sub
+
+    <Fact>
     Public Sub NextPointNumber_CountsTheNumericTail()
         Settings.HMapAG_BlockInsert_PnrCount = True
         Assert.Equal("A10", HMapSymbols.getNextPNr("A09"))
@@ -207,6 +221,23 @@ Public Class PointsSymbolsTests
         HMapLoad.HMapCommands.HMapBlRotToWCS()
         Assert.Equal(0.0, rot(hp), 6)
         Assert.Equal(Math.PI / 2, rot(tree), 6)
+    End Sub
+
+    <Fact>
+    Public Sub AutoRotateLocalBlock_FollowsTheLineAtTheInsertionPoint()
+        Dim doc As Document = SymbolDrawing()
+        IO.File.WriteAllText(IO.Path.Combine(Settings.TORTERIOAcadAppsPath, "autorot.cfg"), "BAUM;3;0" & vbCrLf)
+        Dim old As String = Settings.HMapConfigFile_AutoRotate
+        Settings.HMapConfigFile_AutoRotate = "<TORTERIOAcadAppsPath>\autorot.cfg"
+        HMapLoad.HMapCommands.HMapReinitSymbols()
+        Settings.HMapConfigFile_AutoRotate = old
+        ' a diagonal line far off (its extents hold the point) and a line through the point at 30 degrees
+        SymbolLibrary.AddEntity(doc, New Line(New Point3d(0, 0, 0), New Point3d(100, 100, 0)))
+        SymbolLibrary.AddEntity(doc, New Line(New Point3d(80, 20, 0), New Point3d(80 + Math.Sqrt(3), 21, 0)))
+        Dim tree As ObjectId = InsertSymbol(doc, "BAUM", New Point3d(80, 20, 0))
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal(Math.PI / 6, CType(tr.GetObject(tree, OpenMode.ForRead), BlockReference).Rotation, 6)
+        End Using
     End Sub
 
     <Fact>

@@ -120,6 +120,21 @@ Public Class ProfileDrawTests
         Assert.Contains(added, Function(id) id.ObjectClass.DxfName = "INSERT")
     End Sub
 
+    <Fact>
+    Public Sub Profile_Create_TicksFollowTheirOwnAxisSettings()
+        Dim doc As Document = Start()
+        Dim s As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        Dim names As New List(Of String)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In CreateProfile(doc, AxisWithContours(doc)).Where(Function(i) i.ObjectClass.DxfName = "INSERT")
+                names.Add(CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).Name)
+            Next
+        End Using
+        ' X ticks every 20 m above station 20 (40, 60, 80), Y ticks every 1 m above height 400
+        Assert.Equal(3, names.Where(Function(n) n = s.HMapPro_AxisTicsXBlockName).Count)
+        Assert.Equal(5, names.Where(Function(n) n = s.HMapPro_AxisTicsYBlockName).Count)
+    End Sub
+
     ' ------------------------------------------------------------------ #45 profile stations
 
     <Fact>
@@ -152,6 +167,21 @@ Public Class ProfileDrawTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Profile_MultipleStations_LabelIsCentredOnThePickedPoint()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        TestHost.Answer(line, New Point3d(35, 0, 0), 1200.0, "")
+        AppGlobal.setProfileMultipleStations()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim txt As DBText = TestHost.ModelSpaceIds(doc, "TEXT").Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), DBText)).Single(Function(t) t.TextString = "1200")
+            Dim ext As Extents3d = txt.GeometricExtents
+            Dim centre As New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2, 0)
+            Assert.True(centre.DistanceTo(New Point3d(35, 0, 0)) < 0.000001, centre.ToString())
+        End Using
+    End Sub
+
     ' ------------------------------------------------------------------ #47 profile update / move
 
     <Fact>
@@ -173,6 +203,21 @@ Public Class ProfileDrawTests
         Assert.Equal(3, pts.Count)
         ' 400 / 410 / 402 now: the first rise doubles against the unchanged first point
         Assert.Equal(2.0 * (before(1).Y - before(0).Y), pts(1).Y - pts(0).Y, 6)
+    End Sub
+
+    <Fact>
+    Public Sub Profile_Update_AfterSaveAndReopen_RedrawsTheProfile()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        Dim before As List(Of Point3d) = pts
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "prof_" & Guid.NewGuid().ToString("N") & ".dwg")
+        doc.Database.SaveAs(file, DwgVersion.Current)
+        doc = Application.DocumentManager.Open(file)
+        TestHost.Answer(doc.Database.GetObjectId(False, line.Handle, 0))
+        AppGlobal.updateProfile()
+        Assert.False(ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts).IsNull)
+        Assert.Equal(before, pts)
     End Sub
 
     <Fact>
@@ -248,6 +293,22 @@ Public Class ProfileDrawTests
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Assert.Null(tr.GetObject(blk, OpenMode.ForRead).XData)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Profile_ManualPoints_AddedAndRemovedByHand()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        ' two points picked in the diagram, then the first one picked again to remove it
+        Dim a As New Point3d((pts(0).X + pts(1).X) / 2, pts(1).Y + 1, 0)
+        Dim b As New Point3d((pts(1).X + pts(2).X) / 2, pts(1).Y + 1, 0)
+        TestHost.Answer(line, a, b, "Entfernen", a, "")
+        AppGlobal.addManualProfilePoints()
+        ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        Assert.Equal(4, pts.Count)
+        Assert.Equal(b.X, pts(2).X, 6)
+        Assert.Equal(b.Y, pts(2).Y, 6)
     End Sub
 
     ' ------------------------------------------------------------------ #47 profile style / freeze

@@ -204,6 +204,41 @@ Public Class SignatureDimensionTests
     End Sub
 
     <Fact>
+    Public Sub TemplateReimport_Again_BringsTheTemplatesNewStyleAndBlock()
+        Dim doc As Document = Start()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hmap_sigdim_reimport.dwt")
+        Dim old As String = TORTERIO.HMap.My.MySettings.Default.HMapTemplateFile
+        Try
+            TORTERIO.HMap.My.MySettings.Default.HMapTemplateFile = file
+            For Each round As Integer In {1, 2}
+                Using db As New Database(True, True)
+                    Using tr As Transaction = db.TransactionManager.StartTransaction()
+                        If round = 2 Then
+                            Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
+                            Dim blk As New BlockTableRecord() With {.Name = "HMAP_NEW_BLOCK"}
+                            bt.Add(blk)
+                            tr.AddNewlyCreatedDBObject(blk, True)
+                            Dim ts As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForWrite)
+                            Dim st As New TextStyleTableRecord() With {.Name = "HMAP_NEW_STYLE"}
+                            ts.Add(st)
+                            tr.AddNewlyCreatedDBObject(st, True)
+                        End If
+                        tr.Commit()
+                    End Using
+                    db.SaveAs(file, DwgVersion.Current)
+                End Using
+                AppGlobal.HMapCommandStartFromInternal("insertTemplate")
+            Next
+        Finally
+            TORTERIO.HMap.My.MySettings.Default.HMapTemplateFile = old
+        End Try
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.True(CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable).Has("HMAP_NEW_BLOCK"))
+            Assert.True(CType(tr.GetObject(doc.Database.TextStyleTableId, OpenMode.ForRead), TextStyleTable).Has("HMAP_NEW_STYLE"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GeomRaster_SnapsLinePointsToTheGrid()
         Dim doc As Document = Start()
         Dim id As ObjectId = AddLine(doc, 1.2, 3.7, 12.6, -2.4)
@@ -213,6 +248,25 @@ Public Class SignatureDimensionTests
             Dim ln As Line = tr.GetObject(id, OpenMode.ForRead)
             Assert.Equal(New Point3d(0, 5, 0), ln.StartPoint)
             Assert.Equal(New Point3d(15, 0, 0), ln.EndPoint)
+            tr.Commit()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GeomRaster_SnapsPolylineCircleAndTextToTheGrid()
+        Dim doc As Document = Start()
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(1.2, 3.7), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(12.6, -2.4), 0, 0, 0)
+        Dim ids As ObjectId() = {SymbolLibrary.AddEntity(doc, pl), SymbolLibrary.AddEntity(doc, New Circle(New Point3d(6.1, 8.8, 0), Vector3d.ZAxis, 2)),
+                                 SymbolLibrary.AddEntity(doc, New DBText With {.TextString = "T", .Position = New Point3d(-3.4, 12.6, 0), .Height = 1})}
+        TestHost.Answer("5", ids, "")
+        AppGlobal.HMapCommandStartFromInternal("rasterGeom")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim p As Polyline = tr.GetObject(ids(0), OpenMode.ForRead)
+            Assert.Equal({New Point2d(0, 5), New Point2d(15, 0)}, {p.GetPoint2dAt(0), p.GetPoint2dAt(1)})
+            Assert.Equal(New Point3d(5, 10, 0), CType(tr.GetObject(ids(1), OpenMode.ForRead), Circle).Center)
+            Assert.Equal(New Point3d(-5, 15, 0), CType(tr.GetObject(ids(2), OpenMode.ForRead), DBText).Position)
             tr.Commit()
         End Using
     End Sub
@@ -335,6 +389,15 @@ Public Class SignatureDimensionTests
         End Using
         ' the user's coordinate system is back
         Assert.Equal(New Point3d(1, 1, 0), New Point3d(1, 1, 0).TransformBy(doc.Editor.CurrentUserCoordinateSystem))
+    End Sub
+
+    <Fact>
+    Public Sub Laufmass_RunToTheEast_MeasuresAlongTheRun()
+        Dim doc As Document = Start()
+        AddDimStyle(doc, "HMap_Lauf_01")
+        TestHost.Answer("2,1", "12,1", "0,4", "")
+        AppGlobal.createBemLaufmass()
+        Assert.Equal({"10 HMap_Lauf_01 HMapBem", "4 HMap_Lauf_01 HMapBem"}, OrdinateDims(doc).ToArray)
     End Sub
 
     <Fact>
@@ -512,6 +575,21 @@ Public Class SignatureDimensionTests
         MoveLine(doc, bottom, 2)
         AppGlobal.HMapCommandStartFromInternal("updateSig2")
         Assert.Equal(New Double() {8, 4, 8, 4, 8}, SigLines(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateAll_AfterSaveAndReopen_FollowsTheMovedEdge()
+        Dim doc As Document = Start()
+        Dim bottom As ObjectId = AddLine(doc, 0, 0, 20, 0)
+        TestHost.Answer(AddLine(doc, 0, 10, 20, 10), bottom)
+        AppGlobal.createSigBoesch()
+        AppGlobal.HMapCommandStartFromInternal("updateSig2")
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "sig_" & Guid.NewGuid().ToString("N") & ".dwg")
+        doc.Database.SaveAs(file, DwgVersion.Current)
+        doc = Application.DocumentManager.Open(file)
+        MoveLine(doc, doc.Database.GetObjectId(False, bottom.Handle, 0), 4)
+        AppGlobal.HMapCommandStartFromInternal("updateSig2")
+        Assert.Equal(New Double() {6, 3, 6, 3, 6}, SigLines(doc).ToArray)
     End Sub
 
     <Fact>

@@ -57,8 +57,10 @@ Public Class StartupTests
         Dim out As String = RunHost("HMapLoad", "HMapCommand", "QUIT")
         Assert.Contains("Fehler bei Registrierung der HMap-Lizenz", out)
         Assert.Contains("Failed to load TORTERIOHMap.dll: Initialize threw Exception: Fehler bei Registrierung der HMap-Lizenz", out)
-        ' HMapLoad and HMapCommand stay silent after the refused licence: no palette, no error
+        ' a plug-in whose load failed offers no commands: HMapLoad and HMapCommand are unknown, no palette
         Dim after As String = out.Substring(out.IndexOf("Command: HMapLoad"))
+        Assert.Contains("Unknown command ""HMapLoad"".", after)
+        Assert.Contains("Unknown command ""HMapCommand"".", after)
         Assert.DoesNotContain("loaded", after)
         Assert.DoesNotContain("error", after)
         Assert.DoesNotContain("UserInterface", after)
@@ -154,6 +156,24 @@ Public Class StartupTests
         Dim last As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages)
         AppGlobal.HMapCommandStartFromInternal("noSuchFunction")
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.AllMessages) > last)
+    End Sub
+
+    <Fact>
+    Public Sub TypedAutografCommand_RepeatsTheLastPaletteFunction()
+        Dim doc As Document = Loaded()
+        Click(AppGlobal.HMapMainUI.CMD_DKMAttsVisible)
+        ' a DKM symbol with a hidden attribute drawn afterwards; the typed command shows it
+        Dim br As ObjectId = SymbolLibrary.AddReference(doc, "FIG003", Point3d.Origin, {"GNR"}, {"123/4"})
+        Dim att As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            att = CType(tr.GetObject(br, OpenMode.ForRead), BlockReference).AttributeCollection(0)
+            CType(tr.GetObject(att, OpenMode.ForWrite), AttributeReference).Invisible = True
+            tr.Commit()
+        End Using
+        CommandLine.Execute(doc, "AutografCommand")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.False(CType(tr.GetObject(att, OpenMode.ForRead), AttributeReference).Invisible)
+        End Using
     End Sub
 
     ' ------------------------------------------------------------ #4 LISP event switches
@@ -276,9 +296,14 @@ Public Class StartupTests
         Dim doc As Document = Loaded()
         SymbolPKT(doc)
         Dim pl As ObjectId = PolyOf3(doc)
+        TORTERIO.HMap.My.MySettings.Default.AppForm_Point_VorgabePNR = "5"
         TestHost.Answer(New ObjectId() {pl}, "")
         CommandLine.Execute(doc, "HMapPointOnPoly")
         Assert.Equal({New Point3d(2, 1, 0), New Point3d(10, 1, 0), New Point3d(10, 5, 0)}, InsertPositions(doc, "PKT").OrderBy(Function(p) p.X * 100 + p.Y).ToArray)
+        ' the post-processing of each insert is committed: the numbers 5, 6, 7
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.Equal({"5", "6", "7"}, TestHost.ModelSpaceIds(doc, "INSERT").Select(Function(id) CType(tr.GetObject(CType(tr.GetObject(id, OpenMode.ForRead), BlockReference).AttributeCollection(0), OpenMode.ForRead), AttributeReference).TextString).OrderBy(Function(t) t).ToArray)
+        End Using
     End Sub
 
     <Fact>
@@ -296,6 +321,7 @@ Public Class StartupTests
     <Fact>
     Public Sub UpdateAllBlocks_WithoutTheMasterFolder_ReportsAndChangesNothing()
         Dim doc As Document = Loaded()
+        SymbolLibrary.NewFolder() ' an install root without Symbols\HMap\MUSTER
         Dim before As Integer = TestHost.ModelSpaceIds(doc).Count
         Dim last As Long = TORTERIOMessaging.MessagesLastID()
         Dim lastErr As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err)
@@ -305,6 +331,70 @@ Public Class StartupTests
         ' the message log's rule: a warning alone is no error
         Assert.False(TORTERIOMessaging.MessagesErrOccured(last))
         Assert.Equal(lastErr, TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateAllBlocks_RedefinesTheBlocksFromTheMasterFolderOfTheInstallRoot()
+        Dim doc As Document = Loaded()
+        Dim dir As String = Path.Combine(SymbolLibrary.NewFolder(), "MUSTER")
+        Directory.CreateDirectory(dir)
+        SymbolLibrary.WriteSymbol(dir, "PKT", "GROUP:Punkte", "PNR", "HOEHE")
+        Dim br As ObjectId = SymbolLibrary.AddReference(doc, "PKT", Point3d.Origin, {"PNR"}, {"7"})
+        CommandLine.Execute(doc, "HMapUpdateAllBlocks")
+        ' the reference has the attributes of the master symbol, its value kept
+        Assert.Equal("7", SymbolLibrary.Att(doc, br, "PNR"))
+        Assert.Equal("", SymbolLibrary.Att(doc, br, "HOEHE"))
+    End Sub
+
+    ' ------------------------------------------------------------ the shipped install root
+
+    <Fact>
+    Public Sub HMapLoad_OnTheShippedInstallRoot_ShowsTheFiveTabsWithFilledCombosAndNoMessage()
+        ' the build's install root (bin/TORTERIOHMap/install); the format base file one folder
+        ' above the plug-in's folder, as in the install root (HMapNET\BricsCAD\TORTERIOHMap.dll)
+        Dim dllDir As String = Path.GetDirectoryName(GetType(UC_HMapAsciiInOut).Assembly.Location)
+        Dim root As String = Path.GetFullPath(Path.Combine(dllDir, "..", "..", "TORTERIOHMap", "install"))
+        Dim formats As String() = {Path.Combine(dllDir, "..", "AsciiFormats_base.dat"), Path.Combine(dllDir, "..", "AsciiFormats.dat")}
+        Dim hadFormats As Boolean() = formats.Select(Function(f) File.Exists(f)).ToArray
+        If Not hadFormats(0) Then File.Copy(Path.Combine(root, "HMapNET", "AsciiFormats_base.dat"), formats(0))
+        Dim names As String() = {"TORTERIOAcadAppsPath", "HMapSymbolDir", "HMapSymbolDirPreferred", "HMapConfigFile_Verkehr", "HMapConfigFile_AutoRotate", "AppForm_AsciiFormatName"}
+        Dim saved As Object() = names.Select(Function(n) S(n)).ToArray
+        Dim verkDB As Boolean = M_Declaration.ModuleEnabled_VerkehrDB
+        TestHost.NewDrawing()
+        HMapLoad.HMapCommands.HMapUnLoad()
+        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+        For Each n As String In names
+            S(n) = S.Properties(n).DefaultValue
+        Next
+        S.TORTERIOAcadAppsPath = root & "\" ' as Initialize sets it after the licence check
+        M_Declaration.ModuleEnabled_VerkehrDB = True
+        Try
+            Dim last As Long = TORTERIOMessaging.MessagesLastID()
+            CommandLine.Execute(Application.DocumentManager.MdiActiveDocument, "HMapLoad")
+            Dim ps As PaletteSet = Palette()
+            Assert.Equal({"HMap", "HMapDraw", "AsciiInOut", "Einstellungen", "DevEnv"}, Enumerable.Range(0, ps.Count).Select(Function(i) ps(i).Name))
+            For i As Integer = ps.Count - 1 To 0 Step -1
+                ps.Activate(i)
+            Next
+            Assert.Equal(last, TORTERIOMessaging.MessagesLastID())
+            Dim ui As UC_HMapMainUI = AppGlobal.HMapMainUI
+            For Each combo As Windows.Forms.ComboBox In {ui.COMB_AcadBlockCodeGroups, ui.COMB_AcadBlockCodes, HMapLoad.HMapDrawUI.COMB_HMapDrawMain_ConfigFile,
+                                                         HMapLoad.HMapAsciiInOut.COMB_AsciiInOut_FileFormat, ui.COMB_Verkehr_BodenMarkierungen_Flaechen_Typ,
+                                                         ui.COMB_Verkehr_BodenMarkierungen_Linien_Typ, ui.COMB_Verkehr_BodenMarkierungen_ParkplatzLinien_Typ}
+                Assert.True(combo.Items.Count > 0, combo.Name)
+            Next
+            Assert.True(HMapLoad.HMapDrawUI.TREE_HMapDraw_Functions.Nodes.Count > 0)
+        Finally
+            HMapLoad.HMapCommands.HMapUnLoad()
+            For i As Integer = 0 To names.Length - 1
+                S(names(i)) = saved(i)
+            Next
+            M_Declaration.ModuleEnabled_VerkehrDB = verkDB
+            For i As Integer = 0 To formats.Length - 1
+                If Not hadFormats(i) Then File.Delete(formats(i))
+            Next
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+        End Try
     End Sub
 
     ' ------------------------------------------------------------ VALIS tab

@@ -299,9 +299,16 @@ Public Class TrafficTests
         Route("HMapVerkDB_selectSkatElements")
         Dim sel As ObjectId() = doc.Editor.SelectImplied().Value.GetObjectIds()
         Assert.Equal(2, sel.Length)
-        TestHost.Answer(New ObjectId() {sel(0)}, "")
         Route("HMapVerkDB_BmDelete")
         Assert.Equal(CLng(0), Sql("SELECT count(*) FROM verk_bm"))
+        ' markings alone: a mast is neither saved nor deleted by these routes
+        Dim mast As ObjectId = DrawMastViewSign(doc)(0)
+        Route("HMapVerkDB_BmSave")
+        Assert.Equal(CLng(0), Sql("SELECT count(*) FROM verk_mast"))
+        Route("HMapVerkDB_VZSave")
+        doc.Editor.SetImpliedSelection({mast})
+        Route("HMapVerkDB_BmDelete")
+        Assert.Equal(CLng(1), Sql("SELECT count(*) FROM verk_mast"))
     End Sub
 
     <Fact>
@@ -393,8 +400,6 @@ Public Class TrafficTests
     End Function
 
     Private Shared pReady2 As Boolean
-    ''' <summary>A symbol folder (relative to the working folder) whose name the code's ToUpper leaves as it is.</summary>
-    Private Const UpperDir As String = "HMAPVERKSYM"
 
     ''' <summary>Start plus the symbols of road text, parking areas (vehicle, count) and a sign with DB_IDSTR.</summary>
     Private Shared Function Start2() As Document
@@ -405,10 +410,9 @@ Public Class TrafficTests
         If pReady2 Then Return doc
         IO.Directory.CreateDirectory(st.HMapVerkVerkehrFzgTopView_Directory)
         SymbolOf(IO.Path.Combine(SymDir, "VT_BM_TEXT.dwg"), AttDef("TEXTSPLIT"), AttDef("TEXTSPLITROTATE"))
-        ' the code upper-cases these names and folders, as the Windows file system allows (see ParkCounts)
+        ' the code upper-cases the vehicle names, as the Windows file system allows
         SymbolOf(IO.Path.Combine(st.HMapVerkVerkehrFzgTopView_Directory, "PKW.DWG"), Pline(-1, -2, 1, -2, 1, 2))
-        IO.Directory.CreateDirectory(UpperDir)
-        SymbolOf(IO.Path.Combine(UpperDir, "FzgAnzahl.dwg"), AttDef("ZAHL"))
+        SymbolOf(IO.Path.Combine(SymDir, "FzgAnzahl.dwg"), AttDef("ZAHL"))
         Symbol("VT_VZ_205", 0.5, "DB_ID", "DB_IDSTR", "MASTSICHT_ID", "MAST_ID", "$BlInsLine_MAST;1", "$BlInsLine_MASTSICHT;1")
         pReady2 = True
         Return doc
@@ -476,6 +480,10 @@ Public Class TrafficTests
         TestHost.Answer("ALL", "")
         AppGlobal.explodeParkplatzFlaeche()
         Assert.Equal(ids, TestHost.ModelSpaceIds(doc))
+        ' none of the four curves keeps the dissolved area's XData
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.All(ids, Sub(id) Assert.Null(tr.GetObject(id, OpenMode.ForRead).XData))
+        End Using
     End Sub
 
     <Fact>
@@ -483,14 +491,7 @@ Public Class TrafficTests
         Dim doc As Document = Start2()
         ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
         TestHost.Answer("PKW")
-        ' the count label's folder must exist under its upper-cased name (a Windows file system ignores case)
-        Dim st As Global.TORTERIO.HMap.My.MySettings = Global.TORTERIO.HMap.My.MySettings.Default
-        st.HMapSymbolDir = UpperDir
-        Try
-            HMapLoad.HMapCommands.HMapVerkehr_findParkFlaechen()
-        Finally
-            st.HMapSymbolDir = SymDir
-        End Try
+        HMapLoad.HMapCommands.HMapVerkehr_findParkFlaechen()
         ' all boundaries more than 4.2 m apart: stalls 2.5 m wide, one vehicle in each
         Assert.Equal(8, Blocks(doc).Where(Function(x) x.StartsWith("PKW@")).Count)
         Dim count As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT")(Blocks(doc).FindIndex(Function(x) x.StartsWith("FzgAnzahl@")))
@@ -507,6 +508,15 @@ Public Class TrafficTests
         TestHost.Answer(New ObjectId() {counter}, "")
         HMapLoad.HMapCommands.HMapVerkehr_ParkflaechenAnzahlPerRegion()
         Assert.Equal("Anzahl: 4", SymbolLibrary.Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg;"))
+    End Sub
+
+    <Fact>
+    Public Sub ParkLabels_DrawTheAreasFoundByLayer()
+        Dim doc As Document = Start2()
+        Dim ids As ObjectId() = ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
+        HMapLoad.HMapCommands.HMapVerkehr_ParkplatzZahlBeschriftung()
+        ' the road edge, both end lines and a divider every 2.5 m (no vehicle name: no vehicles, no count)
+        Assert.Equal(12, TestHost.ModelSpaceIds(doc).Except(ids).Count())
     End Sub
 
     <Fact>

@@ -151,6 +151,22 @@ Public Class ValisTests
     End Sub
 
     <Fact>
+    Public Sub NewFromTemplate_InTheFolderUnderTheAppsPath_OpensACopy()
+        Dim doc As Document = ValisDrawing()
+        ' the template folder named as the setting's default names it: under the apps path
+        Dim apps As String = S.TORTERIOAcadAppsPath
+        Try
+            S.TORTERIOAcadAppsPath = Path.GetTempPath()
+            S.VALIS_TemplateFolder = "<TORTERIOAcadAppsPath>\hmap_valis_templates"
+            ValisApp.pUIValisControl.COMB_02_NewTemplateFile.Text = "Valis.dwt"
+            Click("CMD_02_NewFile_Create_Click_1")
+        Finally
+            S.TORTERIOAcadAppsPath = apps
+        End Try
+        Assert.NotSame(doc, Application.DocumentManager.MdiActiveDocument)
+    End Sub
+
+    <Fact>
     Public Sub QueryWindow_DrawsTheGisObjectsInsideWithTheirXData()
         Dim doc As Document = ValisDrawing()
         TestHost.Answer(New Point3d(1000, 1000, 0), New Point3d(0, 0, 0))
@@ -196,6 +212,199 @@ Public Class ValisTests
         Dim a As String = ValisDbConnect.getSdoFilterSql("V_1_PUNKT", {10.5, 20, 5, 8})
         Assert.Equal(a, ValisDbConnect.getSdoFilterSql("V_1_PUNKT", {5, 8, 10.5, 20}))
         Assert.Contains("SDO_ordinate_array(5,8,10.5,20)", a)
+    End Sub
+
+    ''' <summary>The VALIS environment shipped beside db/valis.sql (db/valis.env), found from this source file.</summary>
+    Private Shared Function ShippedEnvironment(<System.Runtime.CompilerServices.CallerFilePath> Optional src As String = "") As String
+        Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(src), "..", "db", "valis.env"))
+    End Function
+
+    <Fact>
+    Public Sub QueryWindow_DrawsEachLineWithAVertexPerPointID()
+        Dim doc As Document = ValisDrawing()
+        ' A second line from point 9001 to point 9003, which lies outside the window.
+        Sql("INSERT INTO V_1_PUNKT (SDO, ID, LAYER, CODE, X, Y, Z, NR) VALUES (SDO_GEOMETRY(2001, NULL, SDO_POINT_TYPE(:p0, :p1, NULL), NULL, NULL), :p2, 5, '12', :p0, :p1, 1, :p3)", 2000, 1500, 9003L, "N9003")
+        Sql("INSERT INTO V_1_GRAFIK (SDO, ID, LAYER, CODE, PUNKT_ID) VALUES " &
+            "(SDO_GEOMETRY(2002, NULL, NULL, SDO_ELEM_INFO_ARRAY(1, 2, 1), SDO_ORDINATE_ARRAY(100, 100, 2000, 1500)), :p0, 6, '3', VARRAY_LONG(:p1, :p2))", 9012L, 9001, 9003)
+        TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim pl As Polyline = TestHost.ModelSpaceIds(doc, "LWPOLYLINE").Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Polyline)).Single(Function(p) CInt(p.GetXDataForApplication("ValisGisBaseData").AsArray(3).Value) = 9012)
+            Assert.Equal({New Point2d(100, 100), New Point2d(2000, 1500)}, Enumerable.Range(0, pl.NumberOfVertices).Select(Function(i) pl.GetPoint2dAt(i)).ToArray)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueryWindow_HoldingOnlyAPoint_DrawsThePoint()
+        Dim doc As Document = ValisDrawing()
+        TestHost.Answer(New Point3d(4900, 4900, 0), New Point3d(5100, 5100, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        Assert.Equal({"INSERT|V_1_PUNKT 9002|N9002"}, GisEntities(doc).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub DispRepRegen_DrawsTheSymbolOfAQueriedPoint()
+        Dim doc As Document = ValisDrawing()
+        ' The shipped environment holds the symbol of point code 12; mode 4 shows the symbol.
+        S.VALIS_EnvironmentFile = ShippedEnvironment()
+        ' As at a start with the setting made: the environment and its form are set up anew, which reads the tables.
+        ValisEnvironmentContent.pValisEnvContent = Nothing
+        ValisEnvironmentContent.pValisEnvForm = Nothing
+        Sql("UPDATE V_1_PUNKT SET ""MODE"" = :p0 WHERE ID = :p1", 4, 9001L)
+        TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        Click("CMD_DispRepItems_Regen_Click")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim reps As List(Of BlockReference) = TestHost.ModelSpaceIds(doc, "INSERT").Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)).Where(Function(b) b.GetXDataForApplication("ValisDispRep") IsNot Nothing).ToList
+            Assert.Equal(New Point3d(100, 100, 0), reps.Single.Position)
+            Assert.Equal(9001, CInt(reps.Single.GetXDataForApplication("ValisDispRep").AsArray(3).Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionCheck_WithAWrongPassword_Fails()
+        ValisDrawing()
+        Dim ui As UC_ValisMain = ValisApp.pUIValisControl
+        ' The user types a wrong password into the box (bound to the setting) and checks the connection.
+        ui.TXT_UserPwd.Text = "falsch"
+        S.VALIS_ORA_LoginPwd = "falsch"
+        Dim before As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Exception)
+        ' No "Connection successful" box (messages go to the command line here), but the failure.
+        Dim boxes As Integer = 0
+        SymbolLibrary.WhileModal(Sub() Click("CMD_04_ConnectionCheck_Click"), Sub(f) boxes += 1)
+        Assert.Equal(0, boxes)
+        Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Exception) > before)
+    End Sub
+
+    ' ---- object creation, point move, save changed items (valisB)
+
+    ''' <summary>Opens the creation form of the tab's button, sets the grid's properties and clicks START, then closes the form.</summary>
+    Private Shared Sub CreateWithForm(button As String, ParamArray gridValues As Object())
+        Click(button)
+        Dim f As F_ValisObjectCreate = TestHost.SharedField(GetType(F_ValisObjectCreate), "pFormShared")
+        For i As Integer = 0 To gridValues.Length - 1 Step 2
+            CallByName(f.UC_ValisObjectCreate1.PG_CreationPropsGIS.SelectedObject, CStr(gridValues(i)), CallType.Let, gridValues(i + 1))
+        Next
+        For Each handler As String In {"CMD_OKStart_Click", "CMD_Cancel_Click"}
+            GetType(UC_ValisObjectCreate).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.UC_ValisObjectCreate1, {Nothing, EventArgs.Empty})
+        Next
+    End Sub
+
+    ''' <summary>The model space entities carrying XData of the application.</summary>
+    Private Shared Function Flagged(doc As Document, appName As String) As List(Of ObjectId)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Return TestHost.ModelSpaceIds(doc).Where(Function(id) tr.GetObject(id, OpenMode.ForRead).GetXDataForApplication(appName) IsNot Nothing).ToList
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub CreateObjects_DrawPointLineAndLabelAsTheQueryDoes_MarkedAsChanged()
+        Dim doc As Document = ValisDrawing()
+        ' The drawing keeps the chosen VALIS database.
+        Click("COMB_01_PlotViewSelect_SelectedIndexChanged")
+        ' A point at (600,300), then a new line through two new points (with the point in the drawing); a label.
+        TestHost.Answer(New Point3d(600, 300, 0))
+        CreateWithForm("CMD_EditAndCreate_PointCreate_Click", "CreationType", 1)
+        TestHost.Answer(New Point3d(100, 100, 0), New Point3d(200, 150, 0))
+        CreateWithForm("CMD_EditAndCreate_LineCreate_Click", "CreationType", 1, "CreationType_PUNKT", 1)
+        TestHost.Answer("Neue Beschriftung", New Point3d(500, 500, 0))
+        CreateWithForm("CMD_EditAndCreate_BeschriftungCreate_Click")
+        ' The polygon has no creation properties: its START reports the type as not supported.
+        Dim cmdLine As New StringWriter
+        Dim old As TextWriter = Bricscad.EditorInput.Editor.Output
+        Bricscad.EditorInput.Editor.Output = cmdLine
+        Try
+            CreateWithForm("CMD_EditAndCreate_PolygonCreate_Click")
+        Finally
+            Bricscad.EditorInput.Editor.Output = old
+        End Try
+        Assert.Contains("'Valis-POLYGON' noch nicht unterstützt", cmdLine.ToString)
+
+        Assert.Equal({"INSERT|V_1_BESCH -1|Neue Beschriftung", "INSERT|V_1_PUNKT -1|", "INSERT|V_1_PUNKT -2|", "INSERT|V_1_PUNKT -3|", "LWPOLYLINE|V_1_GRAFIK -1|"}, GisEntities(doc).ToArray)
+        Assert.Equal(5, Flagged(doc, "ValisGisBaseChangedFlag").Count)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim pl As Polyline = tr.GetObject(TestHost.ModelSpaceIds(doc, "LWPOLYLINE").Single, OpenMode.ForRead)
+            Assert.Equal({New Point2d(100, 100), New Point2d(200, 150)}, Enumerable.Range(0, pl.NumberOfVertices).Select(Function(i) pl.GetPoint2dAt(i)).ToArray)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PointMove_MovesThePickedPointAndMarksItChanged()
+        Dim doc As Document = ValisDrawing()
+        TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        Dim pnt As ObjectId = Flagged(doc, "ValisGisBaseData_V_1_PUNKT").Single
+        TestHost.Answer(pnt, New Point3d(300, 250, 0))
+        Click("CMD_EditAndCreate_PointMove_Click")
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim br As BlockReference = tr.GetObject(pnt, OpenMode.ForRead)
+            Assert.Equal(New Point3d(300, 250, 0), br.Position)
+            Assert.NotNull(br.GetXDataForApplication("ValisGisBaseChangedFlag"))
+        End Using
+    End Sub
+
+    ''' <summary>A changed grid row as the property grid passes it to PropertyValueChanged.</summary>
+    Private Class ChangedGridItem
+        Inherits System.Windows.Forms.GridItem
+        Private ReadOnly pLabel As String, pValue As Object
+        Public Sub New(label As String, value As Object)
+            pLabel = label
+            pValue = value
+        End Sub
+        Public Overrides ReadOnly Property GridItems As System.Windows.Forms.GridItemCollection
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Overrides ReadOnly Property GridItemType As System.Windows.Forms.GridItemType
+            Get
+                Return System.Windows.Forms.GridItemType.Property
+            End Get
+        End Property
+        Public Overrides ReadOnly Property Label As String
+            Get
+                Return pLabel
+            End Get
+        End Property
+        Public Overrides ReadOnly Property Parent As System.Windows.Forms.GridItem
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PropertyDescriptor As System.ComponentModel.PropertyDescriptor
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Overrides ReadOnly Property Value As Object
+            Get
+                Return pValue
+            End Get
+        End Property
+        Public Overrides Function [Select]() As Boolean
+            Return False
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub SaveChangedItems_WritesTheEditedLabelAndTheNewPoint()
+        Dim doc As Document = ValisDrawing()
+        TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        ' The label's text edited in the tab's grid, a new point at (400,400).
+        Dim label As ObjectId = Flagged(doc, "ValisGisBaseData_V_1_BESCH").Single
+        TestHost.Answer(label)
+        Click("CMD_EditAndCreate_BeschriftungEdit_Click")
+        ValisApp.pUIValisControl.COMB_02_SelectedObjects.SelectedItem = "V_1_BESCH:9021"
+        GetType(UC_ValisMain).GetMethod("PG_02_ObjectProperties_PropertyValueChanged", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ValisApp.pUIValisControl,
+            {Nothing, New System.Windows.Forms.PropertyValueChangedEventArgs(New ChangedGridItem("TEXT", "E Neu"), "Beschriftung A")})
+        TestHost.Answer(New Point3d(400, 400, 0))
+        CreateWithForm("CMD_EditAndCreate_PointCreate_Click", "CreationType", 1, "Code", 12)
+
+        Click("CMD_Save_SaveChangedItems_Click")
+        Assert.Equal("E Neu", Sql("SELECT TEXT FROM V_1_BESCH WHERE ID = :p0", 9021L))
+        Assert.Equal("12", Sql("SELECT CODE FROM V_1_PUNKT WHERE X = :p0 AND Y = :p1 AND ID > :p2", 400.0, 400.0, 9002L))
+        Assert.Empty(Flagged(doc, "ValisGisBaseChangedFlag"))
     End Sub
 
 End Class

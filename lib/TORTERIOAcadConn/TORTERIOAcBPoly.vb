@@ -164,18 +164,27 @@ Namespace TORTERIO.TORTERIOAcadConn
         Public Shared Function findOutline(Doc As Document, TrAct As Transaction, Pnt As Point3d, Data As BPolyData) As Curve
             If Data Is Nothing OrElse Not Data.isReady OrElse Double.IsNaN(Pnt.X) Then Return Nothing
             Dim P As New Point2d(Pnt.X, Pnt.Y)
-            ' nearest edge crossed by the ray from P towards +X
-            Dim bestX As Double = Double.MaxValue, ea As Integer = -1, eb As Integer = -1
+            ' edges crossed by the ray from P towards +X, nearest first
+            Dim crossed As New List(Of Tuple(Of Double, Integer, Integer))
             For a As Integer = 0 To Data.Nodes.Count - 1
                 For Each b As Integer In Data.Adjacent(a)
                     If b < a Then Continue For
                     Dim na As Point2d = Data.Nodes(a), nb As Point2d = Data.Nodes(b)
                     If (na.Y > P.Y) = (nb.Y > P.Y) Then Continue For
                     Dim x As Double = na.X + (P.Y - na.Y) * (nb.X - na.X) / (nb.Y - na.Y)
-                    If x > P.X AndAlso x < bestX Then bestX = x : ea = a : eb = b
+                    If x > P.X Then crossed.Add(Tuple.Create(x, a, b))
                 Next
             Next
-            If ea < 0 Then Return Nothing
+            ' the first face traced from them with positive area that holds P (an island's edges trace its outside clockwise, or its inside)
+            For Each c As Tuple(Of Double, Integer, Integer) In crossed.OrderBy(Function(t) t.Item1)
+                Dim face As Curve = traceFace(Data, P, c.Item2, c.Item3)
+                If face IsNot Nothing Then Return face
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>The closed polyline of the face left of edge ea-eb (turned so that P lies to its left); Nothing unless its area is positive and it holds P.</summary>
+        Private Shared Function traceFace(Data As BPolyData, P As Point2d, ea As Integer, eb As Integer) As Curve
             ' orient the edge so that P lies to its left
             Dim pa As Point2d = Data.Nodes(ea), pb As Point2d = Data.Nodes(eb)
             If (pb.X - pa.X) * (P.Y - pa.Y) - (pb.Y - pa.Y) * (P.X - pa.X) < 0 Then

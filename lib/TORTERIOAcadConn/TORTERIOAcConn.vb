@@ -121,11 +121,18 @@ Namespace TORTERIO.TORTERIOAcadConn
             If ed IsNot Nothing Then ed.PostCommandPrompt()
         End Sub
 
-        ''' <summary>Sends a command string to the current document, as typed.</summary>
+        ''' <summary>
+        ''' Sends a command string to the current document, as typed: it runs at once (on the current
+        ''' layer); inside a transparent command (CMDACTIVE bit 2) it answers the prompt that was interrupted.
+        ''' </summary>
         Public Sub AcSendCommand(Command As String)
             Dim doc As Document = AcadDocument_Current
             If doc Is Nothing Then Return
-            doc.SendStringToExecute(Command, True, False, False)
+            If (CInt(Application.GetSystemVariable("CMDACTIVE")) And 2) <> 0 Then
+                doc.SendStringToExecute(Command, True, False, False)
+            Else
+                AcadVersionSpecific.getAcadDocCOM(doc).SendCommand(Command)
+            End If
         End Sub
 
         ''' <summary>Gives the keyboard focus back to the drawing window.</summary>

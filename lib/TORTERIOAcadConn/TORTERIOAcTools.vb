@@ -198,7 +198,7 @@ Namespace TORTERIO.TORTERIOAcadConn
             Return ext.EndsWith(".DWG") OrElse ext.EndsWith(".DWT") OrElse ext.EndsWith(".DXF")
         End Function
 
-        ''' <summary>The existing file whose name equals FileName in Folder, compared in any case.</summary>
+        ''' <summary>The existing file whose name equals FileName in Folder or its subfolders, compared in any case.</summary>
         Private Function findFileInFolder(Folder As String, FileName As String) As String
             If String.IsNullOrWhiteSpace(Folder) Then Return Nothing
             Try
@@ -206,7 +206,7 @@ Namespace TORTERIO.TORTERIOAcadConn
                 If Not IO.Directory.Exists(dir) Then Return Nothing
                 Dim direct As String = IO.Path.Combine(dir, FileName)
                 If IO.File.Exists(direct) Then Return direct
-                For Each f As String In IO.Directory.GetFiles(dir)
+                For Each f As String In IO.Directory.GetFiles(dir, "*", IO.SearchOption.AllDirectories)
                     If String.Equals(IO.Path.GetFileName(f), FileName, StringComparison.OrdinalIgnoreCase) Then Return f
                 Next
             Catch ex As Exception
@@ -263,11 +263,11 @@ Namespace TORTERIO.TORTERIOAcadConn
             Return If(IO.File.Exists(cur), cur, FileName)
         End Function
 
-        ''' <summary>The block definition for FullName, loaded from its symbol file when the drawing lacks it.</summary>
+        ''' <summary>The block definition for FullName, loaded from its symbol file when the drawing lacks it or FullName is a drawing file.</summary>
         Private Function getOrLoadBlockDef(TrAct As Transaction, Db As Database, FullName As String, MsgType As MsgTypes) As ObjectId
             Dim bkName As String = DWGNameToBlockName(FullName)
             Dim id As ObjectId = findRecordId(TrAct, Db.BlockTableId, bkName)
-            If Not id.IsNull Then Return id
+            If Not id.IsNull AndAlso Not (isDrawingFileName(FullName.Trim) AndAlso IO.File.Exists(fileAnyCase(FullName.Trim))) Then Return id
             Dim file As String = FullName.Trim
             If Not isDrawingFileName(file) Then file &= ".dwg"
             file = fileAnyCase(file)

@@ -105,7 +105,7 @@ Namespace Bricscad.ApplicationServices
                     Case "DWGPREFIX"
                         Dim dir As String = IO.Path.GetDirectoryName(doc.Name)
                         Return If(String.IsNullOrEmpty(dir), "", dir & IO.Path.DirectorySeparatorChar)
-                    Case "CMDACTIVE" : Return If(doc.CommandStack.Count > 0, 1, 0)
+                    Case "CMDACTIVE" : Return If(doc.CommandStack.Count > 0, 1, 0) Or If(CommandLine.sTransparentDepth > 0, 2, 0)
                     Case "VIEWCTR"
                         Dim c As Point2d = doc.Editor.GetCurrentView().CenterPoint
                         Return New Point3d(c.X, c.Y, 0)

@@ -575,7 +575,7 @@ Namespace Bricscad.ApplicationServices
             Return a
         End Function
 
-        ''' <summary>DIMORDINATE: feature point, then Xdatum/Ydatum and the leader end point; datum is the UCS origin.</summary>
+        ''' <summary>DIMORDINATE: feature point, then Xdatum/Ydatum and the leader end point; datum is the UCS origin, measured along the UCS axes.</summary>
         Public Shared Sub DimOrdinate(doc As Document)
             Dim ed As Editor = doc.Editor
             Dim fp As PromptPointResult = ed.GetPoint("Specify feature location: ")
@@ -603,6 +603,7 @@ Namespace Bricscad.ApplicationServices
             Dim db As Database = doc.Database
             Dim dimEnt As New OrdinateDimension(useX.Value, Wcs(doc, fp.Value), Wcs(doc, leader), "", db.Dimstyle)
             dimEnt.Origin = Point3d.Origin.TransformBy(ucs)
+            dimEnt.mXAxis = V3.Of(ucs.CoordinateSystem3d.Xaxis) : dimEnt.mNormal = V3.Of(ucs.CoordinateSystem3d.Zaxis)
             AddEntity(doc, dimEnt)
         End Sub
 

@@ -7,7 +7,7 @@
 ' command name; the tokens after it answer that command's prompts. Each synchronous run pushes an
 ' input frame; a prompt reads from the innermost frame that still has tokens, then from
 ' Editor.Answers, then from Editor.InputSource (the host's standard input, one whole line per
-' answer); when all are empty the prompt is cancelled. Text posted while a command runs (SendStringToExecute, PostCommand,
+' answer; a LISP get-function reads only these two); when all are empty the prompt is cancelled. Text posted while a command runs (SendStringToExecute, PostCommand,
 ' RunCommand) waits and runs after the outermost command has ended, all posted text as one stream.
 ' Commands are looked up in the <CommandMethod> methods of the loaded assemblies, then in the
 ' built-in commands (Builtins.vb); "(...)" tokens are LISP expressions (Lisp.vb).
@@ -31,7 +31,7 @@ Namespace Bricscad.ApplicationServices
 
         Private Shared ReadOnly sFrames As New List(Of Frame)
         Private Shared ReadOnly sDeferred As New List(Of String)
-        Private Shared sTransparentDepth As Integer = 0
+        Friend Shared sTransparentDepth As Integer = 0
         Private Shared sLastCommand As String = ""
 
         ' ---------------------------------------------------------------- tokens
@@ -132,6 +132,7 @@ Namespace Bricscad.ApplicationServices
         End Function
 
         Private Shared Function RawNextInput() As Object
+            If sAskingUser > 0 Then Return UserInput()
             For k As Integer = sFrames.Count - 1 To 0 Step -1
                 Dim f As Frame = sFrames(k)
                 If f.Tokens.Count > 0 Then
@@ -142,6 +143,18 @@ Namespace Bricscad.ApplicationServices
                 End If
             Next
             Return UserInput()
+        End Function
+
+        Private Shared sAskingUser As Integer = 0
+
+        ''' <summary>Runs a LISP get-function: the user answers it, not the text sent after it.</summary>
+        Friend Shared Function AskUser(Of T)(ask As Func(Of T)) As T
+            sAskingUser += 1
+            Try
+                Return ask()
+            Finally
+                sAskingUser -= 1
+            End Try
         End Function
 
         ''' <summary>Input from the user: Editor.Answers, then Editor.InputSource; Nothing when none is left.</summary>
@@ -369,7 +382,17 @@ Namespace Bricscad.ApplicationServices
             For Each t As Type In apps
                 Dim app As IExtensionApplication = CType(Activator.CreateInstance(t, True), IExtensionApplication)
                 sLoadedApps.Add(app)
-                app.Initialize()
+                Try
+                    app.Initialize()
+                Catch
+                    ' a plug-in whose Initialize threw is not loaded: its commands and LISP functions are not offered
+                    For Each reg As Dictionary(Of String, MethodInfo) In {sCommands, sLispFunctions}
+                        For Each k As String In reg.Where(Function(p) p.Value.Module.Assembly Is asm).Select(Function(p) p.Key).ToList()
+                            reg.Remove(k)
+                        Next
+                    Next
+                    Throw
+                End Try
             Next
             Return asm
         End Function

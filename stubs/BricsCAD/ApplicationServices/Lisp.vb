@@ -256,16 +256,16 @@ Namespace Bricscad.ApplicationServices
                         opts.BasePoint = ToPoint(bp)
                     End If
                     opts.AllowNone = True
-                    Dim r As Bricscad.EditorInput.PromptPointResult = ed.GetPoint(opts)
+                    Dim r As Bricscad.EditorInput.PromptPointResult = CommandLine.AskUser(Function() ed.GetPoint(opts))
                     Return If(r.Status = Bricscad.EditorInput.PromptStatus.OK, FromPoint(r.Value), Nothing)
                 Case "GETSTRING"
-                    Dim r As Bricscad.EditorInput.PromptResult = ed.GetString(If(a.OfType(Of String).FirstOrDefault(), ""))
+                    Dim r As Bricscad.EditorInput.PromptResult = CommandLine.AskUser(Function() ed.GetString(If(a.OfType(Of String).FirstOrDefault(), "")))
                     Return If(r.Status = Bricscad.EditorInput.PromptStatus.OK, r.StringResult, Nothing)
                 Case "GETREAL", "GETDIST"
-                    Dim r As Bricscad.EditorInput.PromptDoubleResult = ed.GetDouble(If(a.OfType(Of String).FirstOrDefault(), ""))
+                    Dim r As Bricscad.EditorInput.PromptDoubleResult = CommandLine.AskUser(Function() ed.GetDouble(If(a.OfType(Of String).FirstOrDefault(), "")))
                     Return If(r.Status = Bricscad.EditorInput.PromptStatus.OK, CObj(r.Value), Nothing)
                 Case "GETINT"
-                    Dim r As Bricscad.EditorInput.PromptIntegerResult = ed.GetInteger(If(a.OfType(Of String).FirstOrDefault(), ""))
+                    Dim r As Bricscad.EditorInput.PromptIntegerResult = CommandLine.AskUser(Function() ed.GetInteger(If(a.OfType(Of String).FirstOrDefault(), "")))
                     Return If(r.Status = Bricscad.EditorInput.PromptStatus.OK, CObj(r.Value), Nothing)
                 Case "GETVAR"
                     Try

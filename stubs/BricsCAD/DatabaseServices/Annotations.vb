@@ -399,6 +399,7 @@ Namespace Teigha.DatabaseServices
 
         Friend mUseX As Boolean
         Friend mDefining As V3, mLeaderEnd As V3, mOrigin As V3
+        Friend mXAxis As V3 = New V3(1, 0, 0) ' the UCS X axis at creation: the axes measured along
 
         Public Sub New()
         End Sub
@@ -420,13 +421,18 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        ''' <summary>The X (or Y) distance of the defining point from the origin, in the dimension's plane.</summary>
+        ''' <summary>The X (or Y) distance of the defining point from the origin, along the axes of the UCS it was made in.</summary>
         Public Overrides ReadOnly Property Measurement As Double
             Get
-                Dim d = ToOcs(mNormal, mDefining - mOrigin)
-                Return Math.Abs(If(mUseX, d.X, d.Y))
+                Dim d = mDefining - mOrigin
+                Return Math.Abs(d.Dot(If(mUseX, mXAxis, mNormal.Cross(mXAxis).Unit())))
             End Get
         End Property
+
+        Public Overrides Sub TransformBy(transform As Matrix3d)
+            MyBase.TransformBy(transform)
+            mXAxis = mXAxis.VecTransformed(transform).Unit()
+        End Sub
 
         Friend Overrides Function DefPoints() As List(Of V3)
             Return New List(Of V3) From {mDefining, mLeaderEnd, mOrigin}

@@ -44,8 +44,8 @@ Namespace Teigha.DatabaseServices
                 sb.Append("  ").Append(Quote(s.mName)).Append(" "c).Append(s.mPaperUnits.ToString("R", Inv)).Append(" "c).AppendLine(s.mDrawingUnits.ToString("R", Inv))
             Next
             sb.AppendLine("END")
-            ' erased objects are not kept in the file
-            For Each o In db.AllObjects().Where(Function(x) Not x.mErased).OrderBy(Function(x) x.mHandle)
+            ' erased objects (and what they own) are not kept in the file, nor references to them
+            For Each o In db.AllObjects().Where(Function(x) Kept(x)).OrderBy(Function(x) x.mHandle)
                 sb.Append("OBJECT ").Append(o.mHandle.ToString("X")).Append(" "c).Append(DxfNames.Of(o.GetType())).Append(" "c).AppendLine(o.GetType().FullName)
                 For Each f In DBObject.StateFields(o.GetType())
                     sb.Append("  ").Append(f.Name).Append(" = ").AppendLine(Format(f.GetValue(o), f.FieldType))
@@ -56,6 +56,15 @@ Namespace Teigha.DatabaseServices
             If Not Directory.Exists(dir) Then Throw New Teigha.Runtime.Exception(ErrorStatus.FileAccessErr, "folder not found: " & dir)
             File.WriteAllText(fileName, sb.ToString(), New UTF8Encoding(False))
         End Sub
+
+        ''' <summary>Neither the object nor an owner of it is erased.</summary>
+        Private Function Kept(o As DBObject) As Boolean
+            Do While o IsNot Nothing
+                If o.mErased Then Return False
+                o = o.mOwnerId.Target
+            Loop
+            Return True
+        End Function
 
         Private Function Quote(s As String) As String
             Dim sb As New StringBuilder("""")
@@ -80,7 +89,7 @@ Namespace Teigha.DatabaseServices
             If TypeOf v Is Boolean Then Return If(DirectCast(v, Boolean), "True", "False")
             If t.IsEnum Then Return v.ToString().Replace(", ", "|")
             If TypeOf v Is Integer OrElse TypeOf v Is Short OrElse TypeOf v Is Long OrElse TypeOf v Is Byte Then Return Convert.ToString(v, Inv)
-            If TypeOf v Is ObjectId Then Return "#" & DirectCast(v, ObjectId).HandleValue.ToString("X")
+            If TypeOf v Is ObjectId Then Return "#" & If(Kept(DirectCast(v, ObjectId).Target), DirectCast(v, ObjectId).HandleValue, 0).ToString("X")
             If TypeOf v Is Handle Then Return "h" & DirectCast(v, Handle).Value.ToString("X")
             If TypeOf v Is V3 Then
                 Dim p = DirectCast(v, V3)
@@ -120,6 +129,7 @@ Namespace Teigha.DatabaseServices
                 Dim et = t.GetGenericArguments()(0)
                 Dim parts As New List(Of String)
                 For Each item In DirectCast(v, IList)
+                    If TypeOf item Is ObjectId AndAlso Not Kept(DirectCast(item, ObjectId).Target) Then Continue For
                     parts.Add(Format(item, et))
                 Next
                 Return "[" & String.Join(" ", parts) & "]"
@@ -130,6 +140,7 @@ Namespace Teigha.DatabaseServices
                 For Each kv As Object In DirectCast(v, IEnumerable)
                     Dim k = kv.GetType().GetProperty("Key").GetValue(kv)
                     Dim val = kv.GetType().GetProperty("Value").GetValue(kv)
+                    If TypeOf val Is ObjectId AndAlso Not Kept(DirectCast(val, ObjectId).Target) Then Continue For
                     parts.Add(Quote(CStr(k)) & ": " & Format(val, vt))
                 Next
                 Return "{" & String.Join(" ", parts) & "}"

@@ -200,6 +200,11 @@ Namespace Teigha.DatabaseServices
             If mHMode <> TextHorizontalMode.TextAlign AndAlso mHMode <> TextHorizontalMode.TextFit Then mPos = mAlign - ux * dx - uy * dy
         End Sub
 
+        ''' <summary>A text appended to the drawing is placed by its alignment, as the host does.</summary>
+        Friend Overrides Sub OnAddedToDatabase()
+            AdjustAlignment(mDb)
+        End Sub
+
         Public Overrides Sub TransformBy(transform As Matrix3d)
             Dim ux As V3, uy As V3
             Axes(ux, uy)
@@ -470,9 +475,9 @@ Namespace Teigha.DatabaseServices
             End Set
         End Property
 
-        ''' <summary>Takes the text of the multi-line attribute into the attribute's string.</summary>
+        ''' <summary>Puts the attribute's string (as set by TextString) into its multi-line text.</summary>
         Public Sub UpdateMTextAttribute()
-            If mMText IsNot Nothing Then mText = mMText.Text
+            If mMText IsNot Nothing Then mMText.mContents = mText
         End Sub
 
         ''' <summary>Takes the definition's text, tag, modes and place, mapped by the block reference's transform.</summary>

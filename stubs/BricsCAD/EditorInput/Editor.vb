@@ -654,7 +654,7 @@ Namespace Bricscad.EditorInput
             Return SelectByWindow(pt1, pt2, filter, True)
         End Function
 
-        ''' <summary>Window: extents inside the rectangle; crossing: extents meeting it (points are UCS, compared in plan).</summary>
+        ''' <summary>Window: extents inside the rectangle; crossing: a curve's pieces (other entities' extents) meeting it (points are UCS, compared in plan).</summary>
         Private Function SelectByWindow(pt1 As Point3d, pt2 As Point3d, filter As SelectionFilter, crossing As Boolean) As PromptSelectionResult
             Dim a As Point3d = pt1.TransformBy(pUcs), b As Point3d = pt2.TransformBy(pUcs)
             Dim x0 As Double = Math.Min(a.X, b.X), x1 As Double = Math.Max(a.X, b.X)
@@ -667,10 +667,34 @@ Namespace Bricscad.EditorInput
                     If ent Is Nothing OrElse Not TryExtents(ent, ext) Then Continue For
                     Dim inside As Boolean = ext.MinPoint.X >= x0 AndAlso ext.MaxPoint.X <= x1 AndAlso ext.MinPoint.Y >= y0 AndAlso ext.MaxPoint.Y <= y1
                     Dim meets As Boolean = ext.MinPoint.X <= x1 AndAlso ext.MaxPoint.X >= x0 AndAlso ext.MinPoint.Y <= y1 AndAlso ext.MaxPoint.Y >= y0
+                    If meets AndAlso TypeOf ent Is Curve AndAlso ent.CurveSegs().Count > 0 Then meets = ent.CurveSegs().Any(Function(sg) SegMeets(sg, x0, y0, x1, y1))
                     If inside OrElse (crossing AndAlso meets) Then hits.Add(id)
                 Next
                 Return Result(Filtered(tr, hits, filter), If(crossing, SelectionMethod.Crossing, SelectionMethod.Window))
             End Using
+        End Function
+
+        ''' <summary>Whether a straight or circular piece has a point in the rectangle (in plan).</summary>
+        Private Shared Function SegMeets(sg As Seg, x0 As Double, y0 As Double, x1 As Double, y1 As Double) As Boolean
+            If sg.A.X >= x0 AndAlso sg.A.X <= x1 AndAlso sg.A.Y >= y0 AndAlso sg.A.Y <= y1 Then Return True
+            Dim c As Point3d() = {New Point3d(x0, y0, 0), New Point3d(x1, y0, 0), New Point3d(x1, y1, 0), New Point3d(x0, y1, 0)}
+            For i As Integer = 0 To 3
+                Dim p As Point3d = c(i), q As Point3d = c((i + 1) Mod 4)
+                If Not sg.IsArc Then
+                    If SegmentsCross(sg.A.P(), sg.B.P(), p, q) Then Return True
+                    Continue For
+                End If
+                ' where the edge meets the arc's circle: |p + t (q - p) - centre| = radius, 0 <= t <= 1, on the arc
+                Dim gx As Double = q.X - p.X, gy As Double = q.Y - p.Y, fx As Double = p.X - sg.C.X, fy As Double = p.Y - sg.C.Y
+                Dim a As Double = gx * gx + gy * gy, b As Double = 2 * (fx * gx + fy * gy), d As Double = b * b - 4 * a * (fx * fx + fy * fy - sg.R * sg.R)
+                If d < 0 Then Continue For
+                For Each t As Double In {(-b - Math.Sqrt(d)) / (2 * a), (-b + Math.Sqrt(d)) / (2 * a)}
+                    If t < 0 OrElse t > 1 Then Continue For
+                    Dim o As V3 = ToOcs(sg.N, New V3(fx + t * gx, fy + t * gy, 0))
+                    If sg.FracOfAngle(Math.Atan2(o.Y, o.X), True) <= 1 + 0.000000001 Then Return True
+                Next
+            Next
+            Return False
         End Function
 
         Public Function SelectFence(fence As Point3dCollection) As PromptSelectionResult

@@ -12,6 +12,14 @@ Imports Bricscad.EditorInput
 Module Program
 
     Function Main(args As String()) As Integer
+        ' BricsCAD has no managed entry assembly; a second AppDomain has none either, so the plug-in's
+        ' My.Application.Info names the plug-in: the host's work runs there
+        If AppDomain.CurrentDomain.IsDefaultAppDomain() Then
+            Dim domain As AppDomain = AppDomain.CreateDomain("BricsCAD", Nothing, AppDomain.CurrentDomain.SetupInformation)
+            domain.SetData("args", args)
+            domain.DoCallBack(AddressOf RunInDomain)
+            Return CInt(domain.GetData("rc"))
+        End If
         If args.Length < 1 Then
             Console.Error.WriteLine("usage: BricsCADHost <plug-in.dll> [drawing]")
             Return 2
@@ -66,6 +74,10 @@ Module Program
         If loaded Then CommandLine.UnloadAll()
         Return 0
     End Function
+
+    Private Sub RunInDomain()
+        AppDomain.CurrentDomain.SetData("rc", Main(CType(AppDomain.CurrentDomain.GetData("args"), String())))
+    End Sub
 
     Private Function ReadLine() As String
         System.Windows.Forms.Application.DoEvents()

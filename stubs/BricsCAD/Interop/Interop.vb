@@ -111,6 +111,14 @@ Namespace BricscadDb
                 Dim code As Integer = Convert.ToInt32(codes.GetValue(i))
                 Dim v As Object = vals.GetValue(i)
                 If (code = 1010 OrElse code = 1011 OrElse code = 1012 OrElse code = 1013 OrElse code = 10) AndAlso TypeOf v Is Double() Then v = ToPoint(v)
+                ' the value is stored as its group code says (an enumeration arrives as its number)
+                If TypeOf v Is [Enum] Then v = Convert.ToInt64(v)
+                Select Case code
+                    Case 1000, 1001, 1002, 1003, 1005 : v = CStr(v)
+                    Case 1040, 1041, 1042 : v = CDbl(v)
+                    Case 1070 : v = CShort(v)
+                    Case 1071 : v = CInt(v)
+                End Select
                 rb.Add(New TypedValue(code, v))
             Next
             ' the automation API registers the application names itself
@@ -203,6 +211,50 @@ Namespace BricscadDb
             Set(value As Object)
                 Dim p As Point3d = ToPoint(value)
                 WithObject(pId, True, Sub(o) CType(o, Line).EndPoint = p)
+            End Set
+        End Property
+        ''' <summary>Centre of a circle or an arc.</summary>
+        Public Property Center As Object
+            Get
+                Return ToArray(WithObject(Of Point3d)(pId, False, Function(o) CObj(o).Center))
+            End Get
+            Set(value As Object)
+                Dim p As Point3d = ToPoint(value)
+                WithObject(pId, True, Sub(o) CObj(o).Center = p)
+            End Set
+        End Property
+        ''' <summary>Insertion point of a text (DBText: Position, MText: Location).</summary>
+        Public Property InsertionPoint As Object
+            Get
+                Return ToArray(WithObject(Of Point3d)(pId, False, Function(o) If(TypeOf o Is MText, CType(o, MText).Location, CType(o, DBText).Position)))
+            End Get
+            Set(value As Object)
+                Dim p As Point3d = ToPoint(value)
+                WithObject(pId, True, Sub(o)
+                                          If TypeOf o Is MText Then CType(o, MText).Location = p Else CType(o, DBText).Position = p
+                                      End Sub)
+            End Set
+        End Property
+        ''' <summary>Vertices of a lightweight polyline (flat x,y,x,y...) or the place of a point (x,y,z).</summary>
+        Public Property Coordinates As Object
+            Get
+                Return WithObject(Of Double())(pId, False, Function(o)
+                                                               If TypeOf o Is DBPoint Then Return ToArray(CType(o, DBPoint).Position)
+                                                               Dim pl As Polyline = CType(o, Polyline), l As New List(Of Double)
+                                                               For i As Integer = 0 To pl.NumberOfVertices - 1
+                                                                   l.AddRange({pl.GetPoint2dAt(i).X, pl.GetPoint2dAt(i).Y})
+                                                               Next
+                                                               Return l.ToArray()
+                                                           End Function)
+            End Get
+            Set(value As Object)
+                Dim a As Double() = CType(value, Double())
+                WithObject(pId, True, Sub(o)
+                                          If TypeOf o Is DBPoint Then CType(o, DBPoint).Position = ToPoint(a) : Return
+                                          For i As Integer = 0 To CType(o, Polyline).NumberOfVertices - 1
+                                              CType(o, Polyline).SetPointAt(i, New Point2d(a(2 * i), a(2 * i + 1)))
+                                          Next
+                                      End Sub)
             End Set
         End Property
         ''' <summary>OFFSET of a curve: the offset curves, added to the curve's own space, as an array of AcadEntity.</summary>
