@@ -229,9 +229,9 @@ Partial Public Class HMapObjects
                 Dim Dist0 As Double = 0
                 pManPnt = ObjID
                 ' If the conversion fails, pIsValid stays False and the point carries no station
-                ' or height.
+                ' or height. pDist0 is the distance along the axis, without the station offset.
                 If HMapProfilePoint.getProfCoord(ProfObj, PntCAD, Dist0, hgt) Then
-                    pDist0 = Dist0
+                    pDist0 = Dist0 - ProfObj.StationBaseOffset
                     pHeight = hgt
                     pCadCoordOK = False
                     pIsValid = True

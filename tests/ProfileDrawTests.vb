@@ -300,6 +300,10 @@ Public Class ProfileDrawTests
         Dim doc As Document = Start()
         Dim pts As List(Of Point3d) = Nothing
         Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        ' on a profile whose stations start at 1200 (offset 1165)
+        TestHost.Answer(line, New Point3d(35, 0, 0), 1200.0)
+        AppGlobal.setProfileBaseStationOffset()
+        line = ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
         ' two points picked in the diagram, then the first one picked again to remove it
         Dim a As New Point3d((pts(0).X + pts(1).X) / 2, pts(1).Y + 1, 0)
         Dim b As New Point3d((pts(1).X + pts(2).X) / 2, pts(1).Y + 1, 0)
