@@ -64,8 +64,10 @@ CREATE TABLE IF NOT EXISTS v_1_grafik (
   publ_user1 integer DEFAULT 0, publ_date1 timestamp(0) DEFAULT '1970-01-01', publ_id1 integer[],
   publ_user2 integer DEFAULT 0, publ_date2 timestamp(0) DEFAULT '1970-01-01', publ_id2 integer[],
   obj_ref integer DEFAULT 0, ref integer DEFAULT 0, del_status integer DEFAULT 0,
-  code varchar(30), punkt_id integer[]
+  code varchar(30), punkt_id integer[], breite double precision
 );
+-- BREITE (line width of the display representation): also added to a table made before it.
+ALTER TABLE v_1_grafik ADD COLUMN IF NOT EXISTS breite double precision;
 
 CREATE TABLE IF NOT EXISTS v_1_flaeche (
   sdo sdo_geometry, id bigint PRIMARY KEY, layer integer NOT NULL DEFAULT 0,

@@ -887,6 +887,8 @@ Public Class ValisDbConnect
     End Function
 
     Friend Shared Function existsIDinPUNKT(ID As Integer) As Boolean
+        ' Die abgefragten Punkte stehen in der Punktliste des aktuellen ValisDoc (ID -1 fügt keine Zeile hinzu).
+        Return ValisApp.getValisDocCurrent(False).getValisPunktList.addRowsFromIDs("-1").Rows.Contains(ID)
     End Function
 
     ''' <summary>

@@ -35,7 +35,7 @@ Public Class ValisTests
 
     ''' <summary>Test rows: points 9001 (100,100) and 9002 (5000,5000), line 9011 from 9001 to (200,150), label 9021.</summary>
     Private Shared Sub SeedRows()
-        For Each t As String In {"V_1_PUNKT", "V_1_GRAFIK", "V_1_BESCH"}
+        For Each t As String In {"V_1_PUNKT", "V_1_GRAFIK", "V_1_BESCH", "V_1_LEITUNG"}
             Sql("DELETE FROM " & t & " WHERE ID >= :p0", 9000)
         Next
         For Each p As Decimal() In {New Decimal() {9001, 100, 100}, New Decimal() {9002, 5000, 5000}}
@@ -226,11 +226,19 @@ Public Class ValisTests
         Sql("INSERT INTO V_1_PUNKT (SDO, ID, LAYER, CODE, X, Y, Z, NR) VALUES (SDO_GEOMETRY(2001, NULL, SDO_POINT_TYPE(:p0, :p1, NULL), NULL, NULL), :p2, 5, '12', :p0, :p1, 1, :p3)", 2000, 1500, 9003L, "N9003")
         Sql("INSERT INTO V_1_GRAFIK (SDO, ID, LAYER, CODE, PUNKT_ID) VALUES " &
             "(SDO_GEOMETRY(2002, NULL, NULL, SDO_ELEM_INFO_ARRAY(1, 2, 1), SDO_ORDINATE_ARRAY(100, 100, 2000, 1500)), :p0, 6, '3', VARRAY_LONG(:p1, :p2))", 9012L, 9001, 9003)
+        ' An object of the object table V_1_LEITUNG made of point 9001 (segment type 0) and line 9012 (type 4).
+        Sql("DELETE FROM V_1_OBJEKTTYP WHERE ID = :p0", 9031)
+        Sql("INSERT INTO V_1_OBJEKTTYP (ID, NAME) VALUES (:p0, :p1)", 9031, "Leitung")
+        Sql("INSERT INTO V_1_LEITUNG (SDO, ID, OBJ_TYPE, SEGMENT_ID, SEGMENT_TYPE) VALUES " &
+            "(SDO_GEOMETRY(2001, NULL, SDO_POINT_TYPE(100, 100, NULL), NULL, NULL), :p0, :p0, VARRAY_LONG(:p1, :p2), VARRAY_LONG(0, 4))", 9031L, 9001, 9012)
         TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
         Click("CMD_Query_FromDbWINDOW_Click")
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim pl As Polyline = TestHost.ModelSpaceIds(doc, "LWPOLYLINE").Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Polyline)).Single(Function(p) CInt(p.GetXDataForApplication("ValisGisBaseData").AsArray(3).Value) = 9012)
             Assert.Equal({New Point2d(100, 100), New Point2d(2000, 1500)}, Enumerable.Range(0, pl.NumberOfVertices).Select(Function(i) pl.GetPoint2dAt(i)).ToArray)
+            ' The point segment carries the object's row, as the line segment does.
+            Dim pnt As Entity = tr.GetObject(TestHost.ModelSpaceIds(doc, "INSERT").Single(Function(id) CInt(tr.GetObject(id, OpenMode.ForRead).GetXDataForApplication("ValisGisBaseData").AsArray(3).Value) = 9001), OpenMode.ForRead)
+            Assert.NotNull(HMapValis2.HMapValis_DbData.getGisDataFromEntity(tr, pnt, "V_1_LEITUNG"))
         End Using
     End Sub
 
@@ -255,9 +263,11 @@ Public Class ValisTests
         Click("CMD_Query_FromDbWINDOW_Click")
         Click("CMD_DispRepItems_Regen_Click")
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim reps As List(Of BlockReference) = TestHost.ModelSpaceIds(doc, "INSERT").Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), BlockReference)).Where(Function(b) b.GetXDataForApplication("ValisDispRep") IsNot Nothing).ToList
-            Assert.Equal(New Point3d(100, 100, 0), reps.Single.Position)
-            Assert.Equal(9001, CInt(reps.Single.GetXDataForApplication("ValisDispRep").AsArray(3).Value))
+            Dim reps As List(Of Entity) = TestHost.ModelSpaceIds(doc).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).Where(Function(b) b.GetXDataForApplication("ValisDispRep") IsNot Nothing).ToList
+            Assert.Equal(New Point3d(100, 100, 0), reps.OfType(Of BlockReference).Single.Position)
+            Assert.Equal(9001, CInt(reps.OfType(Of BlockReference).Single.GetXDataForApplication("ValisDispRep").AsArray(3).Value))
+            ' The line (code 3 of the shipped line table) gets its representation too.
+            Assert.Equal(9011, CInt(reps.Single(Function(e) Not TypeOf e Is BlockReference).GetXDataForApplication("ValisDispRep").AsArray(3).Value))
         End Using
     End Sub
 
