@@ -353,7 +353,7 @@ Public Class StartupTests
         ' the build's install root (bin/TORTERIOHMap/install); the format base file one folder
         ' above the plug-in's folder, as in the install root (HMapNET\BricsCAD\TORTERIOHMap.dll)
         Dim dllDir As String = Path.GetDirectoryName(GetType(UC_HMapAsciiInOut).Assembly.Location)
-        Dim root As String = Path.GetFullPath(Path.Combine(dllDir, "..", "..", "TORTERIOHMap", "install"))
+        Dim root As String = SymbolLibrary.ShippedInstallRoot()
         Dim formats As String() = {Path.Combine(dllDir, "..", "AsciiFormats_base.dat"), Path.Combine(dllDir, "..", "AsciiFormats.dat")}
         Dim hadFormats As Boolean() = formats.Select(Function(f) File.Exists(f)).ToArray
         If Not hadFormats(0) Then File.Copy(Path.Combine(root, "HMapNET", "AsciiFormats_base.dat"), formats(0))

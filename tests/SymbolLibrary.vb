@@ -34,6 +34,12 @@ Friend Module SymbolLibrary
         IO.File.WriteAllText(IO.Path.Combine(dir, name & ".cfg"), cfg.Replace(vbLf, vbCrLf))
     End Sub
 
+    ''' <summary>The build's install root (bin/TORTERIOHMap/install) beside the tests' output folder, which holds the plug-in.</summary>
+    Friend Function ShippedInstallRoot() As String
+        Dim dllDir As String = IO.Path.GetDirectoryName(GetType(TORTERIO.HMap.UC_HMapAsciiInOut).Assembly.Location)
+        Return IO.Path.GetFullPath(IO.Path.Combine(dllDir, "..", "..", "TORTERIOHMap", "install"))
+    End Function
+
     ''' <summary>
     ''' A new, empty symbol folder "Symbols\HMap" under a new apps folder; both become the plug-in's
     ''' settings (no preferred folder). Returns the symbol folder.
