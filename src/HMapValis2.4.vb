@@ -28,6 +28,7 @@ Partial Public Class HMapValis2
             Dim retValue As Boolean = True
 
             Dim PKode As String = GisDbDataRow("CODE").ToString
+            Dim tmpPointObjID As New ObjectId
             Try
 
                 If (GisDbDataTable IsNot Nothing) AndAlso (GisDbDataTable IsNot Nothing) Then
@@ -59,6 +60,7 @@ Partial Public Class HMapValis2
                             If (BlkIDCol IsNot Nothing) AndAlso ((BlkIDCol.Count > 0)) Then
                                 For Each tmpBlkID As Teigha.DatabaseServices.ObjectId In BlkIDCol
                                     Dim tmpPointObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(tmpBlkID, OpenMode.ForWrite)
+                                    tmpPointObjID = tmpBlkID
 
                                     ' Each entity returned by createCadEnt gets the EED, not just
                                     ' the first. That way every piece can be matched back to this
@@ -91,7 +93,6 @@ Partial Public Class HMapValis2
 
                         Dim AcadDBCurrLayer As Teigha.DatabaseServices.ObjectId = DestSpace.Database.Clayer
                         Dim ScaleVec As New Teigha.Geometry.Scale3d(1.0)
-                        Dim tmpPointObjID As New ObjectId
                         'allfällig benötigte Texte erstellen
                         If (Mode And 1) = 1 AndAlso (Not IsDBNull(GisDbDataRow("NR"))) Then
                             Dim tmpPointObj As Teigha.DatabaseServices.BlockReference = TrAct.GetObject(tmpPointObjID, OpenMode.ForWrite)
@@ -351,6 +352,16 @@ Partial Public Class HMapValis2
                     myCmdParams.Add(New HMapValisDbConnector.TORTERIOOraDefs.TORTERIOOraParameter("PARAM_SDO", test))
 
                     retValue = HMapValisDbConnector.TORTERIOOracleConnect.saveGeom2(ValisDbConnect.getDbConn(ResetConnection, outputMsgBox, outputErrMsg).OraConn, sqlInsertString, myCmdParams)
+                    ' The point's XData, from which the next save reads its ID, takes the ID that the INSERT gave
+                    ' the row (the table's highest), so that the next save updates that row.
+                    If retValue Then
+                        Dim NewID As Integer = Convert.ToInt32(ValisDbConnect.getData("SELECT MAX(ID) AS ID FROM " & GisTableName, False, False, GisTableName, False, outputMsgBox, outputErrMsg).Rows(0)("ID"))
+                        For Each AppName As String In {"ValisGisBaseData", "ValisGisBaseData_" & GisTableName}
+                            Dim EedArr() As TypedValue = Ent.GetXDataForApplication(AppName).AsArray
+                            EedArr(3) = New TypedValue(DxfCode.ExtendedDataInteger32, NewID)
+                            Ent.XData = New ResultBuffer(EedArr)
+                        Next
+                    End If
 
                 End If
 

@@ -56,7 +56,7 @@ Public Class ParcelGmlDkmTests
                 Dim atts As New Dictionary(Of String, String)
                 For Each aid As ObjectId In br.AttributeCollection
                     Dim ar As AttributeReference = tr.GetObject(aid, OpenMode.ForRead)
-                    atts(ar.Tag) = ar.TextString
+                    atts(ar.Tag) = If(ar.IsMTextAttribute, ar.MTextAttribute.Contents, ar.TextString)
                 Next
                 res.Add((br.Name, br.Layer, br.Position, atts))
             Next

@@ -175,6 +175,31 @@ Public Class PointsSymbolsTests
     End Sub
 
     <Fact>
+    Public Sub InsertAllBlocks_OnTheShippedInstallRoot_PlacesEverySymbolWithItsName()
+        Dim doc As Document = SymbolDrawing()
+        Dim old As String = Settings.TORTERIOAcadAppsPath
+        Settings.TORTERIOAcadAppsPath = SymbolLibrary.ShippedInstallRoot() & "\"
+        Dim out As New IO.StringWriter()
+        Dim oldOut As IO.TextWriter = Bricscad.EditorInput.Editor.Output
+        Bricscad.EditorInput.Editor.Output = out
+        Try
+            CommandLine.Execute(doc, "HMapReinitSymbols")
+            TestHost.Answer("*")
+            CommandLine.Execute(doc, "HMapInsertAllBlocks")
+        Finally
+            Bricscad.EditorInput.Editor.Output = oldOut
+            Settings.TORTERIOAcadAppsPath = old
+        End Try
+        Assert.DoesNotContain("Fehler bei Block", out.ToString())
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim labels As List(Of String) = TestHost.ModelSpaceIds(doc, "TEXT").Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), DBText).TextString).ToList()
+            Assert.Equal(HMapSymbols.HMapBlockInfos.Count, labels.Count)
+            Assert.Contains("TS2  ......  DKM", labels)
+            Assert.Contains("TS4  ......  DKM", labels)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DrawOrder_BringsWipeoutSymbolsToTheTop()
         Dim doc As Document = SymbolDrawing()
         Dim tree As ObjectId = InsertSymbol(doc, "BAUM", New Point3d(5, 5, 0))

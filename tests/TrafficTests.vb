@@ -335,6 +335,27 @@ Public Class TrafficTests
     End Sub
 
     <Fact>
+    Public Sub GreyColour_AShippedGreySignTurnsToColourAndBack()
+        Dim doc As Document = Start()
+        Dim carlo As String = IO.Path.Combine(SymbolLibrary.ShippedInstallRoot(), "Symbols", "HMap", "CARLO")
+        ' the sign folders as the palette's start registers them on the shipped install root
+        HMapVerkDB2.VerkehrObjFunctions.init(New Collection From {IO.Path.Combine(carlo, "CO"), IO.Path.Combine(carlo, "SW")}, FileIO.SearchOption.SearchAllSubDirectories)
+        Try
+            Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+                Dim layer As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(tr, doc.Database, "VT_VZ", 1)
+                TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), IO.Path.Combine(carlo, "SW", "VT_VZ_101_SW.dwg"), Point3d.Origin, layer, New Scale3d(1), 0, True)
+                tr.Commit()
+            End Using
+            AppGlobal.HMapVerkehr_GreyToColor()
+            Assert.Equal({"VT_VZ_101@VT_VZ"}, Blocks(doc))
+            AppGlobal.HMapVerkehr_ColorToGrey()
+            Assert.Equal({"VT_VZ_101_SW@VT_VZ"}, Blocks(doc))
+        Finally
+            HMapVerkDB2.VerkehrObjFunctions.init(New Collection From {SymDir}, FileIO.SearchOption.SearchAllSubDirectories)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SignBlocks_BackgroundGroupAndZoneEndFitTheSign()
         Dim doc As Document = Start()
         Dim sign As ObjectId = DrawMastViewSign(doc)(2)
@@ -401,17 +422,14 @@ Public Class TrafficTests
 
     Private Shared pReady2 As Boolean
 
-    ''' <summary>Start plus the symbols of road text, parking areas (vehicle, count) and a sign with DB_IDSTR.</summary>
+    ''' <summary>Start plus the symbols of road text, parking areas (the shipped vehicles, count) and a sign with DB_IDSTR.</summary>
     Private Shared Function Start2() As Document
         Dim doc As Document = Start()
         Dim st As Global.TORTERIO.HMap.My.MySettings = Global.TORTERIO.HMap.My.MySettings.Default
-        st.HMapVerkVerkehrFzgTopView_Directory = IO.Path.Combine(SymDir, "Fzg")
+        st.HMapVerkVerkehrFzgTopView_Directory = IO.Path.Combine(SymbolLibrary.ShippedInstallRoot(), "Symbols", "HMap", "Fahrzeuge", "ViewTOP")
         AppGlobal.HMapMainUI.COMB_Verkehr_BodenMarkierungen_ParkplatzLinien_Typ.Text = "Parken"
         If pReady2 Then Return doc
-        IO.Directory.CreateDirectory(st.HMapVerkVerkehrFzgTopView_Directory)
         SymbolOf(IO.Path.Combine(SymDir, "VT_BM_TEXT.dwg"), AttDef("TEXTSPLIT"), AttDef("TEXTSPLITROTATE"))
-        ' the code upper-cases the vehicle names, as the Windows file system allows
-        SymbolOf(IO.Path.Combine(st.HMapVerkVerkehrFzgTopView_Directory, "PKW.DWG"), Pline(-1, -2, 1, -2, 1, 2))
         SymbolOf(IO.Path.Combine(SymDir, "FzgAnzahl.dwg"), AttDef("ZAHL"))
         Symbol("VT_VZ_205", 0.5, "DB_ID", "DB_IDSTR", "MASTSICHT_ID", "MAST_ID", "$BlInsLine_MAST;1", "$BlInsLine_MASTSICHT;1")
         pReady2 = True
@@ -487,19 +505,23 @@ Public Class TrafficTests
     End Sub
 
     <Fact>
-    Public Sub ParkCounts_FindAreasByLayer_ThenCountTheVehiclesPerRegion()
+    Public Sub ParkCounts_FindAreasByLayer_ThenCountTheVehiclesOfAKategoriePerRegion()
         Dim doc As Document = Start2()
-        ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
+        Dim ids As ObjectId() = ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
         TestHost.Answer("PKW")
         HMapLoad.HMapCommands.HMapVerkehr_findParkFlaechen()
         ' all boundaries more than 4.2 m apart: stalls 2.5 m wide, one vehicle in each
         Assert.Equal(8, Blocks(doc).Where(Function(x) x.StartsWith("PKW@")).Count)
         Dim count As ObjectId = TestHost.ModelSpaceIds(doc, "INSERT")(Blocks(doc).FindIndex(Function(x) x.StartsWith("FzgAnzahl@")))
         Assert.Equal("8", SymbolLibrary.Att(doc, count, "ZAHL"))
+        ' Kategorie K set in the property grid goes to the area's vehicles (layer HMapVerk_ParkPlatzFzgK)
+        doc.Editor.SetImpliedSelection({ids(0)})
+        CType(HMapSelection.PGSelectedObjects(0), HMapObjects.HMapVerkParkplatzFlaeche).TypePlatzKAT = "K"
+        HMapSelection.PGPropertyValueChanged(AppGlobal.HMapMainUI.PG_HMapMain)
 
         Dim region As Polyline = Pline(0, 0, 10, 0, 10, 5, 0, 5)
         region.Closed = True
-        SymbolOf(IO.Path.Combine(SymDir, "ZAEHLER.dwg"), region, AttDef("N=COUNT;HMapVerk_ParkPlatzFzg;", "Anzahl: "))
+        SymbolOf(IO.Path.Combine(SymDir, "ZAEHLER.dwg"), region, AttDef("N=COUNT;HMapVerk_ParkPlatzFzg*;KATEGORIE;KATEGORIE;K", "Anzahl: "))
         Dim counter As ObjectId
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             counter = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), IO.Path.Combine(SymDir, "ZAEHLER.dwg"), Point3d.Origin, doc.Database.Clayer, New Scale3d(1), 0, True)
@@ -507,7 +529,7 @@ Public Class TrafficTests
         End Using
         TestHost.Answer(New ObjectId() {counter}, "")
         HMapLoad.HMapCommands.HMapVerkehr_ParkflaechenAnzahlPerRegion()
-        Assert.Equal("Anzahl: 4", SymbolLibrary.Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg;"))
+        Assert.Equal("Anzahl: 4", SymbolLibrary.Att(doc, counter, "N=COUNT;HMapVerk_ParkPlatzFzg*;KATEGORIE;KATEGORIE;K"))
     End Sub
 
     <Fact>

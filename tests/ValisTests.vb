@@ -253,12 +253,12 @@ Public Class ValisTests
     <Fact>
     Public Sub DispRepRegen_DrawsTheSymbolOfAQueriedPoint()
         Dim doc As Document = ValisDrawing()
-        ' The shipped environment holds the symbol of point code 12; mode 4 shows the symbol.
+        ' The shipped environment holds the symbol and the type of point code 12; mode 7 shows the symbol, number and height.
         S.VALIS_EnvironmentFile = ShippedEnvironment()
         ' As at a start with the setting made: the environment and its form are set up anew, which reads the tables.
         ValisEnvironmentContent.pValisEnvContent = Nothing
         ValisEnvironmentContent.pValisEnvForm = Nothing
-        Sql("UPDATE V_1_PUNKT SET ""MODE"" = :p0 WHERE ID = :p1", 4, 9001L)
+        Sql("UPDATE V_1_PUNKT SET ""MODE"" = :p0 WHERE ID = :p1", 7, 9001L)
         TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
         Click("CMD_Query_FromDbWINDOW_Click")
         Click("CMD_DispRepItems_Regen_Click")
@@ -266,6 +266,9 @@ Public Class ValisTests
             Dim reps As List(Of Entity) = TestHost.ModelSpaceIds(doc).Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity)).Where(Function(b) b.GetXDataForApplication("ValisDispRep") IsNot Nothing).ToList
             Assert.Equal(New Point3d(100, 100, 0), reps.OfType(Of BlockReference).Single.Position)
             Assert.Equal(9001, CInt(reps.OfType(Of BlockReference).Single.GetXDataForApplication("ValisDispRep").AsArray(3).Value))
+            ' Number and height are attributes of the symbol.
+            Dim atts = reps.OfType(Of BlockReference).Single.AttributeCollection.Cast(Of ObjectId).Select(Function(a) CType(tr.GetObject(a, OpenMode.ForRead), AttributeReference))
+            Assert.Equal({"NR N9001", "HOEHE 7.5"}, atts.Select(Function(a) a.Tag & " " & a.TextString).ToArray)
             ' The line (code 3 of the shipped line table) gets its representation too.
             Assert.Equal(9011, CInt(reps.Single(Function(e) Not TypeOf e Is BlockReference).GetXDataForApplication("ValisDispRep").AsArray(3).Value))
         End Using
@@ -410,11 +413,18 @@ Public Class ValisTests
             {Nothing, New System.Windows.Forms.PropertyValueChangedEventArgs(New ChangedGridItem("TEXT", "E Neu"), "Beschriftung A")})
         TestHost.Answer(New Point3d(400, 400, 0))
         CreateWithForm("CMD_EditAndCreate_PointCreate_Click", "CreationType", 1, "Code", 12)
+        Dim pnt As ObjectId = Flagged(doc, "ValisGisBaseData_V_1_PUNKT").Intersect(Flagged(doc, "ValisGisBaseChangedFlag")).Single
 
         Click("CMD_Save_SaveChangedItems_Click")
         Assert.Equal("E Neu", Sql("SELECT TEXT FROM V_1_BESCH WHERE ID = :p0", 9021L))
         Assert.Equal("12", Sql("SELECT CODE FROM V_1_PUNKT WHERE X = :p0 AND Y = :p1 AND ID > :p2", 400.0, 400.0, 9002L))
         Assert.Empty(Flagged(doc, "ValisGisBaseChangedFlag"))
+        ' The saved point moved and saved again: its one row moves along.
+        TestHost.Answer(pnt, New Point3d(450, 420, 0))
+        Click("CMD_EditAndCreate_PointMove_Click")
+        Click("CMD_Save_SaveChangedItems_Click")
+        Assert.Equal(1L, CLng(Sql("SELECT COUNT(*) FROM V_1_PUNKT WHERE ID > :p0", 9002L)))
+        Assert.Equal(1L, CLng(Sql("SELECT COUNT(*) FROM V_1_PUNKT WHERE X = :p0 AND Y = :p1 AND ID > :p2", 450.0, 420.0, 9002L)))
     End Sub
 
 End Class

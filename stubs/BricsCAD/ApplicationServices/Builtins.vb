@@ -417,6 +417,7 @@ Namespace Bricscad.ApplicationServices
                                 Dim value As String = ar.TextString
                                 ar.SetAttributeFromBlock(ad, br.BlockTransform)
                                 ar.TextString = value
+                                ar.UpdateMTextAttribute()
                                 old.Remove(ad.Tag)
                             Else
                                 ar = New AttributeReference()
