@@ -284,7 +284,7 @@ Public Class AcadDocHandler
             Catch ex As System.Exception
                 TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Error getting pickfirst-selectionset", "TORTERIO.HMap.AcadDocHandler.pAcadDocED_TORTERIO.SelectionChanged", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 pAcadDocED_TORTERIO.AcadDocED.WriteMessage(vbCrLf & "Fehler bei Objektauswertung" & vbCrLf)
-                pHMapSelectedObjects.myFinalize()
+                If pHMapSelectedObjects IsNot Nothing Then pHMapSelectedObjects.myFinalize()
                 pHMapSelectedObjects = Nothing
                 TORTERIOAcConn.AcSendCommandPrompt()
             Finally
@@ -309,7 +309,7 @@ Public Class AcadDocHandler
                         HMapObjects.ProfileInactiveWarning_SendNow()
                     Catch ex As System.Exception
                         TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Auswertung PickFirstSelectionSet", "TORTERIO.HMap.AcadDocHandler.pAcad_SelectionChanged", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.ErrorLog, False, Nothing)
-                        pHMapSelectedObjects.myFinalize()
+                        If pHMapSelectedObjects IsNot Nothing Then pHMapSelectedObjects.myFinalize()
                         pHMapSelectedObjects = Nothing
                     Finally
                         If acTrans IsNot Nothing Then
@@ -555,6 +555,7 @@ AnklickenObjFehlgeschlagen:
                     Next
 
                     Dim acTrans As Transaction = DBObj.Database.TransactionManager.StartTransaction()
+                    Try
                     Dim TypeValueCode_Out(0) As Short
                     Dim TypeValueValue_Out(0) As Object
                     Dim acEntObj As DBObject = TORTERIOAcTools.getObjectByObjectID(acTrans, DBObj.ObjectId, OpenMode.ForWrite)
@@ -571,6 +572,10 @@ AnklickenObjFehlgeschlagen:
                         End Try
                     Next
                     If acTrans IsNot Nothing Then acTrans.Commit() : acTrans.Dispose() : acTrans = Nothing
+                    Finally
+                        If acTrans IsNot Nothing Then acTrans.Dispose() : acTrans = Nothing
+                        EnableEvents = EnableEventsOld
+                    End Try
                 End If
             End If
             EnableEvents = EnableEventsOld
