@@ -59,6 +59,7 @@ Partial Public Class AppGlobal
             aDocLock = aDoc.LockDocument
             aTransact = aDoc.Database.TransactionManager.StartTransaction
             AcadDocHandler.EnableEvents = False
+            Dim aDoCommit As Boolean = True
 
 
             ' Profil selektieren
@@ -91,6 +92,7 @@ Partial Public Class AppGlobal
                                     ' point 35.0 from the axis start with an entered station of
                                     ' 1200 gives an offset of 1200 - 35.0 = 1165.
                                     aMapProfile.StationBaseOffset = -aNearDist + aStaRes.Value
+                                    aDoCommit = False
                                     ' jetzt das Profil neu zeichnen und speichern
                                     If aMapProfile.saveCacheData(aTransact, aDoc) Then
                                         aTransact.Commit()
@@ -114,8 +116,9 @@ Partial Public Class AppGlobal
                 ' kein updatebares Profil
                 TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("gewähltes Objekt ist kein updatebares Profil", "TORTERIO.HMap.AppGlobal.setProfileBaseStationOffset")
             End If
-            aTransact.Commit()
+            If aDoCommit Then aTransact.Commit()
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Setzen des Stationsbasiswertes", "TORTERIO.HMap.AppGlobal.setProfileBaseStationOffset", ex)
 
         Finally
             If Not aTransact Is Nothing Then
@@ -201,7 +204,8 @@ Partial Public Class AppGlobal
                                             ' Neue Stationsinformationen abspeichern  in FDB und in Distanz-Cachewert von Achse speichern
                                             setProfileMultipleStations_saveStationInfosToEED(aAchseCurve, aStaInfos)
                                             ' jeweiligen Punkt markieren und Stationierungsinfo am Punkt dazuschreiben
-                                            setProfileMultipleStations_drawStationInfos(aTransact, aAchseCurve)
+                                            Dim aNewPnt As Point3d = aAchseCurve.GetPointAtDist(aNewPntDist)
+                                            setProfileMultipleStations_drawStationInfo(aTransact, TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(aTransact, aAchseCurve.Database, OpenMode.ForWrite), aNewPnt, TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.CurvePointAngle(aAchseCurve, aNewPnt), aStaVal.ToString)
                                         Catch ex As Exception
                                             TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("Punkt besteht bereits")
                                         End Try
@@ -305,6 +309,7 @@ Partial Public Class AppGlobal
             aDbTxt.Height = 2 * HMapDWGMassstab / 1000
             aDbTxt.TextString = Str
             ModSp.AppendEntity(aDbTxt)
+            TrAct.AddNewlyCreatedDBObject(aDbTxt, True)
             aDbTxt.Draw()
             aRetVal = True
         Catch ex As Exception
@@ -491,6 +496,7 @@ Partial Public Class AppGlobal
                 If Not aTransact Is Nothing AndAlso aTransact.TransactionManager.NumberOfActiveTransactions > 0 Then aTransact.Commit()
             End If
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Zuweisung der Vermessungspunkte", "TORTERIO.HMap.AppGlobal.reselectProfileBaseBlocks", ex)
 
         Finally
             If Not aTransact Is Nothing Then
@@ -613,6 +619,7 @@ Partial Public Class AppGlobal
             ' Profil selektieren
             While True
                 ' Each picked profile is updated and committed in its own transaction.
+                If Not aTransact Is Nothing Then aTransact.Dispose()
                 aTransact = aDoc.Database.TransactionManager.StartTransaction
                 Dim aProfileEntID = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.selectSingleCurve_asID(aTransact, aDoc, vbCr & "Profil wählen: ")
 
