@@ -27,6 +27,7 @@ Partial Public Class AppGlobal
             Do
                 ' Each pick gets its own transaction and its own commit. A profile that was
                 ' already changed stays changed even if a later pick fails or is cancelled.
+                If trans IsNot Nothing Then trans.Dispose()
                 trans = ddoc.Database.TransactionManager.StartTransaction
                 Dim obj As DBObject = selectSingleCurve(trans, ddoc, vbCr & "Profil wählen: ", OpenMode.ForRead, False)
 
@@ -118,6 +119,8 @@ Partial Public Class AppGlobal
                 End If
             End If
         Catch ex As Exception
+            MessageAdd("Unbekanter Fehler aufgetreten",
+                       "TORTERIO.HMap.AppGlobal.moveProfile", ex)
         Finally
             If trans IsNot Nothing Then
                 trans.Dispose()
@@ -229,6 +232,8 @@ Partial Public Class AppGlobal
             End If
 
         Catch ex As Exception
+            MessageAdd("Unbekanter Fehler aufgetreten",
+                       "TORTERIO.HMap.AppGlobal.exportProfileToAscii", ex)
         Finally
             If trans IsNot Nothing Then
                 trans.Dispose()
@@ -429,7 +434,7 @@ Partial Public Class AppGlobal
             ' changes of both.
             trans.Commit()
         Catch ex As Exception
-            ' Unlike the other commands here, this one reports the exception.
+            ' This command reports the exception.
             MessageAdd("Unbekanter Fehler aufgetreten",
                        "TORTERIO.HMap.HMapLoad.HMapCommands.HMapDkmAttVisible", ex)
         Finally
