@@ -114,6 +114,7 @@ Partial Public Class AppGlobal
                 tr = Nothing
             End While
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Zuweisung: " & ex.Message, "TORTERIO.HMap.AppGlobal.zuweisenVerkehr_VZMastBetrachtung", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.unknown, False, Nothing)
 
         Finally
             ' Transactions left uncommitted by an early exit or an exception are disposed here,
@@ -199,6 +200,7 @@ Partial Public Class AppGlobal
                 tr.Commit()
             End If
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Aktualisierung der Verweis-Linien: " & ex.Message, "TORTERIO.HMap.AppGlobal.zuweisenVerkehr_VerweisLinieDraw", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.unknown, False, Nothing)
 
         Finally
             If tr IsNot Nothing Then
@@ -306,6 +308,7 @@ Partial Public Class AppGlobal
                 tr = Nothing
             End While
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Einsetzen des Gruppierungs-Blocks: " & ex.Message, "TORTERIO.HMap.AppGlobal.drawVzGroupBlock", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.unknown, False, Nothing)
 
         Finally
             If tr IsNot Nothing Then
@@ -409,6 +412,7 @@ Partial Public Class AppGlobal
                 tr.Commit()
             End If
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Erstellen der Parkplatzfläche: " & ex.Message, "TORTERIO.HMap.AppGlobal.addVerkehrObj_ParkplatzFlaeche", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.unknown, False, Nothing)
 
         Finally
             If tr IsNot Nothing Then
