@@ -42,6 +42,7 @@ Partial Public Class AppGlobal
                 TrMyTransaction.Commit()
             End If
         Catch ex As System.Exception
+            TORTERIOTools.TORTERIOMessaging.MessageAdd("Unbekannter Fehler aufgetreten", "TORTERIO.HMap.AppGlobal.HMapDrawFuncDropped", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Fehler, False, Nothing)
         Finally
             ' Separate Try blocks make sure a failing transaction Dispose does not prevent the
             ' document lock from being released. The transaction is always closed before the lock
