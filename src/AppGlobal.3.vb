@@ -153,6 +153,8 @@ Partial Public Class AppGlobal
                                                   "TORTERIO.HMap.AppGlobal.insertTemplate", Nothing, TORTERIOMessaging.MsgTypes.All, False, Nothing)
             End If
         Catch ex As Exception
+            TORTERIOMessaging.MessageAdd("Einfügen der Vorlage wegen Fehler abgebrochen", _
+                                    "TORTERIO.HMap.AppGlobal.insertTemplate", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
         Finally
             If Not mActTrans Is Nothing Then
                 mActTrans.Dispose() : mActTrans = Nothing
@@ -206,6 +208,8 @@ Partial Public Class AppGlobal
             mActTrans.Commit()
 
         Catch ex As Exception
+            TORTERIOMessaging.MessageAdd("Rastern der Geometrien wegen Fehler abgebrochen", _
+                                    "TORTERIO.HMap.AppGlobal.rasterGeom", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
         Finally
             If Not mActTrans Is Nothing Then
                 mActTrans.Dispose() : mActTrans = Nothing
@@ -268,6 +272,8 @@ Partial Public Class AppGlobal
                     mDoRefresh = True
 
                 Catch ex As Exception
+                    TORTERIOMessaging.MessageAdd("Erzeugen der Punkte aus HMap-Symbolen wegen Fehler abgebrochen", _
+                                            "TORTERIO.HMap.AppGlobal.createPointsFromHMapSymbols", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 Finally
                     If Not mActTrans Is Nothing Then
                         mActTrans.Dispose() : mActTrans = Nothing
