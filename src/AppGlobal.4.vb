@@ -207,7 +207,7 @@ Partial Public Class AppGlobal
                                                             ' With a distance of 0, only blocks that lie exactly
                                                             ' on the curve in plan are numbered.
                                                             If dist2Poly <= maxDistPoints Then
-                                                                Dim pntVal As Double = curveSel.GetParameterAtPoint(curveProj.GetClosestPointTo(bPoint, False))
+                                                                Dim pntVal As Double = curveProj.GetParameterAtPoint(curveProj.GetClosestPointTo(bPoint, False))
 
                                                                 ' Two points can project to the same curve
                                                                 ' parameter. The key is nudged by 0.0001 until it is
@@ -417,7 +417,9 @@ Partial Public Class AppGlobal
                                             End If
 
                                         Catch ex As Exception
-
+                                            TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler beim Verschieben eines Höhenblocks",
+                                                                              ex,
+                                                                              TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgUserError)
                                         End Try
 
                                     End If
@@ -706,7 +708,9 @@ Partial Public Class AppGlobal
                                                 End If
                                             End If
                                         Catch ex As Exception
-
+                                            TORTERIOTools.TORTERIOMessaging.MessageAdd("Höhe kann dem Zielblock nicht zugewiesen werden",
+                                                                             "TORTERIO.HMap.AppGlobal.interpolatePoints",
+                                                                             ex)
                                         End Try
                                     End If
                                 End If
