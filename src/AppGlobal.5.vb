@@ -91,7 +91,7 @@ Partial Public Class AppGlobal
                                 'Punkte stimmen überein
                             Else
                                 'Punktnummer bereits vorhanen
-                                If doubelePnrList.IndexOf("," & HMapBlockObj.PNrFull & ",") < 0 Then doubelePnrList = HMapBlockObj.PNrFull & "," & doubelePnrList
+                                If ("," & doubelePnrList).IndexOf("," & HMapBlockObj.PNrFull & ",") < 0 Then doubelePnrList = HMapBlockObj.PNrFull & "," & doubelePnrList
                             End If
                         Else
                             retSortList.Add("TORTERIOKey_" & HMapBlockObj.PNrSortStr, HMapBlockObj)
