@@ -179,7 +179,7 @@ Partial Public Class AppGlobal
 
                                         TrAct1618.Commit()
                                     Catch ex6 As Exception
-
+                                        TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Einfügen der Laufmaßsymbole", "TORTERIO.HMap.AppGlobal.createBemLaufmass", ex6, TORTERIOTools.TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
                                     Finally
                                         If Not TrAct1618 Is Nothing Then
                                             TrAct1618.Dispose()
@@ -203,7 +203,8 @@ Partial Public Class AppGlobal
                                 Exit Do
                             End If
                         Catch ex3 As Exception
-                            ' Any error inside one iteration ends the loop without a message.
+                            ' Any error inside one iteration is reported and ends the loop.
+                            TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Laufmaßerzeugung", "TORTERIO.HMap.AppGlobal.createBemLaufmass", ex3, TORTERIOTools.TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
                             Exit Do
                         End Try
                     Loop
