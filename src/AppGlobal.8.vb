@@ -135,7 +135,7 @@ Partial Public Class AppGlobal
                                 If DimCreated Then
                                     ' False makes the dimension measure the Y ordinate, which is
                                     ' the axis along the picked direction.
-                                    tmpDimOrd = New OrdinateDimension(False, SourcePt, SourcePt, "", LaufMassStyleID)
+                                    tmpDimOrd = New OrdinateDimension(False, SourcePt.TransformBy(transMatrix.Inverse()), SourcePt.TransformBy(transMatrix.Inverse()), "", LaufMassStyleID)
 
                                     If tmpDimOrd IsNot Nothing Then
                                         ' TransformBy runs before Origin and TextPosition are set
