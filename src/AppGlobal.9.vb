@@ -211,7 +211,7 @@ Partial Public Class AppGlobal
                                                         'allow tolerance in case of more than one point of elevation has the same distance (startpoint and birthpoint)
                                                         If dist = 0 AndAlso _
                                                             If(Not pLine.Closed, pLine.StartPoint.DistanceTo(pLine.EndPoint) < 0.0001, True) Then
-                                                            pntList.Add(New PntDist(ph_line.X, ph_line.Y, ph_blk.Z, pLine.GetDistanceAtParameter(pLine.EndParam)))
+                                                            pntList.Add(New PntDist(ph_line.X, ph_line.Y, ph_blk.Z, objPoly_Length))
                                                         End If
 
 
@@ -475,7 +475,7 @@ Partial Public Class AppGlobal
                 End If
             Else
 
-                If Not path Is Nothing AndAlso path.Length > 0 Then
+                If path Is Nothing OrElse path.Length = 0 Then
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("Zeichnung muss einen gültigen Namen haben (Speichern unter...)", True, False, True)
                 Else
                     TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("DGM-Funktionen nicht aktiv, Abbruch", True, False, True)
@@ -697,7 +697,7 @@ Partial Public Class AppGlobal
 
 
         Catch ex As Exception
-            'do nothing
+            TORTERIOMessaging.MessageAdd2("Fehler beim Erstellen des Profils", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
 
         Finally
 
