@@ -105,6 +105,7 @@ Partial Public Class AppGlobal
                     ' name. Arguments: activate the document, wrap up an inactive document, no
                     ' echo.
                     AcadDocEditor_Current.Document.SendStringToExecute("HMapCommand" & vbCr, True, True, False)
+                    ret = True
                 Else
                     MessageAdd($"Kein gültiger Befehl '{HMapFunctionName}'", "TORTERIO.HMap.AppGlobal.HMapCommandStart", Nothing, MsgTypes.AllMessages, False, Nothing)
                 End If
@@ -159,6 +160,8 @@ Partial Public Class AppGlobal
                 ' the called method throws.
                 HMapCommandAfterEnd()
             End Try
+        ElseIf pAcadSave_UndoSet Then
+            AcadDocHandler.AcadDocCOM.EndUndoMark() : pAcadSave_UndoSet = False
         End If
         Return ret
     End Function
@@ -264,6 +267,8 @@ Partial Public Class AppGlobal
             Finally
                 HMapCommandAfterEnd()
             End Try
+        ElseIf pAcadSave_UndoSet Then
+            AcadDocHandler.AcadDocCOM.EndUndoMark() : pAcadSave_UndoSet = False
         End If
         Return ret
     End Function
@@ -587,6 +592,7 @@ Partial Public Class AppGlobal
                 Dim oHMapType2Blk As Type2Block = CType(HMapSymbols.HMapBlockInfos.Item("TORTERIOKey_" & BlRefCOM.Name.ToUpper), Type2Block)
                 If oHMapType2Blk IsNot Nothing Then AcadInsertSimulatePostProcess(AcadDocHandler.AcadDoc, BlRefCOM, oHMapType2Blk, Double.MinValue, "")
             End If
+            Return True
         Catch ex As Exception
         End Try
     End Function
