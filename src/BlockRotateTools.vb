@@ -159,7 +159,8 @@ Public Class BlockRotateTools
 					' BlRot Commit
 					myT.Commit()
 
-				Catch
+				Catch ex As Exception
+					TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Drehen der Blöcke", "TORTERIO.HMap.BlockRotateTools.BlRotate", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Exception, False)
 				Finally
 					' Transaktion am Schluss Dispose
 					If Not myT Is Nothing Then
@@ -207,7 +208,7 @@ Public Class BlockRotateTools
 					CfgColl = New Collection
 					Dim singleLine As String
 					Dim allLines As String = My.Computer.FileSystem.ReadAllText(CfgFn, System.Text.Encoding.ASCII)
-					Dim Lines() As String = Split(allLines, vbCrLf)
+					Dim Lines() As String = Split(allLines.Replace(vbCrLf, vbLf), vbLf)
 					For Each singleLine In Lines
 						' Kommentare rausparsen und prüfen ob Einträge dann ungleich Blank
 						Dim linestr As String = TORTERIOTools.TORTERIOString.TORTERIO_StringPart(singleLine, 0, "'").Trim
@@ -221,6 +222,7 @@ Public Class BlockRotateTools
 					If CfgColl.Count = 0 Then CfgColl = Nothing
 
 				Catch ex As Exception
+					CfgColl = Nothing
 					TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der Konfigurationsdatei ('" & CfgFn & "')", "TORTERIO.HMap.BlockRotateTools.getCfgColl", Nothing,
 													 TORTERIOTools.TORTERIOMessaging.MsgTypes.Exception, False)
 				End Try
