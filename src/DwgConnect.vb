@@ -39,7 +39,7 @@ Public Class DwgConnect
         Dim AcadDocLock As Bricscad.ApplicationServices.DocumentLock = Nothing
         Try
             AcadDocMdiActive = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-            If AcadDocMdiActive.Database IsNot Nothing Then
+            If AcadDocMdiActive IsNot Nothing AndAlso AcadDocMdiActive.Database IsNot Nothing Then
                 ' Changing the database from outside a command needs a document lock. Finally
                 ' releases it on every path.
                 AcadDocLock = AcadDocMdiActive.LockDocument()
@@ -896,7 +896,7 @@ Public Class DwgConnect
                             If curGeomItem IsNot Nothing Then curGeomItem.addGisGeomEED(TrAct)
                         Catch ex As Exception
                             myGeomType = geomValisType.unknown
-                            TORTERIOTools.TORTERIOMessaging.MessageAdd2("Invalid value for SEGMENT_TYPE='" & segTypeList(i).ToString & "' in table '" & RowData.Table.TableName & "'")
+                            TORTERIOTools.TORTERIOMessaging.MessageAdd2("Invalid value for SEGMENT_TYPE='" & If(i <= segTypeList.GetUpperBound(0), segTypeList(i), "") & "' in table '" & RowData.Table.TableName & "'")
                         End Try
                     Next
                 Else
@@ -1132,7 +1132,7 @@ Public Class DwgConnect
                     If Me.pRowData IsNot Nothing AndAlso Me.pRowData.Table.TableName.EndsWith("_SYMBOL") Then
                         thisCode = Me.pRowData.Item("CODE").ToString
                     ElseIf Me.pRowGraphic IsNot Nothing AndAlso Me.pRowGraphic.Table.TableName.EndsWith("_SYMBOL") Then
-                        thisCode = Me.pRowData.Item("CODE").ToString
+                        thisCode = Me.pRowGraphic.Item("CODE").ToString
                     End If
                     ' The point symbol table is tried first. The symbol table is used only when no
                     ' point symbol exists for the code.
