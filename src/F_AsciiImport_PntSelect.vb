@@ -92,9 +92,8 @@ Public Class F_AsciiImport_PntSelect
 
                 Dim ts As String = My.Computer.FileSystem.ReadAllText(FullFileName).Trim
                 If ts.Trim.Length > 0 Then
-                    ' Splits only on CR+LF, so a file using bare LF line ends shows up as a single
-                    ' line.
-                    Dim tsa() As String = Split(ts, vbNewLine)
+                    ' Splits on CR+LF as well as bare LF line ends.
+                    Dim tsa() As String = Split(ts.Replace(vbCrLf, vbLf), vbLf)
                     For Each t1 As String In tsa
                         ' Whitespace-only lines are skipped, but kept lines go in untrimmed.
                         If t1.Trim.Length > 0 Then
