@@ -243,8 +243,8 @@ Public Class F_BenuetzungsArten
     Private Sub TXT_Teilungsnummer_KeyPress(ByVal sender As System.Object, _
                                             ByVal e As System.Windows.Forms.KeyPressEventArgs) _
                                             Handles TXT_Teilungsnummer.KeyPress
-        ' Typed characters other than 0 to 9 are discarded.
-        If Not "0123456789".Contains(e.KeyChar) Then
+        ' Typed characters other than 0 to 9 are discarded; Backspace still works.
+        If e.KeyChar <> ControlChars.Back AndAlso Not "0123456789".Contains(e.KeyChar) Then
             e.Handled = True
         End If
     End Sub
@@ -265,6 +265,8 @@ Public Class F_BenuetzungsArten
                     My.Settings.Save()
                     initDGVs()
             End Select
+            TXT_NutzungssymbolAUS_TextChanged(TXT_Nutzungssymbol_AUS, System.EventArgs.Empty)
+            TXT_NutzungssymbolZU_TextChanged(TXT_Nutzungssymbol_ZU, System.EventArgs.Empty)
         End If
     End Sub
 
