@@ -46,6 +46,7 @@ Public Class F_GmlToDXF
         If _FileBrowser.ShowDialog = DialogResult.OK Then
             Me.TXT_DestDxfFilename.Text = _FileBrowser.FileName
         End If
+        _FileBrowser.Dispose()
     End Sub
 
     ''' <summary>
