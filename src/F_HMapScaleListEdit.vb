@@ -160,7 +160,7 @@ Public Class F_HMapScaleListEdit
             End If
         Next
         If tScaleNamesActive.StartsWith(";") Then tScaleNamesActive = Mid(tScaleNamesActive, 2)
-        pHMapAnnoScaleNamesActive = tScaleNamesActive.Split(New Char() {";"c})
+        pHMapAnnoScaleNamesActive = tScaleNamesActive.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
     End Sub
 
     ''' <summary>
