@@ -56,7 +56,7 @@ Partial Public Class F_IDtoNameSelect
                     ' Cancel, pass the UI type editor the original value (value).
                     Dim dr As DialogResult = AppForm.ShowDialog()
                     ' The base editor returns the value unchanged, so Cancel keeps the old entry.
-                    If dr <> DialogResult.OK Then
+                    If dr <> DialogResult.OK OrElse AppForm.DGV_Values.SelectedRows.Count = 0 Then
                         RetVal = MyBase.EditValue(context, provider, value)
                     Else
                         Dim dgvr As DataGridViewRow = AppForm.DGV_Values.SelectedRows(0)
@@ -66,12 +66,14 @@ Partial Public Class F_IDtoNameSelect
                     End If
                 Else
                     TORTERIOTools.TORTERIOMessaging.MessageAdd2("Keine Datenquelle für '" & propName & "'")
+                    RetVal = value
                 End If
             Else
                 MsgBox("Fehler beim Öffnen des Editors (Neustart scheint erforderlich)")
                 RetVal = MyBase.EditValue(context, provider, value)
             End If
 
+            If AppForm IsNot Nothing Then AppForm.Dispose()
             Return RetVal
         End Function
         ''' <summary>
