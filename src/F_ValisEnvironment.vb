@@ -106,7 +106,7 @@ Public Class F_ValisEnvironment
         Catch ex As Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler beim Einstellen des Pfads zu PLA-Dateien.", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
         End Try
-        If MsgFrom > TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgFrom, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
+        If MsgFrom < TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgFrom, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
     End Sub
 
     ''' <summary>Handler, falls sich Weg zum PLA-Verzeichnis ändert</summary>
@@ -165,7 +165,7 @@ Public Class F_ValisEnvironment
         Catch ex As Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler beim Einlesen der ENV-Datei.", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
         End Try
-        If MsgFrom > TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgFrom, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
+        If MsgFrom < TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgFrom, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
     End Sub
 
     ''' <summary>Handler, falls Auswahl in Tree geändert wird</summary>
@@ -192,10 +192,16 @@ Public Class F_ValisEnvironment
             ' matches are expanded again, by EnsureVisible.
             Node.Collapse(False)
         Next
-        For Each Node As TreeNode In TREE_Environment.Nodes
-            searchTree(Node, SearchStr, HighlightColor, NeutralColor)
-        Next
+        Dim MsgFrom As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
+        Try
+            For Each Node As TreeNode In TREE_Environment.Nodes
+                searchTree(Node, SearchStr, HighlightColor, NeutralColor)
+            Next
+        Catch ex As ArgumentException
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Ungültiger Suchbegriff.", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+        End Try
         TREE_Environment.ResumeLayout()
+        If MsgFrom < TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesShow(MsgFrom, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
     End Sub
 
     ''' <summary>Effektives Suchen in einer TreeView.</summary>
