@@ -44,6 +44,9 @@ Partial Public Class HMapObjects
                 Dim DocLock As DocumentLock = Nothing
                 Dim TrAct As Transaction = Nothing
                 Dim NewObjID As ObjectId
+                Dim OldObjID As ObjectId = Me.pObjID
+                Dim OldBlock As Type2Block = pBlock
+                Dim Committed As Boolean = False
 
                 Try
                     'Dokumentsperre , um ungewollte Aktivitäten zu verhindern -> insbesondere von BricsCAD
@@ -181,6 +184,7 @@ Partial Public Class HMapObjects
                                 ' Commit happens only when saving succeeds. Otherwise Finally
                                 ' disposes the transaction and the swap is rolled back.
                                 TrAct.Commit()
+                                Committed = True
                                 ' After the commit a multiple selection is cleared. A single
                                 ' selected object stays selected.
                                 Dim SelSet As SelectionSet = AcDoc.Editor.SelectImplied.Value
@@ -199,6 +203,11 @@ Partial Public Class HMapObjects
                     ' a commit.
                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Blocktausch", "TORTERIO.HMap.HMapObjects.HMapBlock.Name", ex)
                 Finally
+                    If Not Committed AndAlso Me.pObjID <> OldObjID Then
+                        Me.pObjID = OldObjID
+                        pBlock = OldBlock
+                        Me.CacheValuesOK = False
+                    End If
                     'Sperre aufheben
                     If TrAct IsNot Nothing Then
                         TrAct.Dispose()
@@ -548,11 +557,11 @@ Partial Public Class HMapObjects
                                 Exit For
                             End If
                         Next
-                        'eins weiter
-                        Pos += 1
                     Catch ex As Exception
                         'nichts zu tun -> Wert bleibt wie gehabt und ist ungültig
                     End Try
+                    'eins weiter
+                    Pos += 1
                 Next
             End If
 
@@ -576,6 +585,7 @@ Partial Public Class HMapObjects
                                 Dim userDef As Boolean = False
                                 'sonst nur definierte Attribute , 3 & 4 = Pnr- und Höhen-Attribut, Userdef-Attribute, andere Attribute
                                 For Pos As Integer = 0 To buffer.GetLength(0) - 1
+                                    Try
                                     ' Each value is wrapped with its position in the buffer, so
                                     ' the layout written by setEEDValues must keep its order.
                                     Dim tv As New ISHXData(BlRef, Pos, buffer(Pos))
@@ -598,6 +608,10 @@ Partial Public Class HMapObjects
                                             pScale = Val(tv.ValueStr.Replace(",", "."))
                                         End If
                                     End If
+                                    Catch ex As Exception
+                                        ' A value that cannot be read or added (e.g. a duplicate
+                                        ' key) is skipped; the remaining values are still read.
+                                    End Try
 
                                 Next
                             End If
@@ -739,6 +753,7 @@ Partial Public Class HMapObjects
                 ' Setting extended data fails while the application name is unregistered. In that
                 ' case the names are registered and the write is tried once more.
                 BlRef.XData = rbNew
+                res = True
             Catch ex As Exception
                 If ex.Message.ToUpper Like "EREGAPPIDNOT*" Then
                     AcadDocHandler.RegEEDAppNames(TrAct)
@@ -746,6 +761,7 @@ Partial Public Class HMapObjects
                     'Nach Registerung neuer Versuch
                     Try
                         BlRef.XData = rbNew
+                        res = True
                     Catch exI As Exception
                         TORTERIOTools.TORTERIOMessaging.MessageAdd("Daten konnten nicht (vollständig) am Element gespeichert werden", "TORTERIO.HMap.HMapObjects.setEEDValues(1)", exI)
                     End Try
@@ -753,6 +769,7 @@ Partial Public Class HMapObjects
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("Daten konnten nicht (vollständig) am Element gespeichert werden", "TORTERIO.HMap.HMapObjects.setEEDValues(2)", ex)
                 End If
             End Try
+            rbNew.Dispose()
 
             Return res
         End Function
