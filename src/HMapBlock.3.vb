@@ -131,12 +131,14 @@ Partial Public Class HMapObjects
             ' or any other error, is only reported and the method does not throw.
             Try
                 BlRef.XData = EEDRb
+                isOk = True
             Catch ex As Exception
 
                 If ex.Message.ToUpper Like "EREGAPPIDNOT*" Then
                     Call AcadDocHandler.RegEEDAppNames(TrAct)
                     Try
                         BlRef.XData = EEDRb
+                        isOk = True
 
                     Catch ex2 As Exception
                         TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Daten konnten nicht (vollständig) am Element gespeichert werden", "TORTERIO.HMap.HMapObjects.setEEDValues(1)", ex2, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
@@ -147,6 +149,7 @@ Partial Public Class HMapObjects
                 End If
 
             End Try
+            EEDRb.Dispose()
             Return isOk
 
         End Function
@@ -416,6 +419,7 @@ Partial Public Class HMapObjects
                 End If
 
 
+                Return True
             Catch ex As Exception
 
             End Try
