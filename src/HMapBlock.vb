@@ -264,6 +264,7 @@ Partial Public Class HMapObjects
                                         End If
                                     Next
                                 Catch ex2 As System.Exception
+                                    Throw
                                 End Try
                             ElseIf Not aktPt.XData Is Nothing Then
                                 ' Blocks without configured properties still read their extended
@@ -502,7 +503,7 @@ Partial Public Class HMapObjects
         Public ReadOnly Property SymbolGroupName As String
             Get
                 If CacheValuesOK Then
-                    SymbolGroupName = IIf(Not pGroup Is Nothing, pGroup.GroupName, "").ToString
+                    SymbolGroupName = If(Not pGroup Is Nothing, pGroup.GroupName, "").ToString
                 Else
                     Throw New System.Exception("ElementData not cached")
                 End If
