@@ -480,6 +480,7 @@ Partial Public Class HMapClassesAG
                         AcDocument.Editor.SetImpliedSelection(ary)
                     End If
                     AcDocument.Editor.UpdateScreen()
+                    OK = True
 
                 End If
 
@@ -501,6 +502,7 @@ Partial Public Class HMapClassesAG
                 Call saveAsDefaults()
             End If
 
+            Return OK
         End Function
         ''' <summary>
         ''' Stores the filter entries as defaults. Errors go to the message list instead of being
