@@ -98,9 +98,8 @@ Partial Public Class HMapClassesAG
                                 ' the current rotation. Example: current 0.5236 rad (30°) plus 15°
                                 ' gives 0.7854 rad (45°).
                                 newRotateAngle = AcBRef.Rotation + pRotAngleDeg / 180 * Math.PI
-                                ' rotateAngleDiff is used only by the "AttOnly" case. In relative
-                                ' mode it equals pRotAngleDeg in radians, and in absolute mode it
-                                ' is the target minus the current rotation.
+                                ' rotateAngleDiff is used only by the "AttOnly" case in relative
+                                ' mode, where it equals pRotAngleDeg in radians.
                                 rotateAngleDiff = newRotateAngle - AcBRef.Rotation
                             Else
                                 ' Absolute mode ignores the current rotation. Example: 90° becomes
@@ -121,15 +120,20 @@ Partial Public Class HMapClassesAG
                                     'nur Attribute
                                     If Not AcBRef.AttributeCollection Is Nothing AndAlso AcBRef.AttributeCollection.Count > 0 Then
                                         ' Rotates the attributes about the insertion point and
-                                        ' block normal by the difference only, so they end at the
-                                        ' target angle while the block keeps its own rotation.
-                                        ' Example: block at 10°, absolute target 90° gives a
-                                        ' difference of 80°.
+                                        ' block normal while the block keeps its own rotation.
+                                        ' Relative mode turns them by the difference; absolute
+                                        ' mode turns each attribute from its own rotation to the
+                                        ' target angle. Example: attribute at 10°, absolute target
+                                        ' 90° gives a turn of 80°.
                                         Dim curAttMtrx As Matrix3d = CType(Matrix3d.Rotation(rotateAngleDiff, AcBRef.Normal, AcBRef.Position), Matrix3d)
                                         For Each eidsAtt As ObjectId In AcBRef.AttributeCollection
                                             If eidsAtt.IsValid AndAlso Not eidsAtt.IsErased Then
                                                 Dim acAttRef As AttributeReference = AcTrans.GetObject(eidsAtt, OpenMode.ForWrite)
-                                                acAttRef.TransformBy(curAttMtrx)
+                                                If pRotAngleIsRelative = True Then
+                                                    acAttRef.TransformBy(curAttMtrx)
+                                                Else
+                                                    acAttRef.TransformBy(Matrix3d.Rotation(newRotateAngle - acAttRef.Rotation, AcBRef.Normal, AcBRef.Position))
+                                                End If
                                             End If
                                         Next
                                     End If
