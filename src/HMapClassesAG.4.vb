@@ -392,8 +392,8 @@ Partial Public Class HMapClassesAG
                         pnrDoublesText &= vbCrLf & tmpEntry.Key & " / " & tmpEntry.Value.ToString
                         pnrDoublesCount += 1
                         ' The count rises before this test, so the message lists at most 11
-                        ' numbers, followed by the marker line.
-                        If pnrDoublesCount > 10 Then
+                        ' numbers, followed by the marker line when more numbers remain.
+                        If pnrDoublesCount > 10 AndAlso pnrDoublesCount < tmpPnrDoubles.Count Then
                             pnrDoublesText &= vbCrLf & "...und weitere..."
                             Exit For
                         End If
