@@ -618,7 +618,7 @@ Partial Public Class HMapClassesAG
                                 y += 1
                             Next
 
-                            With mySheet.Cells(yData, colPntY, y, colPntY)
+                            With mySheet.Cells(yData, Math.Min(colPntX, colPntY), y, Math.Max(colPntX, colPntY))
                                 ' The format is "0." followed by one zero per rounding digit, so 3
                                 ' digits gives "0.000".
                                 .Style.Numberformat.Format = "0." & Space(pCoordRound).Replace(" ", "0")
@@ -633,6 +633,10 @@ Partial Public Class HMapClassesAG
                             pak = Nothing
                         Catch ex As Exception
                             TORTERIOMessaging.MessageAdd2("Fehler beim Anlegen/Schreiben der XLSX-Datei ('" & acadDateiName & "')", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                            If pak IsNot Nothing Then
+                                pak.Dispose()
+                                pak = Nothing
+                            End If
                             blnOK = False
                         End Try
                     Else
