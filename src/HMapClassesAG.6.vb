@@ -322,8 +322,8 @@ Partial Public Class HMapClassesAG
             ' counterError and does not stop the others or the commit.
             For Each oId As ObjectId In objectIDs
               If oId.ObjectClass.DxfName = "TEXT" Then
-                Dim t As DBText = CType(acTransact.GetObject(oId, OpenMode.ForWrite), DBText)
                 Try
+                  Dim t As DBText = CType(acTransact.GetObject(oId, OpenMode.ForWrite), DBText)
                   ' Relative multiplies the current height, absolute replaces it. With a factor of
                   ' 1.5, a height of 2.5 becomes 3.75 when relative and 1.5 when absolute.
                   If pScaleFactorIsRelative Then
@@ -336,8 +336,8 @@ Partial Public Class HMapClassesAG
                   counterError += 1
                 End Try
               ElseIf oId.ObjectClass.DxfName = "MTEXT" Then
-                Dim t As MText = CType(acTransact.GetObject(oId, OpenMode.ForWrite), MText)
                 Try
+                  Dim t As MText = CType(acTransact.GetObject(oId, OpenMode.ForWrite), MText)
                   If pScaleFactorIsRelative Then
                     t.TextHeight = t.TextHeight * pScaleFactor
                   Else
