@@ -70,8 +70,8 @@ Public Class HMapFunctionsOLD
                                 Else
                                     hmap_element_flag = False
                                 End If
+                                Exit For
                             End If
-                            Exit For
                         Next
                     End If
 
