@@ -350,6 +350,11 @@ Public Class HMapLoad
                 pHMapPaletteSet = Nothing
             End If
 
+            If Not pHMapDrawUI Is Nothing Then
+                If Not pHMapDrawUI.IsDisposed Then pHMapDrawUI.Dispose()
+                pHMapDrawUI = Nothing
+            End If
+
             If Not pHMapDevEnvUI Is Nothing AndAlso Not pHMapDevEnvUI.IsDisposed Then
                 pHMapDevEnvUI.myFinalize()
                 pHMapDevEnvUI = Nothing
@@ -477,8 +482,9 @@ Public Class HMapLoad
                     End If
 
                 End If
-            Catch
-
+            Catch ex As System.Exception
+                TORTERIOMessaging.MessageAdd2("Unbekannter Fehler", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+                TORTERIOAcConn.AcSendMessage("Fehler: " & ex.Message, True, False, True)
             Finally
                 If Not TrActive Is Nothing Then
                     TrActive.Dispose()
@@ -529,8 +535,9 @@ Public Class HMapLoad
                     End If
 
                 End If
-            Catch
-
+            Catch ex As System.Exception
+                TORTERIOMessaging.MessageAdd2("Unbekannter Fehler", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+                TORTERIOAcConn.AcSendMessage("Fehler: " & ex.Message, True, False, True)
             Finally
                 If Not TrActive Is Nothing Then
                     TrActive.Dispose()
@@ -826,7 +833,9 @@ Public Class HMapLoad
 
                 TORTERIOAcBPoly.createBPoly(currentDoc)
 
-            Catch
+            Catch ex As System.Exception
+                TORTERIOMessaging.MessageAdd2("Unbekannter Fehler", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+                TORTERIOAcConn.AcSendMessage("Fehler: " & ex.Message, True, False, True)
 
             Finally
 
@@ -1379,7 +1388,7 @@ Public Class HMapLoad
                                                     ' An entry already contained is not added again, so
                                                     ' reading the same file twice changes nothing more.
                                                     If pGzAttValue.Trim.Length > 0 Then
-                                                        If Not pGzAttValueNew.Contains("GZ:" & pGZ) Then
+                                                        If Not ("|" & pGzAttValueNew & "|").Contains("|GZ:" & pGZ & "|") Then
                                                             pGzAttValueNew &= "|GZ:" & pGZ
                                                         End If
                                                     Else
@@ -2168,6 +2177,7 @@ Public Class HMapLoad
                                                             pAttRef.UpgradeOpen()
                                                         End If
 
+                                                        Dim pCountTotal As Integer = 0
                                                         For Each pItem2 As Curve In pDBObjectCollection
 
                                                             Dim ObjSel As ObjectIdCollection = TORTERIOAcSelect.selectBlockRefsByArea(CurrentAcDoc, TrActive, pItem2, pTag, pLayerName, pFilterAttributes)
@@ -2178,9 +2188,10 @@ Public Class HMapLoad
                                                                 ' a prefix: with default "Anzahl: " and 12 hits the
                                                                 ' attribute reads "Anzahl: 12". A selection result
                                                                 ' of Nothing counts as 0.
-                                                                pAttRef.TextString = pFindAttributeDefinition.TextString & "0"
+                                                                pAttRef.TextString = pFindAttributeDefinition.TextString & pCountTotal.ToString
                                                             Else
-                                                                pAttRef.TextString = pFindAttributeDefinition.TextString & ObjSel.Count.ToString
+                                                                pCountTotal += ObjSel.Count
+                                                                pAttRef.TextString = pFindAttributeDefinition.TextString & pCountTotal.ToString
                                                             End If
 
                                                         Next
@@ -2841,6 +2852,10 @@ Public Class HMapLoad
                 If pGo Then
                 End If
 
+                If Not pGo Then
+                    Exit Sub
+                End If
+
                 pDocLock = pCurrentAcDoc.LockDocument
                 pTransaction = pCurrentAcDoc.Database.TransactionManager.StartTransaction
                 Dim pModSp As BlockTableRecord = getModelSpace(pTransaction, pCurrentAcDoc.Database, OpenMode.ForWrite)
@@ -2940,10 +2955,14 @@ Public Class HMapLoad
                 TORTERIOAcConn.AcSendMessage("Error", True, False, True)
 
             Finally
-                pTransaction.Dispose()
-                pTransaction = Nothing
-                pDocLock.Dispose()
-                pDocLock = Nothing
+                If Not pTransaction Is Nothing Then
+                    pTransaction.Dispose()
+                    pTransaction = Nothing
+                End If
+                If Not pDocLock Is Nothing Then
+                    pDocLock.Dispose()
+                    pDocLock = Nothing
+                End If
             End Try
 
             If LastMLogID < TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Err) Then
@@ -3374,7 +3393,14 @@ Public Class HMapLoad
             Catch exTORTERIO As System.Exception
                 TORTERIOMessaging.MessageAdd2("Unknown Error", exTORTERIO, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
             Finally
-
+                If Not pTransaction Is Nothing Then
+                    pTransaction.Dispose()
+                    pTransaction = Nothing
+                End If
+                If Not pDocLock Is Nothing Then
+                    pDocLock.Dispose()
+                    pDocLock = Nothing
+                End If
             End Try
 
         End Sub
