@@ -28,7 +28,7 @@ Partial Public Class HMapObjects
             deleteDispLines(TrAct, AcadDoc)
             If Not createDispElements(TrAct, AcadDoc) Then
                 TORTERIOMessaging.MessageAdd("Es konnten kein Darstellung generiert werden", "TORTERIO.HMap.HMapObjects.HMapVerkBase.saveCacheData", Nothing, TORTERIOMessaging.MsgTypes.Error, False, Nothing)
-                Return bOK
+                Return False
             End If
 
             ' Layout written to the base entities: application name Me.Key, the entity's role,
@@ -275,6 +275,15 @@ Partial Public Class HMapObjects
                     'Flaechenlinie setzen
                     CType(TORTERIOAcTools.getObjectByObjectID(TrAct, pLineObjID, OpenMode.ForWrite).AcadObject, Autodesk.AutoCAD.Interop.Common.AcadEntity).SetXData(fixdat1, valu1)
                 End If
+                If Me.pCurveID2.IsValid AndAlso Not Me.pCurveID2.IsErased Then
+                    CType(TORTERIOAcTools.getObjectByObjectID(TrAct, pCurveID2, OpenMode.ForWrite).AcadObject, Autodesk.AutoCAD.Interop.Common.AcadEntity).SetXData(fixdat1, valu1)
+                End If
+                If Me.pCurveID3.IsValid AndAlso Not Me.pCurveID3.IsErased Then
+                    CType(TORTERIOAcTools.getObjectByObjectID(TrAct, pCurveID3, OpenMode.ForWrite).AcadObject, Autodesk.AutoCAD.Interop.Common.AcadEntity).SetXData(fixdat1, valu1)
+                End If
+                If Me.pCurveID4.IsValid AndAlso Not Me.pCurveID4.IsErased Then
+                    CType(TORTERIOAcTools.getObjectByObjectID(TrAct, pCurveID4, OpenMode.ForWrite).AcadObject, Autodesk.AutoCAD.Interop.Common.AcadEntity).SetXData(fixdat1, valu1)
+                End If
 
                 If pBlRefObjID.IsValid Then
                     CType(TORTERIOAcTools.getObjectByObjectID(TrAct, pBlRefObjID, OpenMode.ForWrite).AcadObject, Autodesk.AutoCAD.Interop.Common.AcadEntity).SetXData(fixdat1, valu1)
@@ -296,8 +305,10 @@ Partial Public Class HMapObjects
                         Next
                     End If
                 End If
-
+                Return True
             Catch eInval As System.Exception
+                TORTERIOMessaging.MessageAdd("Auflösen des VerkehrObjekts wurde abgebrochen (SignaturID: '" & Me.Key & "')", "TORTERIO.HMap.HMapObjects.HMapVerkBase.explodeSig", eInval, TORTERIOMessaging.MsgTypes.Error, False, Nothing)
+                Return False
             End Try
 
         End Function
@@ -425,6 +436,7 @@ Partial Public Class HMapObjects
                 End If
 
             Catch ex As System.Exception
+                TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Erzeugen der Verkehrslinie", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
             End Try
         End Function
 
@@ -465,7 +477,7 @@ Partial Public Class HMapObjects
 
             Catch eInval As System.Exception
                 TORTERIOMessaging.MessageAdd("Feher ", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", eInval, TORTERIOMessaging.MsgTypes.Error, False, Nothing)
-                bOK = True
+                bOK = False
             End Try
             Return bOK
         End Function
