@@ -14,8 +14,8 @@ Partial Public Class HMapObjects
 
         ''' <summary>
         ''' Prompts for a boundary curve and a direction arrow, then stores both IDs in a new
-        ''' area object. Any failure returns Nothing. An exception also returns Nothing, with no
-        ''' message.
+        ''' area object. Any failure returns Nothing. An exception also returns Nothing, and its
+        ''' message is logged.
         ''' </summary>
         Public Overloads Shared Function createObj(ByRef TrAct As Transaction, ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document) As HMapVerkFlaeche
 
@@ -56,6 +56,7 @@ Partial Public Class HMapObjects
                     ISHST.TORTERIOMessaging.MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj")
                 End If
             Catch ex As Exception
+                ISHST.TORTERIOMessaging.MessageAdd("Fehler bei Erstellung Verkehrsfläche", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", ex)
             End Try
         End Function
 
@@ -270,13 +271,13 @@ Partial Public Class HMapObjects
                     Dim HMapObj As New HMapVerkParkplatzFlaeche(GrenzCurve1.ObjectId, HMapSigBase.CreateSigKey("HMapParkplatzFlaeche", Hex(GrenzCurve1.Handle.Value)))
                     If Not HMapObj Is Nothing AndAlso HMapObj.getDefaults() Then
                         HMapObj.pLineObjID = GrenzCurve1.ObjectId
-                        If Not GrenzCurve2 Is Nothing Then
+                        If Not GrenzCurve2 Is Nothing AndAlso GrenzCurve2.OwnerId = TrSpace.ObjectId Then
                             HMapObj.pCurveID2 = GrenzCurve2.ObjectId
                         End If
-                        If Not WinkelCurve1 Is Nothing Then
+                        If Not WinkelCurve1 Is Nothing AndAlso WinkelCurve1.OwnerId = TrSpace.ObjectId Then
                             HMapObj.pCurveID3 = WinkelCurve1.ObjectId
                         End If
-                        If Not WinkelCurve2 Is Nothing Then
+                        If Not WinkelCurve2 Is Nothing AndAlso WinkelCurve2.OwnerId = TrSpace.ObjectId Then
                             HMapObj.pCurveID4 = WinkelCurve2.ObjectId
                         End If
 
@@ -293,6 +294,7 @@ Partial Public Class HMapObjects
                 End If
 
             Catch ex As Exception
+                ISHST.TORTERIOMessaging.MessageAdd("Fehler bei Erstellung Parkplatzfläche", "TORTERIO.HMap.HMapObjects.HMapParkplatzFlaeche.createObj", ex)
             End Try
         End Function
 
