@@ -77,7 +77,7 @@ Partial Public Class HMapObjects
         End Sub
 
         ''' <summary>
-        ''' Every failure returns Nothing. Exceptions are swallowed, so callers only see the
+        ''' Every failure returns Nothing. Exceptions are logged, and callers only see the
         ''' missing result.
         ''' </summary>
         Public Shared Function createObj(ByRef TrAct As Transaction, ByRef AcadDoc As Bricscad.ApplicationServices.Document) As HMapVerkLinie
@@ -107,6 +107,7 @@ Partial Public Class HMapObjects
                     MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
                 End If
             Catch ex As Exception
+                MessageAdd("Fehler beim Erzeugen der Verkehrslinie", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, CType(255, MsgTypes), False, Nothing)
             End Try
         End Function
 
@@ -142,7 +143,7 @@ Partial Public Class HMapObjects
 
             Catch ex As Exception
                 MessageAdd("Feher ", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, CType(255, MsgTypes), False, Nothing)
-                createObjMultiple = True
+                createObjMultiple = False
             End Try
         End Function
 
@@ -259,6 +260,7 @@ Partial Public Class HMapObjects
                     MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
                 End If
             Catch ex As Exception
+                MessageAdd("Fehler bei Erstellung Verkehrsfläche", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", ex, CType(255, MsgTypes), False, Nothing)
             End Try
         End Function
 
@@ -298,9 +300,9 @@ Partial Public Class HMapObjects
                     Dim ModelSpace As BlockTableRecord = getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
                     Dim RLineObj As Curve = getObjectByObjectID(TrAct, pLineObjID, OpenMode.ForRead)
                     Dim BlRefObj As BlockReference = getObjectByObjectID(TrAct, pBlRefObjID, OpenMode.ForRead)
-                    ' An erased or missing boundary creates nothing, and the method returns
-                    ' False.
-                    If Not RLineObj Is Nothing AndAlso RLineObj.IsErased = False Then
+                    ' An erased or missing boundary or arrow creates nothing, and the method
+                    ' returns False.
+                    If Not RLineObj Is Nothing AndAlso RLineObj.IsErased = False AndAlso Not BlRefObj Is Nothing AndAlso BlRefObj.IsErased = False Then
                         ' The boundary is turned into a point list whose arcs are split at the
                         ' distance from the settings.
                         Dim BorderPoints_Lang As Point3dCollection = CurveToPoints_SegArcsOnly(RLineObj, My.Settings.HMapVerk_BoundarySegDist)
