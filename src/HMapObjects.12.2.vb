@@ -126,7 +126,9 @@ Partial Public Class HMapObjects
                         pg = projectedGeomPoint.getStaElev(cape.StartPoint, profile)
                         pGeomPoints.Add(pg.Sta, pg)
                         pg = projectedGeomPoint.getStaElev(cape.EndPoint, profile)
-                        pGeomPoints.Add(pg.Sta, pg)
+                        If Not pGeomPoints.ContainsKey(pg.Sta) Then
+                            pGeomPoints.Add(pg.Sta, pg)
+                        End If
                     Case GetType(DBText).Name
                         Dim cape As DBText = e0
                         Dim pg = projectedGeomPoint.getStaElev(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getTextPositionPoint2(cape), profile)
@@ -211,7 +213,7 @@ Partial Public Class HMapObjects
                 ' If the conversion fails the point stays invalid, with station and height left at
                 ' zero.
                 If getProfCoord(ProfObj, PntCAD, pSta, rh) Then
-                    pDist0 = pSta
+                    pDist0 = pSta - ProfObj.StationBaseOffset
                     pHeight = rh
                     pCadCoordOK = False
                     pIsValid = True
@@ -398,7 +400,7 @@ Partial Public Class HMapObjects
                                            ByRef LayID As ObjectId, _
                                            ByRef ObjIDs As ObjectIdCollection, _
                                            GeomPnt As projectedGeomPoint) As Boolean
-                Dim exportOk As Boolean = True
+                Dim exportOk As Boolean = False
                 Try
                     Dim ProjBasisPt As Point3d = projectedGeomPoint.getXYZ(GeomPnt, ProfObj)
                     ' HilfsLine in X Richtung 
@@ -516,7 +518,7 @@ Partial Public Class HMapObjects
             End Property
             ''' <summary>
             ''' BLSCALEX, when present, overrides BLSCALEXDGM. A comma separator is turned into a
-            ''' dot before the implicit conversion to Double. A missing attribute or a value that
+            ''' dot before parsing with the invariant culture. A missing attribute or a value that
             ''' does not convert yields 1.0.
             ''' </summary>
             Friend ReadOnly Property BlScaleXDgm As Double
@@ -526,9 +528,9 @@ Partial Public Class HMapObjects
                         If pHMapBlock IsNot Nothing Then
                             Try
                                 If pHMapBlock("BLSCALEX") IsNot Nothing Then
-                                    re = pHMapBlock("BLSCALEX").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEX").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    re = pHMapBlock("BLSCALEXDGM").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEXDGM").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             Catch ex As Exception
                                 re = 1.0
@@ -550,9 +552,9 @@ Partial Public Class HMapObjects
                         If pHMapBlock IsNot Nothing Then
                             Try
                                 If pHMapBlock("BLSCALEY") IsNot Nothing Then
-                                    re = pHMapBlock("BLSCALEY").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEY").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    re = pHMapBlock("BLSCALEYDGM").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEYDGM").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             Catch ex As Exception
                                 re = 1.0
@@ -574,9 +576,9 @@ Partial Public Class HMapObjects
                         If pHMapBlock IsNot Nothing Then
                             Try
                                 If pHMapBlock("BLSCALEX") IsNot Nothing Then
-                                    re = pHMapBlock("BLSCALEX").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEX").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    If pHMapBlock("BLSCALEXPROFILE") IsNot Nothing Then re = pHMapBlock("BLSCALEXPROFILE").ToString.Replace(",", ".")
+                                    If pHMapBlock("BLSCALEXPROFILE") IsNot Nothing Then re = Double.Parse(pHMapBlock("BLSCALEXPROFILE").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             Catch ex As Exception
                                 re = 1.0
@@ -599,9 +601,9 @@ Partial Public Class HMapObjects
                         If pHMapBlock IsNot Nothing Then
                             Try
                                 If pHMapBlock("BLSCALEY") IsNot Nothing Then
-                                    re = pHMapBlock("BLSCALEY").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEY").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    re = pHMapBlock("BLSCALEYPROFILE").ToString.Replace(",", ".")
+                                    re = Double.Parse(pHMapBlock("BLSCALEYPROFILE").ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             Catch ex As Exception
                                 re = 1.0
