@@ -158,14 +158,15 @@ Partial Public Class HMapObjects
                                     Dim vertPosi4Min As Point3d
                                     For Each vertPo4 In curveInterPts
                                         Dim vertPosi4 As Point3d = vertPo4
-                                        Dim vertPosi4IntDist = pl1Curve.GetPointAtDist(pl1Curve.GetDistAtPoint(vertPosi4)).DistanceTo(vertPosi4)
+                                        Dim vertPosi4Inters = pl1Curve.GetClosestPointTo(vertPosi4, False)
+                                        Dim vertPosi4IntDist = pl1Curve.GetPointAtDist(pl1Curve.GetDistAtPoint(vertPosi4Inters)).DistanceTo(vertPosi4)
                                         If vertPosi4IntDist < p3Dminsdist Then
                                             p3Dminsdist = vertPosi4IntDist
                                             vertPosi4Min = vertPosi4
                                         End If
                                     Next
                                     If p3Dminsdist < Double.MaxValue Then
-                                        line2Width = pl1Curve.GetDistAtPoint(vertPosi4Min)
+                                        line2Width = pl1Curve.GetDistAtPoint(pl1Curve.GetClosestPointTo(vertPosi4Min, False))
                                     Else
                                         'entferntere Punkte
                                     End If
@@ -188,7 +189,7 @@ Partial Public Class HMapObjects
 
                 If Me.pTypeGeomCount > 0 AndAlso Me.pTypeGeomSymbol2.Trim.Length > 0 Then
                     'Anzahl Fahrzeuge Parkplatz (0..n, aber nicht Orthogonal)
-                    Dim FzgAnzPosi As Point3d = pl1Curve.GetPointAtDist(line2Width / 2)
+                    Dim FzgAnzPosi As Point3d = pl1Curve.GetPointAtDist((line1Width + line2Width) / 2)
                     Dim MSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
                     ' Replace the apps-path placeholder in the configured folder setting,
                     ' ignoring its case.
@@ -392,7 +393,7 @@ Partial Public Class HMapObjects
                                     If cp3d.Count > 1 Then
                                         Dim vPosi As Point3d = cp3d(0)
                                         For ics As Integer = 1 To cp3d.Count - 1
-                                            If linie2p.StartPoint.DistanceTo(cp3d(ics)) < linie2p.StartPoint.DistanceTo(cp3d(0)) Then
+                                            If linie2p.StartPoint.DistanceTo(cp3d(ics)) < linie2p.StartPoint.DistanceTo(linie2p.EndPoint) Then
                                                 linie2p.EndPoint = cp3d(ics)
                                             End If
                                         Next
@@ -590,9 +591,9 @@ Partial Public Class HMapObjects
                             ' the older values.
                             vertPosi = linie2p.StartPoint
                             vertPosi2 = linie2p.EndPoint
-                            ' The helper line is always erased here. Only the objects collected in
-                            ' pDispLines stay in the drawing.
-                            linie2p.Erase()
+                            ' The helper line is erased here if it was added to the drawing. Only
+                            ' the objects collected in pDispLines stay in the drawing.
+                            If Not linie2p.ObjectId.IsNull Then linie2p.Erase()
                             linie2p.Dispose()
                             linie2p = Nothing
 
