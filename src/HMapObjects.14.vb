@@ -214,7 +214,7 @@ Partial Public Class HMapObjects
                             With CType(TORTERIOAcTools.getObjectByObjectID(TrAct, pAttObjID, OpenMode.ForWrite), Teigha.DatabaseServices.AttributeReference)
                                 .Visible = RemainingAttVisible
                                 If RemainingAttVisible = True AndAlso .Invisible = True Then
-                                    el.Invisible = False
+                                    .Invisible = False
                                 End If
                             End With
                         Catch ex As Exception
