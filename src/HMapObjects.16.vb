@@ -226,9 +226,9 @@ Partial Public Class HMapObjects
 
                                 If pBlock.Properties IsNot Nothing AndAlso pBlock.Properties.Count > 0 Then
                                     Dim myAttDataColl As Collection
-                                    ' Any exception inside this block ends the loop silently for
-                                    ' the remaining properties, and the object is still marked as
-                                    ' cached below.
+                                    ' Any exception inside this block is passed on to the outer
+                                    ' handler, which leaves the object uncached and returns
+                                    ' False.
                                     Try
                                         myAttDataColl = getAttValues(TrAct, myBlkRef, pBlock.Attributes)
                                         pEEDDataCached = getEEDValues(myBlkRef)
@@ -364,6 +364,7 @@ Partial Public Class HMapObjects
                                             End If
                                         Next
                                     Catch ex As Exception
+                                        Throw
                                     End Try
                                 Else
                                     'Set pEEDDataCached if not allready done
