@@ -670,11 +670,12 @@ Partial Public Class HMapObjects
 
                 Try
                     ' This is the fast path. When no reinitialisation is requested and the main
-                    ' line from an earlier scan is set, the drawing is not searched again.
+                    ' line and fill lines from an earlier scan are set, the drawing is not searched again.
                     ' HMapVerkLinie needs no block reference; every other type also needs a valid
                     ' pBlRefObjID.
                     If Not ReInit AndAlso _
                         Not pLineObjID.IsNull AndAlso _
+                        Not pDispLines Is Nothing AndAlso pDispLines.Count > 0 AndAlso _
                         (Me.GetType.Equals(GetType(HMapObjects.HMapVerkLinie)) OrElse pBlRefObjID.IsValid) Then
 
                         ' Geometriedaten oder Zeichnungserweiterungen
