@@ -33,6 +33,9 @@ Partial Public Class HMapObjects
                     Dim aDoc As Document = Nothing
                     Dim aDocLock As DocumentLock = Nothing
                     Dim trAct As Transaction = Nothing
+                    Dim oldObjID As ObjectId = Me.pObjID
+                    Dim oldBlock As Type2Block = Me.pBlock
+                    Dim bCommitted As Boolean = False
                     Try
                         aDoc = AcadDocHandler.AcadDoc
                         ' Database writes from outside a command need the document lock. It is
@@ -117,6 +120,7 @@ Partial Public Class HMapObjects
                                         ' uncommitted, which rolls all of them back.
                                         Me.isChanged = True
                                         trAct.Commit()
+                                        bCommitted = True
                                         'Objekthandler explizit aktualisieren!
                                         Dim aSelSet As SelectionSet = aDoc.Editor.SelectImplied.Value
                                         ' SelectImplied returns no set when nothing is
@@ -133,6 +137,11 @@ Partial Public Class HMapObjects
                         TORTERIOMessaging.MessageAdd("Fehler bei Blocktausch", "TORTERIO.HMap.HMapObjects.HMapBlock.Name", ex)
                     Finally
                         ' The transaction is disposed before the document lock is released.
+                        If Not bCommitted AndAlso Not Me.pObjID.Equals(oldObjID) Then
+                            Me.pObjID = oldObjID
+                            Me.pBlock = oldBlock
+                            Me.CacheValuesOK = False
+                        End If
                         If trAct IsNot Nothing Then
                             trAct.Dispose()
                             trAct = Nothing
@@ -429,12 +438,11 @@ Partial Public Class HMapObjects
                             Exit For
                         End If
                     Next
-                    ' iAtt advances only after the read and the add succeed. An exception,
-                    ' including a duplicate key in ret, skips this attribute without advancing
-                    ' it.
-                    iAtt += 1
                 Catch ex As System.Exception
                 End Try
+                ' iAtt advances for every attribute reference, also when reading or adding
+                ' it throws, so later attributes keep their definition index.
+                iAtt += 1
             Next
             Return ret
         End Function
@@ -452,13 +460,14 @@ Partial Public Class HMapObjects
                         If Not aVals Is Nothing AndAlso aVals.GetLength(0) >= 0 Then
                             Dim origPScaleSet As Boolean = False
                             For r As Integer = 0 To aVals.GetLength(0) - 1
+                                Try
                                 Dim xRead As ISHXData = New ISHXData(BlRef, r, aVals(r))
                                 ' USERDEFVARSEC entries are left out of the result, but they
                                 ' are still checked for LCode and PointScale below.
                                 If xRead.Key.ToUpper.StartsWith("USERDEFVARSEC") = False Then
-                                    ' A duplicate key makes Add throw. The outer Catch then
-                                    ' drops all remaining values, and ret keeps those added
-                                    ' before.
+                                    ' A duplicate key makes Add throw. The inner Catch then
+                                    ' skips only this entry, and the loop goes on with the
+                                    ' remaining values.
                                     ret.Add(xRead, xRead.Key)
                                 End If
                                 ' Key comparisons here are case-sensitive.
@@ -471,6 +480,8 @@ Partial Public Class HMapObjects
                                 If xRead.Key = "PointScale" AndAlso Val(xRead.ValueStr.Replace(",", ".")) > 0 Then
                                     pScale = Val(xRead.ValueStr.Replace(",", "."))
                                 End If
+                                Catch ex As System.Exception
+                                End Try
                             Next
                         End If
                     End If
