@@ -193,8 +193,8 @@ Partial Public Class HMapObjects
                                             HMapSigBase.CreateSigKey("HMapBoesch", Hex(vBorderA.Handle.Value)))
                             If Not vSig Is Nothing Then
                                 ' Settings supply the initial values. The object is returned only
-                                ' if saveCacheData succeeds, and any exception returns Nothing
-                                ' without a message.
+                                ' if saveCacheData succeeds, and any exception is logged and
+                                ' returns Nothing.
                                 If vSig.getDefaults Then
                                     vSig.pBorderObjID1 = vBorderA.ObjectId
                                     vSig.pBorderObjID2 = vBorderE.ObjectId
@@ -207,7 +207,10 @@ Partial Public Class HMapObjects
                     End If
                 End If
             Catch ex As Exception
-
+                Call TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Erstellen der Signatur wurde abgebrochen", _
+                                                "TORTERIO.HMap.HMapObjects.HMapSigBoesch.CreateSig", ex, _
+                                                TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Undefined, False, Nothing)
+                createSig = Nothing
             End Try
         End Function
 
@@ -303,10 +306,9 @@ Partial Public Class HMapObjects
                             If TmpEndAngle > Math.PI Then
                                 TmpEndAngle -= Math.PI * 2
                             End If
-                            ' Dividing by Count rather than Count - 1 leaves the last line one
-                            ' step short of pEndAngle. Five points over 20° give 4° steps and a
-                            ' last line at start + 16°.
-                            pStepSize = TmpEndAngle / pSigBorder1Pts.Count
+                            ' Dividing by Count - 1 puts the last line on pEndAngle. Five points
+                            ' over 20° give 5° steps and a last line at start + 20°.
+                            pStepSize = TmpEndAngle / (pSigBorder1Pts.Count - 1)
                         ElseIf pCalcType = 4 Then
                             'Pkte fangen, remove superfluous points from pSigBorder2Pts
                             If pSigBorder1Pts(0).DistanceTo(pSigBorder2Pts(0)) > pSigBorder1Pts(0).DistanceTo(pSigBorder2Pts(pSigBorder2Pts.Count - 1)) Then
