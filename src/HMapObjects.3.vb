@@ -184,6 +184,7 @@ Partial Public Class HMapObjects
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapSigMauer.createSig", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Info, False, Nothing)
                 End If
             Catch ex As Exception
+                TORTERIOTools.TORTERIOMessaging.MessageAdd2("Mauer-Signatur konnte nicht erstellt werden", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Excla, False, Nothing)
             End Try
             Return retSig
         End Function
