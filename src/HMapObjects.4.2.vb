@@ -231,7 +231,7 @@ Partial Public Class HMapObjects
 										pBandOffset = TypVal(DataGroupStartIndex1 + 2).Value
 										pBandBaseBlockName = TypVal(DataGroupStartIndex1 + 3).Value
 										pBandPntBlockNameDGM = TypVal(DataGroupStartIndex1 + 4).Value
-										pPntTextScaleLTG = TypVal(ElementOffset + 5).Value
+										pPntTextScaleLTG = My.Settings.HMapPro_PntTextScaleLTG
 									Else
 										pProfileIndex = 0
 										pBandOffset = 0
@@ -271,6 +271,7 @@ Partial Public Class HMapObjects
 										PntLineRasterXCUT = TypVal(DataGroupStartIndex2 + 4).Value
 										pBandPntBlockNameLTG = TypVal(DataGroupStartIndex2 + 5).Value.ToString
 										pBandPntBlockNameINTERVAL = TypVal(DataGroupStartIndex2 + 6).Value.ToString
+										pPntTextScaleLTG = TypVal(DataGroupStartIndex2 + 7).Value
 									Else
 										pPntLineRasterXShow = My.Settings.HMapPro_PntLineRasterXShow
 										pPntLineRasterYShow = My.Settings.HMapPro_PntLineRasterYShow
