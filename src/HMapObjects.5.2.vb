@@ -122,6 +122,8 @@ Partial Public Class HMapObjects
                                     End If
                                 Next
                                 If idx > 0 Then
+                                    ReDim Preserve sLayers(idx - 1)
+                                    ReDim Preserve geomPnts(idx - 1)
                                     ' Sorts the geometry array in step with its layer names.
                                     ' This is why both arrays are filled at the same index.
                                     Array.Sort(sLayers, geomPnts)
@@ -183,6 +185,7 @@ Partial Public Class HMapObjects
 
             Catch ex As Exception
                 MessageAdd("Fehler beim Erstellen von ProfilDiagramm-Teilen", "TORTERIO.HMap.HMapObjects.HMapProfile.createSlaveObjects", ex, MsgTypes.Err, False, Nothing)
+                tmpR = False
             End Try
 
 
@@ -203,6 +206,7 @@ Partial Public Class HMapObjects
 
             Dim tmpR As Boolean = False
             Dim Extents As New Autodesk.AutoCAD.DatabaseServices.Extents3d
+            Dim hasExtents As Boolean = False
 
 
             If Key IsNot Nothing AndAlso Key.Length > 0 Then
@@ -242,10 +246,10 @@ Partial Public Class HMapObjects
                                                     pProfileLineObjID = SSEnt.ObjectId
                                                     ' The extents cover the profile line and the slaves
                                                     ' but not the axis.
-                                                    Extents.AddExtents(tmpEnt.GeometricExtents)
+                                                    If hasExtents Then Extents.AddExtents(tmpEnt.GeometricExtents) Else Extents = tmpEnt.GeometricExtents : hasExtents = True
                                                 Case HMapObjPnt.ProfileSlave
                                                     pSlaveObjectIDs.Add(SSEnt.ObjectId)
-                                                    Extents.AddExtents(tmpEnt.GeometricExtents)
+                                                    If hasExtents Then Extents.AddExtents(tmpEnt.GeometricExtents) Else Extents = tmpEnt.GeometricExtents : hasExtents = True
                                                 ' Base entries (points, crossing curves, terrain)
                                                 ' are read by getAllBaseGeom. Here they are added to
                                                 ' neither the slaves nor the extents.
@@ -256,7 +260,7 @@ Partial Public Class HMapObjects
                                                 ' deleteSlaveObjects erases them with the rest.
                                                 Case Else
                                                     pSlaveObjectIDs.Add(SSEnt.ObjectId)
-                                                    Extents.AddExtents(tmpEnt.GeometricExtents)
+                                                    If hasExtents Then Extents.AddExtents(tmpEnt.GeometricExtents) Else Extents = tmpEnt.GeometricExtents : hasExtents = True
                                             End Select
                                         End If
                                     End If
@@ -275,7 +279,7 @@ Partial Public Class HMapObjects
                             If String.IsNullOrWhiteSpace(layerfilter) Then
                                 layerfilter = "*"
                             End If
-                            Dim ssGeomEnts As Autodesk.AutoCAD.EditorInput.SelectionSet = getSelectionSet_ByObjectType(AcadDoc.Editor, "INSERT,*LINE*,*TEXT*,POINT", My.Settings.HMapPro_ProjGeom_LayerFilter, True, False, "")
+                            Dim ssGeomEnts As Autodesk.AutoCAD.EditorInput.SelectionSet = getSelectionSet_ByObjectType(AcadDoc.Editor, "INSERT,*LINE*,*TEXT*,POINT", layerfilter, True, False, "")
                             If ssGeomEnts IsNot Nothing AndAlso ssGeomEnts.Count > 0 Then
                                 For Each objID As ObjectId In ssGeomEnts.GetObjectIds
                                     If objID.IsValid AndAlso Not objID.IsErased Then
@@ -305,6 +309,8 @@ Partial Public Class HMapObjects
 
                     End If
                 Catch ex As Exception
+                    MessageAdd("Fehler beim Einlesen der Profil-Teile", "TORTERIO.HMap.HMapObjects.HMapProfile.getAllSlaveGeom", ex, MsgTypes.Err, False, Nothing)
+                    Return False
                 End Try
                 ' The result is decided after the scan, from whichever axis and profile line
                 ' IDs are held now, including IDs from an earlier run.
