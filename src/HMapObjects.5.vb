@@ -194,7 +194,7 @@ Partial Public Class HMapObjects
                                     pBandOffset = CDbl(vXData(vStartIndex + 2).Value)
                                     pBandBaseBlockName = CStr(vXData(vStartIndex + 3).Value)
                                     pBandPntBlockNameDGM = CStr(vXData(vStartIndex + 4).Value)
-                                    pPntTextScaleLTG = CDbl(vXData(i + 5).Value)
+                                    pPntTextScaleLTG = My.Settings.HMapPro_PntTextScaleLTG
                                 Else
                                     pProfileIndex = 0
                                     pBandOffset = 0
@@ -230,6 +230,7 @@ Partial Public Class HMapObjects
                                     PntLineRasterXCUT = CShort(vXData(vStartIndex + 4).Value)
                                     pBandPntBlockNameLTG = vXData(vStartIndex + 5).Value.ToString
                                     pBandPntBlockNameINTERVAL = vXData(vStartIndex + 6).Value.ToString
+                                    pPntTextScaleLTG = CDbl(vXData(vStartIndex + 7).Value)
                                 Else
                                     pPntLineRasterXShow = My.Settings.HMapPro_PntLineRasterXShow
                                     pPntLineRasterYShow = My.Settings.HMapPro_PntLineRasterYShow
