@@ -119,6 +119,8 @@ Partial Public Class HMapObjects
                                     End If
                                 Next
                                 If cnt > 0 Then
+                                    ReDim Preserve orderCrit(cnt - 1)
+                                    ReDim Preserve ordered(cnt - 1)
                                     ' Sorting the layer names together with the objects orders the
                                     ' projected geometry by layer. The dictionary keys start at 1,
                                     ' so three objects become keys 1, 2 and 3 in layer order.
@@ -173,6 +175,7 @@ Partial Public Class HMapObjects
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd("Fehler beim Erstellen von ProfilDiagramm-Teilen", _
                                  "TORTERIO.HMap.HMapObjects.HMapProfile.createSlaveObjects", ex, TORTERIOMessaging.MsgTypes.Exception)
+                res = False
             End Try
             Return res
         End Function
@@ -186,6 +189,7 @@ Partial Public Class HMapObjects
         Public Function getAllSlaveGeom(ByRef TrAct As Transaction, ByRef AcadDoc As Document, ByVal ReInit As Boolean, ByVal getExtGeomsInsideExtents As Boolean) As Boolean
             Dim res As Boolean = False
             Dim ExtRect As Extents3d
+            Dim ExtInit As Boolean = False
             If Not String.IsNullOrEmpty(Me.Key) AndAlso Me.Key.Length > 0 Then
                 Try
                     ' With ReInit False and both ids already known, nothing is searched. The slave
@@ -220,16 +224,16 @@ Partial Public Class HMapObjects
                                                 ' Only the profile line and the slave objects widen
                                                 ' ExtRect, not the axis, so the search window for
                                                 ' projected geometry is the diagram's own footprint.
-                                                ExtRect.AddExtents(tmpEnt.GeometricExtents)
+                                                widenExtRect(ExtRect, ExtInit, tmpEnt.GeometricExtents)
                                             Case XData.GeomType.Charakteristisch
                                                 Me.pSlaveObjectIDs.Add(selObj.ObjectId)
-                                                ExtRect.AddExtents(tmpEnt.GeometricExtents)
+                                                widenExtRect(ExtRect, ExtInit, tmpEnt.GeometricExtents)
                                             Case XData.GeomType.HMapStationierung
                                             Case XData.GeomType.EigeneDefinition
                                             Case XData.GeomType.HMap_AECH_Pnt
                                             Case Else
                                                 Me.pSlaveObjectIDs.Add(selObj.ObjectId)
-                                                ExtRect.AddExtents(tmpEnt.GeometricExtents)
+                                                widenExtRect(ExtRect, ExtInit, tmpEnt.GeometricExtents)
                                         End Select
                                     End If
                                 Next
@@ -268,10 +272,13 @@ Partial Public Class HMapObjects
                             End If
                         End If
                     End If
-                Catch
+                Catch ex As Exception
+                    TORTERIOMessaging.MessageAdd("Fehler beim Ermitteln der Profil-Objekte", _
+                                     "TORTERIO.HMap.HMapObjects.HMapProfile.getAllSlaveGeom", ex, TORTERIOMessaging.MsgTypes.Exception)
+                    Return False
                 End Try
-                ' The result depends only on whether both the axis and the profile line are known.
-                ' Errors swallowed above do not change it, and a cached call with ReInit False
+                ' An error above returns False. Otherwise the result depends only on whether both
+                ' the axis and the profile line are known, and a cached call with ReInit False
                 ' ends here too.
                 If Me.pAchseObjID.IsValid AndAlso Me.pProfileLineObjID.IsValid Then
                     res = True
@@ -299,7 +306,7 @@ Partial Public Class HMapObjects
                             If Not Achse Is Nothing Then
                                 ' Projecting onto the default XY plane makes all station distances
                                 ' plan distances along the axis, independent of the axis heights.
-                                Dim AchseGerade As Curve = Achse.GetOrthoProjectedCurve(New Plane)
+                                Using AchseGerade As Curve = Achse.GetOrthoProjectedCurve(New Plane)
                                 'Achse und ReInit vorhanden -> also Stationen füllen
                                 If Not Me.pStations Is Nothing Then
                                     Me.pStations.Clear()
@@ -366,6 +373,7 @@ Partial Public Class HMapObjects
                                 If Not Me.pStations Is Nothing AndAlso Me.pStations.Count > 1 Then
                                     res = True
                                 End If
+                                End Using
                             Else
                                 TORTERIOMessaging.MessageAdd("auf Achse kann nicht zugegriffen werden", _
                                                 "TORTERIO.HMap.HMapObjects.HMapProfile.getAllBaseGeom")
@@ -496,6 +504,18 @@ Partial Public Class HMapObjects
             If Not res Is Nothing AndAlso res.Count = 0 Then res = Nothing
             Return res
         End Function
+
+        ''' <summary>
+        ''' Widens ExtRect by Ext; the first call takes Ext as it is.
+        ''' </summary>
+        Private Shared Sub widenExtRect(ByRef ExtRect As Extents3d, ByRef ExtInit As Boolean, ByVal Ext As Extents3d)
+            If ExtInit Then
+                ExtRect.AddExtents(Ext)
+            Else
+                ExtRect = Ext
+                ExtInit = True
+            End If
+        End Sub
 #End Region 'Private Methods
 
 
