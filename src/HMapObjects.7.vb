@@ -75,7 +75,7 @@ Partial Public Class HMapObjects
                                         If BlRefObjID.IsValid Then
                                             ObjIDs.Add(BlRefObjID)
 
-                                            calcAttributes(TrAct, AcadDoc, BlRefObjID, projectedGeomPoint.Sta + pStationBaseOffset, projectedGeomPoint.Elev, "", "", "", Nothing, projectedGeoms)
+                                            calcAttributes(TrAct, AcadDoc, BlRefObjID, projectedGeomPoint.Sta, projectedGeomPoint.Elev, "", "", "", Nothing, projectedGeoms)
                                         Else
                                             isOK = False
                                             ' This leaves only the loop over this geometry's
