@@ -199,10 +199,11 @@ Partial Public Class HMapObjects
                     If pt.Height < MinWert Then MinWert = pt.Height
                 Next
                 If MinWert < 99999999 Then
-                    ' Int rounds down to the whole unit below, e.g. a lowest height of 123.7
+                    ' Fix drops the fraction and a negative value with a fraction is lowered by
+                    ' one, so the result is the whole unit below, e.g. a lowest height of 123.7
                     ' gives 123.
-                    getBaseHeightAuto = Int(MinWert)
-                    If MinWert < 0.0 Then getBaseHeightAuto = getBaseHeightAuto - 1
+                    getBaseHeightAuto = Fix(MinWert)
+                    If MinWert < 0.0 AndAlso MinWert <> Fix(MinWert) Then getBaseHeightAuto = getBaseHeightAuto - 1
                 End If
             End If
 
