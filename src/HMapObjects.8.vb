@@ -70,7 +70,7 @@ Partial Public Class HMapObjects
                                                     diffAng = diffAng - 2.0 * Math.PI
                                                 End While
                                                 If diffAng > Math.PI Then
-                                                    diffAng = Math.PI - diffAng
+                                                    diffAng = 2.0 * Math.PI - diffAng
                                                 End If
                                                 ' AngMin is given in degrees, e.g. 5 gives about
                                                 ' 0.0873 rad. Without AngMin the limit is -1 degree,
