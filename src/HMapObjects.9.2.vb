@@ -545,7 +545,7 @@ Partial Public Class HMapObjects
                     ' Unless ReInit is set, previously found ids are reused without a new
                     ' selection. For HMapVerkLinie a main line id is enough; other types also need
                     ' a valid block reference.
-                    If Not ReInit AndAlso Not pLineObjID.IsNull AndAlso (GetType(HMapObjects.HMapVerkLinie).Equals(Me.GetType) OrElse pBlRefObjID.IsValid) Then
+                    If Not ReInit AndAlso Not pLineObjID.IsNull AndAlso Not pDispLines Is Nothing AndAlso pDispLines.Count > 0 AndAlso (GetType(HMapObjects.HMapVerkLinie).Equals(Me.GetType) OrElse pBlRefObjID.IsValid) Then
                         getAllGeom = True
                     Else
                         ' Element-Auflistung
