@@ -510,7 +510,7 @@ Partial Public Class HMapObjects
                 Dim bFieldTrue As Boolean = False
                 Dim CheckExtendedEntityData As Boolean = False
                 Dim HMapObject As HMapObjects.HMapBlock
-                Dim ObjName As String = DirectCast(DBObj.AcadObject, IAcadEntity).ObjectName
+                Dim ObjName As String = DirectCast(DBObj.AcadObject, IAcadObject).ObjectName
                 If Not (bFieldTrue OrElse CheckExtendedEntityData) OrElse My.Settings.HMapDGM_UpdateRaisesEvent Then
                     If TypeOf DBObj Is BlockReference AndAlso
                         (HMapSymbols.torteRioMapKnownBlock(Tract, DirectCast(DBObj, BlockReference))) Then

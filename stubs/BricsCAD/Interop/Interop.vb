@@ -58,7 +58,7 @@ Namespace BricscadDb
             End Using
         End Function
         ''' <summary>The wrapper class for an object of the drawing.</summary>
-        Friend Function Wrap(id As ObjectId) As AcadObject
+        Friend Function Wrap(id As ObjectId) As IAcadObject
             If id.IsNull Then Return Nothing
             Dim o As DBObject = WithObject(Of DBObject)(id, False, Function(x) x)
             If TypeOf o Is BlockReference Then Return New AcadBlockReference(id)
@@ -68,11 +68,11 @@ Namespace BricscadDb
             If TypeOf o Is Entity Then Return New AcadEntity(id)
             If TypeOf o Is DimStyleTableRecord Then Return New AcadDimStyle(id)
             If TypeOf o Is LayerTableRecord Then Return New AcadLayer(id)
-            Return New AcadObject(id)
+            Return New IAcadObject(id)
         End Function
     End Module
 
-    Public Class AcadObject
+    Public Class IAcadObject
         Protected pId As ObjectId
         Friend Sub New(id As ObjectId)
             pId = id
@@ -141,7 +141,7 @@ Namespace BricscadDb
             WithObject(pId, True, Sub(o) o.Erase())
         End Sub
         Public Overrides Function Equals(obj As Object) As Boolean
-            Dim other As AcadObject = TryCast(obj, AcadObject)
+            Dim other As IAcadObject = TryCast(obj, IAcadObject)
             Return other IsNot Nothing AndAlso other.pId = pId
         End Function
         Public Overrides Function GetHashCode() As Integer
@@ -150,7 +150,7 @@ Namespace BricscadDb
     End Class
 
     Public Class IAcadEntity
-        Inherits AcadObject
+        Inherits IAcadObject
         Friend Sub New(id As ObjectId)
             MyBase.New(id)
         End Sub
@@ -428,7 +428,7 @@ Namespace BricscadDb
     End Class
 
     Public Class AcadDimStyle
-        Inherits AcadObject
+        Inherits IAcadObject
         Friend Sub New(id As ObjectId)
             MyBase.New(id)
         End Sub
@@ -440,7 +440,7 @@ Namespace BricscadDb
     End Class
 
     Public Class IAcadLayer
-        Inherits AcadObject
+        Inherits IAcadObject
         Friend Sub New(id As ObjectId)
             MyBase.New(id)
         End Sub
