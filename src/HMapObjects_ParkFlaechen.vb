@@ -194,6 +194,7 @@ Public Class HMapObjects_ParkFlaechen
                     End If
                 Next
                 '** alle Winkel-Polylinien checken
+                If Not allWinkel Is Nothing Then
                 For Each actID As Teigha.DatabaseServices.ObjectId In allWinkel.GetObjectIds
                     If actID.IsValid AndAlso (Not actID.IsErased) Then
                         Dim obj As Teigha.DatabaseServices.Curve = TORTERIOAcTools.getObjectByObjectID(TrAct, actID, Teigha.DatabaseServices.OpenMode.ForRead)
@@ -212,7 +213,9 @@ Public Class HMapObjects_ParkFlaechen
                         End If
                     End If
                 Next
+                End If
                 '** alle Fahrbahn-Polylinien checken
+                If Not allFahrbahn Is Nothing Then
                 For Each actID As Teigha.DatabaseServices.ObjectId In allFahrbahn.GetObjectIds
                     If actID.IsValid AndAlso (Not actID.IsErased) Then
                         Dim obj As Teigha.DatabaseServices.Curve = TORTERIOAcTools.getObjectByObjectID(TrAct, actID, Teigha.DatabaseServices.OpenMode.ForRead)
@@ -228,6 +231,7 @@ Public Class HMapObjects_ParkFlaechen
                         End If
                     End If
                 Next
+                End If
             Else
                 '** Fehlermeldung
                 ret.Clear()
