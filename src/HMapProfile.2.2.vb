@@ -285,6 +285,7 @@ Partial Public Class HMapObjects
                                         End If
                                     End If
                                 Next
+                                If Achse0 IsNot Nothing Then Achse0.Dispose()
                             End If
                         Case Else
                             LSucc = False
@@ -310,7 +311,7 @@ Partial Public Class HMapObjects
                                 ' centre axis exactly once. Otherwise it is skipped without a
                                 ' message.
                                 If TIPts0 IsNot Nothing AndAlso TIPts0.Count = 1 Then
-                                    Dim TAIPts1 = TORTERIOAcTools.getIntersectPoints(TQPachse, TAchse, Intersect.OnBothOperands)
+                                    Dim TAIPts1 = TORTERIOAcTools.getIntersectPoints(TQPAchsePl, TAchse, Intersect.OnBothOperands)
                                     If TAIPts1 IsNot Nothing AndAlso TAIPts1.Count = 1 Then
                                         ' Six values per cross-section: X,Y,0 of the crossing with
                                         ' the axis, then X,Y,0 of the crossing with the centre
