@@ -161,7 +161,7 @@ Partial Public Class HMapObjects
                                 If HMapProfilePoint.getCADCoord(Me, projectedGeomPnt.Sta, projectedGeomPnt.Elev, Pos_LTG, 0) Then
                                     Dim ObjId_LTG As ObjectId = TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, sBlockFullName, Pos_LTG, TxtLayerLTGId, pPntTextScaleLTG * ScaleAll, 0.0, True, TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
                                     If ObjId_LTG.IsValid Then ObjIDs.Add(ObjId_LTG) Else createPLineBlocks = False : Exit For
-                                    calcAttributes(TrAct, AcadDoc, ObjId_LTG, projectedGeomPnt.Sta + pStationBaseOffset, projectedGeomPnt.Elev, "", "", "", Nothing, projectedGeoms)
+                                    calcAttributes(TrAct, AcadDoc, ObjId_LTG, projectedGeomPnt.Sta, projectedGeomPnt.Elev, "", "", "", Nothing, projectedGeoms)
                                 End If
                             Next
                         End If
