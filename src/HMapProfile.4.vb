@@ -92,7 +92,9 @@ Partial Public Class HMapObjects
                         Dim pntProj1 As projectedGeomPoint = projectedGeomPoint.getStaElev(objX.EndPoint, profile)
 
                         pGeomPoints.Add(pntProj0.Sta, pntProj0)
-                        pGeomPoints.Add(pntProj1.Sta, pntProj1)
+                        If Not pGeomPoints.ContainsKey(pntProj1.Sta) Then
+                            pGeomPoints.Add(pntProj1.Sta, pntProj1)
+                        End If
 
                     Case GetType(DBText).Name
                         Dim ent As DBText = entx
@@ -417,7 +419,7 @@ Partial Public Class HMapObjects
                                            ByRef LayID As ObjectId, _
                                            ByRef ObjIDs As ObjectIdCollection, _
                                            GeomPnt As projectedGeomPoint) As Boolean
-                createPntLines = True
+                createPntLines = False
                 Try
                     ' The conversion uses BandOffsetY 0, so the point lies in the profile area and
                     ' not in a band.
@@ -542,11 +544,11 @@ Partial Public Class HMapObjects
                                 ' before the string is converted to Double. A missing or
                                 ' unparsable value gives 1.0.
                                 If pHMapBlock("BLSCALEX") IsNot Nothing Then
-                                    blScaleX = pHMapBlock("BLSCALEX"). _
-                                    ToString.Replace(",", ".")
+                                    blScaleX = Double.Parse(pHMapBlock("BLSCALEX"). _
+                                    ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    blScaleX = pHMapBlock("BLSCALEXDGM"). _
-                                    ToString.Replace(",", ".")
+                                    blScaleX = Double.Parse(pHMapBlock("BLSCALEXDGM"). _
+                                    ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             Catch ex As System.Exception
                                 blScaleX = 1.0
@@ -567,11 +569,11 @@ Partial Public Class HMapObjects
                                 ' BLSCALEY takes precedence over BLSCALEYDGM. Any failure in
                                 ' reading or conversion leaves the scale at 1.0.
                                 If pHMapBlock("BLSCALEY") IsNot Nothing Then
-                                    blScaleY = pHMapBlock("BLSCALEY"). _
-                                    ToString.Replace(",", ".")
+                                    blScaleY = Double.Parse(pHMapBlock("BLSCALEY"). _
+                                    ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    blScaleY = pHMapBlock("BLSCALEYDGM"). _
-                                        ToString.Replace(",", ".")
+                                    blScaleY = Double.Parse(pHMapBlock("BLSCALEYDGM"). _
+                                        ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
 
                             Catch ex As System.Exception
@@ -591,14 +593,14 @@ Partial Public Class HMapObjects
                         If pHMapBlock IsNot Nothing Then
                             Try
                                 If pHMapBlock("BLSCALEX") IsNot Nothing Then
-                                    blScaleX = pHMapBlock("BLSCALEX"). _
-                                        ToString.Replace(",", ".")
+                                    blScaleX = Double.Parse(pHMapBlock("BLSCALEX"). _
+                                        ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
                                     ' If neither BLSCALEX nor BLSCALEXPROFILE is present, the
                                     ' default of 1.0 is kept.
                                     If pHMapBlock("BLSCALEXPROFILE") IsNot Nothing Then
-                                        blScaleX = pHMapBlock("BLSCALEXPROFILE"). _
-                                            ToString.Replace(",", ".")
+                                        blScaleX = Double.Parse(pHMapBlock("BLSCALEXPROFILE"). _
+                                            ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                     End If
                                 End If
 
@@ -621,11 +623,11 @@ Partial Public Class HMapObjects
                                 ' BLSCALEY takes precedence over BLSCALEYPROFILE. Any failure
                                 ' leaves the scale at 1.0.
                                 If pHMapBlock("BLSCALEY") IsNot Nothing Then
-                                    blScaleY = pHMapBlock("BLSCALEY"). _
-                                        ToString.Replace(",", ".")
+                                    blScaleY = Double.Parse(pHMapBlock("BLSCALEY"). _
+                                        ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 Else
-                                    blScaleY = pHMapBlock("BLSCALEYPROFILE"). _
-                                        ToString.Replace(",", ".")
+                                    blScaleY = Double.Parse(pHMapBlock("BLSCALEYPROFILE"). _
+                                        ToString.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                                 End If
                             Catch ex As System.Exception
                                 blScaleY = 1.0
