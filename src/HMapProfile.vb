@@ -370,6 +370,8 @@ Partial Public Class HMapObjects
                                         End If
                                     End If
                                 Next
+
+                                If (Not tmpControlCrv Is Nothing) Then tmpControlCrv.Dispose()
                             End If
 
                         Case Else
@@ -422,7 +424,7 @@ Partial Public Class HMapObjects
                                 ' axis exactly once. Zero or several crossings skip it.
                                 If (Not tmpSP Is Nothing) AndAlso (tmpSP.Count = 1) Then
                                     Dim ptNr As Teigha.Geometry.Point3dCollection
-                                    ptNr = TORTERIOAcadConn.TORTERIOAcTools.getIntersectPoints(CType(tmpCrv, Entity), CType(tmpQPProj, Entity), Intersect.OnBothOperands)
+                                    ptNr = TORTERIOAcadConn.TORTERIOAcTools.getIntersectPoints(CType(tmpQPCrv, Entity), CType(tmpQPProj, Entity), Intersect.OnBothOperands)
                                     ' It must also cross the central axis exactly once before its
                                     ' entry is stored.
                                     If (Not ptNr Is Nothing) AndAlso (ptNr.Count = 1) Then
