@@ -83,7 +83,7 @@ Public Class HMapSelection
         End If
         If Not (pSelObjs_VerkParkplatzFlaeche Is Nothing) Then
             pSelObjs_VerkParkplatzFlaeche.Clear()
-            pSelObjs_VerkFlaeche = Nothing
+            pSelObjs_VerkParkplatzFlaeche = Nothing
         End If
         If Not (pSelObjs_CivilAlignment Is Nothing) Then
             pSelObjs_CivilAlignment.Clear()
