@@ -230,7 +230,10 @@ Partial Public Class HMapObjects
                     End If
                 End If
 
+                Return True
+
             Catch ex As System.Exception
+                Return False
             End Try
 
         End Function
