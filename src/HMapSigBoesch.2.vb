@@ -159,7 +159,7 @@ Partial Public Class HMapObjects
                     ' A turn above π is taken the short way instead. For example, 0.1 to 6.2
                     ' gives 6.1, which becomes about -0.18.
                     If SigLineStep > Math.PI Then SigLineStep -= 2F * Math.PI
-                    SigLineStep = SigLineStep / PointCol.Count
+                    SigLineStep = SigLineStep / (PointCol.Count - 1)
                 ElseIf pCalcType = 4 Then ' Quer-Winkel
                     PointColOffset = CurveToPoints(TrAct, pBorderObjID2, PointCol.Count - 1)
                     ' Reversed when the last point of border 2 is nearer to the start of
