@@ -356,7 +356,8 @@ Partial Public Class HMapObjects
                         ret = False
                     End Try
                 Else
-                    ' ret stays True here. Only an exception while writing XData returns False.
+                    ' No signature lines could be created, so False is returned.
+                    ret = False
                     TORTERIOMessaging.MessageAdd("Es konnten keine Signaturlinien generiert werden", "TORTERIO.HMap.HMapObjects.HMapSigBoesch.saveCacheData")
                 End If
             End If
@@ -401,7 +402,8 @@ Partial Public Class HMapObjects
                 End If
 
             Catch ex As System.Exception
-
+                TORTERIOMessaging.MessageAdd("Erstellen der Signatur wurde abgebrochen", _
+                           "TORTERIO.HMap.HMapObjects.HMapSigBoesch.CreateSig", ex)
             End Try
 
             Return ret
