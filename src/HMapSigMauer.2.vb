@@ -408,8 +408,8 @@ Partial Public Class HMapObjects
     ''' Schreibt alle Sign.spezifischen Objektdaten für die gegebene ObjNr
     ''' </summary>
     Public Overloads Function saveCacheData(ByRef TrAct As Transaction, ByRef AcadDoc As Document) As Boolean
-      ' The result stays True when the edges are invalid or no lines were generated. Only an
-      ' exception while writing XData sets False.
+      ' The result stays True when the edges are invalid. No generated lines or an exception
+      ' while writing XData sets False.
       saveCacheData = True
       If pBorderObjID1.IsValid AndAlso pBorderObjID2.IsValid Then
         deleteSigLines(TrAct, AcadDoc)
@@ -483,6 +483,7 @@ Partial Public Class HMapObjects
 
         Else
           TORTERIOMessaging.MessageAdd("Es konnten keine Signaturlinien generiert werden", "TORTERIO.HMap.HMapObjects.HMapSigMauer.saveCacheData", Nothing, TORTERIOMessaging.MsgTypes.All, False, Nothing)
+          saveCacheData = False
         End If
 
       End If
@@ -526,9 +527,9 @@ Partial Public Class HMapObjects
           TORTERIOMessaging.MessageAdd2("Kein Treppenkante 1 gezeigt oder Element nicht im Modellbereich", Nothing, TORTERIOMessaging.MsgTypes.UserInfo, False, Nothing)
         End If
       Catch ex As Exception
-
+        TORTERIOMessaging.MessageAdd("Erstellen der Signatur wurde abgebrochen", "TORTERIO.HMap.HMapObjects.HMapSigTreppe.CreateSig", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
       End Try
-      ' Returns Nothing on any failure. Exceptions are swallowed silently.
+      ' Returns Nothing on any failure. Exceptions are reported as messages.
       Return newDrawObj
     End Function
 
