@@ -221,6 +221,7 @@ Partial Public Class HMapObjects
                 Else
                     TORTERIOMessaging.MessageAdd("Es konnten keine Signaturlinien generiert werden", _
                            "TORTERIO.HMap.HMapObjects.HMapSigMauer.saveCacheData", Nothing, TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    saveCacheData = False
                 End If
             End If
 
@@ -400,6 +401,9 @@ Partial Public Class HMapObjects
                 End If
 
             Catch ex As Exception
+
+                TORTERIOMessaging.MessageAdd("Erstellen der Signatur wurde abgebrochen", _
+                           "TORTERIO.HMap.HMapObjects.HMapSigMauer.createSig", ex, TORTERIOMessaging.MsgTypes.All, False, Nothing)
 
             End Try
 
