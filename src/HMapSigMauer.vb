@@ -132,7 +132,7 @@ Partial Public Class HMapObjects
             deleteSigLines(TrAct, AcadDoc)
             If Not createSigLines(TrAct, AcadDoc) Then
                 MessageAdd("Es konnten keine Signaturlinien generiert werden", "TORTERIO.HMap.HMapObjects.HMapSigMauer.saveCacheData", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Alert, False, Nothing)
-                Exit Function
+                Return False
             End If
             ' Link record: Key as application name, entity type (1071), and role (1070: 1 for
             ' borders, 2 for signature lines).
