@@ -178,6 +178,8 @@ Partial Public Class HMapObjects
                     Next
                     createSigLines = True
                 End If
+                Curve1.Dispose()
+                Curve2.Dispose()
                 If My.Settings.HMapDebugOutput Then TORTERIOAcConn.AcSendMessage(" finished", True, False, True)
             End If
 
