@@ -75,6 +75,7 @@ Partial Public Class HMapObjects
                     End Try
                 Else    'createRefLines
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("Es konnten keine Signaturlinien generiert werden", "TORTERIO.HMap.HMapObjects.HMapSigMauer.saveCacheData", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
+                    saveCacheData = False
                 End If
             End If
         End Function
@@ -88,7 +89,7 @@ Partial Public Class HMapObjects
             'Lokale Variablen
             Dim BorderObj1 As Curve = Nothing
             Dim BorderObj2 As Curve = Nothing
-            ' Exceptions are swallowed, so the result stays Nothing.
+            ' Exceptions are reported, and the result stays Nothing.
             Try
                 'Start zeichnungsübergreifende Deklarationen (Prototypen)
                 Dim ModelSpace As BlockTableRecord = getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
@@ -131,6 +132,7 @@ Partial Public Class HMapObjects
                     TORTERIOTools.TORTERIOMessaging.MessageAdd2("Kein Treppenkante 1 gezeigt oder Element nicht im Modellbereich", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.WarningDialog, False, Nothing)
                 End If
             Catch ex As Exception
+                TORTERIOTools.TORTERIOMessaging.MessageAdd("Erzeugen der Signatur wurde abgebrochen", "TORTERIO.HMap.HMapObjects.HMapSigTreppe.CreateSig", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
             End Try
         End Function
 
@@ -280,6 +282,8 @@ Partial Public Class HMapObjects
                         Next
                         createSigLines = True
                     End If
+                    BorderObj1.Dispose()
+                    BorderObj2.Dispose()
                     If My.Settings.HMapDebugOutput Then TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(" finished", True, False, True)
                 End If
             End If
