@@ -224,6 +224,7 @@ Partial Public Class HMapObjects
                     End Try
                 Else
                     TORTERIOMessaging.MessageAdd("Es konnten keine Signaturlinien generiert werden", "TORTERIO.HMap.HMapObjects.HMapSigZaun.saveCacheData", Nothing, TORTERIOMessaging.MsgTypes.ErrorBox, False, Nothing)
+                    saveCacheData = False
                 End If
             End If
 
@@ -232,8 +233,8 @@ Partial Public Class HMapObjects
         Public Shared Function createSig(ByRef TrAct As Transaction, ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal CalcType As Integer) As HMapSigZaun
 
             ' Asks the user for one curve and builds a fence symbol from the stored defaults with
-            ' the given calc type. It returns Nothing on any failure, since exceptions are
-            ' swallowed.
+            ' the given calc type. It returns Nothing on any failure; exceptions are reported
+            ' as a message.
             createSig = Nothing
             Dim Border1 As Curve = Nothing
             Try
@@ -258,6 +259,7 @@ Partial Public Class HMapObjects
                     TORTERIOMessaging.MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapSigZaun.createSig", Nothing, TORTERIOMessaging.MsgTypes.ErrorEndDialog, False, Nothing)
                 End If
             Catch ex As Exception
+                TORTERIOMessaging.MessageAdd("Erzeugen der Zaun-Signatur wurde abgebrochen", "TORTERIO.HMap.HMapObjects.HMapSigZaun.createSig", ex, TORTERIOMessaging.MsgTypes.ErrorBox, False, Nothing)
             End Try
 
         End Function
