@@ -124,8 +124,8 @@ Partial Public Class HMapObjects
     '---------------------------------------------------------------------------------------
     '- Signaturlinien neu erzeugen und Signatur-Details als XData speichern ---------------
     Public Function saveCacheData(ByRef TrAct As Transaction, ByRef AcadDoc As Document) As Boolean
-        ' Result is False only when writing the XData throws. A missing border or a failed
-        ' line creation still returns True after the message.
+        ' Result is False when no lines are created or writing the XData throws. A missing
+        ' border still returns True.
         saveCacheData = True
         If pBorderObjID1.IsValid Then
             'Ref-Linien löschen
@@ -180,6 +180,7 @@ Partial Public Class HMapObjects
                 End Try
             Else    'createRefLines
                 TORTERIOTools.TORTERIOMessaging.MessageAdd("Es konnten keine Signaturlinien generiert werden", "TORTERIO.HMap.HMapObjects.HMapSigZaun.saveCacheData", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
+                saveCacheData = False
             End If
         End If
     End Function
@@ -190,7 +191,7 @@ Partial Public Class HMapObjects
         createSig = Nothing
         'Anwendung initialisieren
         Dim BorderObj As Curve = Nothing
-        ' Any exception from picking or saving is swallowed, and the caller then gets Nothing.
+        ' Any exception from picking or saving is logged, and the caller then gets Nothing.
         Try
             'Start zeichnungsübergreifende Deklarationen (Prototypen)
             Dim ModelSpace As BlockTableRecord = getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForRead)
@@ -218,6 +219,7 @@ Partial Public Class HMapObjects
                 TORTERIOTools.TORTERIOMessaging.MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapSigZaun.createSig", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.WarningDialog, False, Nothing)
             End If
         Catch ex As Exception
+            TORTERIOTools.TORTERIOMessaging.MessageAdd("Erzeugen der Signatur wurde abgebrochen", "TORTERIO.HMap.HMapObjects.HMapSigZaun.createSig", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
         End Try
     End Function
 
