@@ -675,9 +675,9 @@ Public Class HMapSurveyCoding
                         If tFileContent.Replace(vbCr, "").Replace(vbLf, "").Length <= 0 Then
                             TORTERIOMessaging.MessageAdd("ConfigFile '" & FullFileName & "' leer", "TORTERIO.HMap.HMapSurveyCoding.CodeDefItem.readConfigFile", Nothing, MsgTypes.MsgErr, False, Nothing)
                         Else
-                            ' LF is dropped and rows are split on CR. CRLF and CR-only files
-                            ' therefore split into rows, while a file with LF alone stays one row.
-                            Dim tLines() As String = tFileContent.Replace(vbLf, "").Split(vbCr)
+                            ' CRLF and LF are turned into CR and rows are split on CR. CRLF,
+                            ' CR-only and LF-only files therefore all split into rows.
+                            Dim tLines() As String = tFileContent.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(vbCr)
                             If tLines.Length <= 0 Then
                                 TORTERIOMessaging.MessageAdd("ConfigFile '" & FullFileName & "' leer", "TORTERIO.HMap.HMapSurveyCoding.CodeDefItem.readConfigFile", Nothing, MsgTypes.MsgErr, False, Nothing)
                             Else
