@@ -88,7 +88,7 @@ Public Class HMapSymbols
                         If Not tmpColl.Contains(CKP + SymName.ToUpper) Then
                             If My.Computer.FileSystem.FileExists(SymPath + "\" + SymName + ".cfg") Then
                                 Dim BlockDef As Type2Block = Type2Block.Point_ReadCfgFile(SymPath + "\" + SymName + ".cfg")
-                                If BlockDef IsNot Nothing Then
+                                If BlockDef IsNot Nothing AndAlso Not tmpColl.Contains(CKP + BlockDef.BlockName.Trim.ToUpper) Then
                                     ' The key is the block name from the .cfg, trimmed and
                                     ' upper-cased, not the file name.
                                     tmpColl.Add(BlockDef, CKP + BlockDef.BlockName.Trim.ToUpper)
@@ -284,7 +284,7 @@ Public Class HMapSymbols
         If BlockName IsNot Nothing AndAlso BlockName.Length > 0 Then
             If HMapBlockInfos.Contains(CKP + BlockName.ToUpper) Then
                 Dim BlockDef As Type2Block = CType(HMapBlockInfos(CKP + BlockName.ToUpper), Type2Block)
-                If HMapBlockGroups.Contains(CKP + BlockDef.GroupName) Then Result = CType(HMapBlockGroups(CKP + BlockDef.GroupName.ToUpper), Type2BlockGroups)
+                If HMapBlockGroups IsNot Nothing AndAlso HMapBlockGroups.Contains(CKP + BlockDef.GroupName.Trim.ToUpper) Then Result = CType(HMapBlockGroups(CKP + BlockDef.GroupName.Trim.ToUpper), Type2BlockGroups)
             End If
         End If
         Return Result
