@@ -129,7 +129,7 @@ Partial Public Class HMapValis2
                 ' select a table's elements by xdata application alone. For table "Leitung"
                 ' the name is "ValisGisBaseData_Leitung".
                 If Not rAppTabl.Has("ValisGisBaseData_" & Me.GisDbTableName) Then
-                    rAppTabl.UpgradeOpen()
+                    If Not rAppTabl.IsWriteEnabled Then rAppTabl.UpgradeOpen()
                     Dim newrec As New RegAppTableRecord
                     newrec.Name = "ValisGisBaseData_" & Me.GisDbTableName
                     rAppTabl.Add(newrec)
@@ -177,6 +177,7 @@ Partial Public Class HMapValis2
 
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd2("Fehler bei Zuweisung der Gis-Base-EED-Daten an Gis-Basiselement", ex)
+                RetBool = False
             End Try
 
             Return RetBool
@@ -250,6 +251,7 @@ Partial Public Class HMapValis2
 
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd2("Fehler bei Zuweisung der Disp-Rep-EED-Daten an Gis-Basiselement", ex)
+                RetBool = False
             End Try
 
             Return RetBool
