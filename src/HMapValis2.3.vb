@@ -48,7 +48,7 @@ Partial Public Class HMapValis2
                         Dim tmpHandle As String = tmpPntRef.Handle.ToString
 
                         '***************************************
-                        If tmpHandle = tmp_ID_Ctrl Then
+                        If tmpHandle = tmp_ID_Ctrl AndAlso tmpID = ID Then
                             ' Row data is read with the TableName argument, not the table name
                             ' found in the entity data.
                             Dim tmpDbData As HMapValis_DbData = HMapValis_DbData.getGisDataFromEntity(TrAct, tmpPntRef, TableName)
