@@ -346,7 +346,7 @@ Partial Public Class HMapValis2
 
     Private ReadOnly Property LINESPACE As Double
       Get
-        Return If(Not IsDBNull(GisDbDataRow.Item("GAP")), Convert.ToDouble(GisDbDataRow.Item("GAP")), 0)
+        Return If(Not IsDBNull(GisDbDataRow.Item("LINESPACE")), Convert.ToDouble(GisDbDataRow.Item("LINESPACE")), 0)
       End Get
     End Property
 
