@@ -89,7 +89,7 @@ Public Class HMapValis2_AdminTables
             pTableName = Row("TABLE_NAME").ToString
             ' Each all_tab_columns row carries only one column name, so only one of the two flags
             ' is set per item. A table with both LAYER and OBJ_TYPE gives two rows with the same
-            ' TABLE_NAME, and the Add in getTables then throws ArgumentException.
+            ' TABLE_NAME, and getTables then merges their flags into one item.
             pHasColumnLAYER = (Row("COLUMN_NAME").ToString.ToUpper = "LAYER") 'wenn nicht vorhanden, dann muss es eine Objekttabelle sein
             pHasColumnOBJTYPE = (Row("COLUMN_NAME").ToString.ToUpper = "OBJ_TYPE") 'wenn nicht vorhanden, dann muss es eine Objekttabelle sein
             ' All names start with "V_<TABLE_ID>_". For "V_12_LEITUNG", Split gives
@@ -100,10 +100,11 @@ Public Class HMapValis2_AdminTables
             'aus "V_<TABLE_ID>_<TABLECLASS>" wird "<TABLECLASS>"
             pTableNameWithoutVersion = Mid(pTableName, pTableID.Length + 4)
             'pObjektTyp: Eintrag in der Tabelle "OBJEKTTYP" zu dieser Version (damit der Objekttyp auch innerhalb einer Version wechseln kann)
-            If ValisAdmin_ObjektTypItem.getItems.ContainsKey(pTableNameWithoutVersion) Then
+            Dim objTypen As Dictionary(Of String, ValisAdmin_ObjektTypItem) = ValisAdmin_ObjektTypItem.getItems
+            If (Not objTypen Is Nothing) AndAlso objTypen.ContainsKey(pTableNameWithoutVersion) Then
                 ' Reached only when the class name is a key in the object type cache. Otherwise
                 ' ObjektTyp stays Nothing.
-                pObjektTyp = ValisAdmin_ObjektTypItem.getItems(False)(pTableNameWithoutVersion)
+                pObjektTyp = objTypen(pTableNameWithoutVersion)
             End If
         End Sub
 
@@ -207,7 +208,13 @@ Public Class HMapValis2_AdminTables
                     For Each r As System.Data.DataRow In rowsSelected
                         Dim neueTabelle As New ValisAdmin_TableNameItem(r)
                         ' Keyed by the full table name including the version prefix.
-                        neueListe.Add(neueTabelle.pTableName, neueTabelle)
+                        If neueListe.ContainsKey(neueTabelle.pTableName) Then
+                            Dim vorhanden As ValisAdmin_TableNameItem = neueListe(neueTabelle.pTableName)
+                            vorhanden.pHasColumnLAYER = vorhanden.pHasColumnLAYER OrElse neueTabelle.pHasColumnLAYER
+                            vorhanden.pHasColumnOBJTYPE = vorhanden.pHasColumnOBJTYPE OrElse neueTabelle.pHasColumnOBJTYPE
+                        Else
+                            neueListe.Add(neueTabelle.pTableName, neueTabelle)
+                        End If
                     Next
                 Else
                     If outputErrMsg Then
