@@ -254,7 +254,8 @@ Partial Public Class HMapValis2
                 ' Tabellenname merken
                 Dim TableName As String = GisObjTB.TableName
                 ' jetzt filtern
-                GisObjTB = GisObjTB.Select("(PLAN = 3) or (PLAN = 0)").CopyToDataTable
+                Dim FilteredRows() As System.Data.DataRow = GisObjTB.Select("(PLAN = 3) or (PLAN = 0)")
+                If FilteredRows.Length > 0 Then GisObjTB = FilteredRows.CopyToDataTable Else GisObjTB = Nothing
                 If GisObjTB IsNot Nothing AndAlso GisObjTB.Rows.Count > 0 Then
                     ' Tabelle kopiert auch den Tabellennamen, daher dort nur den Namen übertragen
                     GisObjTB.TableName = TableName
