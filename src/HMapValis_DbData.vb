@@ -383,7 +383,7 @@ Partial Public Class HMapValis2
                                     ByVal WindowCoords As Double(),
                                     ByVal OutputErrMsg As Boolean) As Boolean
 
-      Dim RetOk As Boolean
+      Dim RetOk As Boolean = True
 
       Dim tsBegin As Date = Microsoft.VisualBasic.Now
       Dim RowCount As Integer = 0
