@@ -77,7 +77,7 @@ Partial Public Class HMapValis2
                             ' stored separately from the GIS entity's handle. Only that one is
                             ' compared with the picked block.
                             If pBlkRefObj.Handle.ToString = pRepHandleStr Then
-                                If pObjTypeName = GetType(HMapValis_GisPoint).Name Then
+                                If pObjTypeName = GetType(HMapValis_GisBeschriftung).Name Then
                                     ' The stored handle is hexadecimal text, so it gets the "&h"
                                     ' prefix before CLng. For example, "2A" becomes &h2A, which is
                                     ' 42. Text that is not valid hex throws here, and the outer
@@ -487,9 +487,9 @@ Partial Public Class HMapValis2
             <Browsable(False), DisplayName("DARST_ART"), Description("Darstellungsart/Unterstreichung/Verweispfeil/..."), Category("GisProperties")>
             Public Property DarstArtObj() As Integer
                 Get
-                    ' pObj is Nothing until DarstArt is read or this property is set. Reading
-                    ' before either of those throws.
-                    pDarstArt = pObj.toInteger
+                    ' Reading goes through DarstArt, which creates the flags object from the last
+                    ' integer when it does not exist yet.
+                    pDarstArt = DarstArt.toInteger
                     Return pDarstArt
                 End Get
                 Set(ByVal value As Integer)
