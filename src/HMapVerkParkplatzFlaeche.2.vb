@@ -179,7 +179,8 @@ Partial Public Class HMapObjects
                                     Dim dblDistanceToIntPoint As Double = Double.MaxValue
                                     Dim ptIntPoint As Point3d
                                     For Each actIntPoint As Point3d In IntPointsCol
-                                        Dim dist As Double = crvGrundLine.GetPointAtDist(crvGrundLine.GetDistAtPoint(actIntPoint)).DistanceTo(actIntPoint)
+                                        Dim pt As Point3d = crvGrundLine.GetClosestPointTo(actIntPoint, False)
+                                        Dim dist As Double = crvGrundLine.GetPointAtDist(crvGrundLine.GetDistAtPoint(pt)).DistanceTo(actIntPoint)
                                         If dist < dblDistanceToIntPoint Then
                                             dblDistanceToIntPoint = dist
                                             ptIntPoint = actIntPoint
@@ -187,7 +188,7 @@ Partial Public Class HMapObjects
                                     Next
 
                                     If dblDistanceToIntPoint < Double.MaxValue Then
-                                        dblEndPar = crvGrundLine.GetDistAtPoint(ptIntPoint)
+                                        dblEndPar = crvGrundLine.GetDistAtPoint(crvGrundLine.GetClosestPointTo(ptIntPoint, False))
                                     End If
                                 End If
                             End If
@@ -215,9 +216,8 @@ Partial Public Class HMapObjects
                 '####    Anzahl Fahrzeuge beschriften:
                 '#########################################################################################
                 If Me.pTypeGeomCount > 0 AndAlso Me.pTypeGeomSymbol2.Trim.Length > 0 Then
-                    ' The label point is half of dblEndPar measured from the base line's start,
-                    ' not from dblAnfPar.
-                    Dim ptEinf As Point3d = crvGrundLine.GetPointAtDist(dblEndPar / 2)
+                    ' The label point is the middle of the section from dblAnfPar to dblEndPar.
+                    Dim ptEinf As Point3d = crvGrundLine.GetPointAtDist((dblAnfPar + dblEndPar) / 2)
                     Dim dbsModelSpace As BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
 
                     ' The setting and the placeholder are both upper-cased so the placeholder is
@@ -449,7 +449,7 @@ Partial Public Class HMapObjects
                                     If IntPointsCol.Count > 1 Then
                                         Dim ptAct = IntPointsCol(0)
                                         For i = 1 To IntPointsCol.Count - 1
-                                            If oLine.StartPoint.DistanceTo(IntPointsCol(i)) < oLine.StartPoint.DistanceTo(IntPointsCol(0)) Then
+                                            If oLine.StartPoint.DistanceTo(IntPointsCol(i)) < oLine.StartPoint.DistanceTo(oLine.EndPoint) Then
                                                 oLine.EndPoint = IntPointsCol(i)
                                             End If
                                         Next
