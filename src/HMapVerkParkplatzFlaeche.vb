@@ -15,7 +15,7 @@ Partial Public Class HMapObjects
             Dim FahrbahnCurve As Curve = Nothing
             Dim Winkel1Cuve As Curve = Nothing
             Dim Winkel2Curve As Curve = Nothing
-            ' Any exception inside ends the function with Nothing and no message.
+            ' Any exception inside ends the function with Nothing and adds a message.
             Try
                 '   User soll Gehsteigkante, Fahrbahnkante und Winkel auswählen und einen Fahrzeugtyp wählen
                 Dim cSpace As BlockTableRecord = getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForRead)
@@ -25,7 +25,8 @@ Partial Public Class HMapObjects
                 If GehsteigCurve IsNot Nothing AndAlso GehsteigCurve.OwnerId = cSpace.ObjectId Then
                     FahrbahnCurve = selectSingleCurve(TrAct, AcadDoc, vbCr & "Grenze2 wählen (Grenze zu fließendem Verkehr/Fahrbahn): ", OpenMode.ForRead, False)
                     ' Each later pick is asked only if the one before it is valid. The object is
-                    ' still built from the sidewalk curve with whatever later curves were found.
+                    ' still built from the sidewalk curve with whatever later curves were found in
+                    ' model space.
                     If FahrbahnCurve IsNot Nothing AndAlso FahrbahnCurve.OwnerId = cSpace.ObjectId Then
                         Winkel1Cuve = selectSingleCurve(TrAct, AcadDoc, vbCr & "Grenze3 wählen (für Startwinkel der Teilung): ", OpenMode.ForRead, False)
                         If Winkel1Cuve IsNot Nothing AndAlso Winkel1Cuve.OwnerId = cSpace.ObjectId Then
@@ -39,9 +40,9 @@ Partial Public Class HMapObjects
                     ' object is returned then.
                     If ParkplatzFlaeche IsNot Nothing AndAlso ParkplatzFlaeche.getDefaults() Then
                         ParkplatzFlaeche.pLineObjID = GehsteigCurve.ObjectId
-                        If Not FahrbahnCurve Is Nothing Then ParkplatzFlaeche.pCurveID2 = FahrbahnCurve.ObjectId
-                        If Not Winkel1Cuve Is Nothing Then ParkplatzFlaeche.pCurveID3 = Winkel1Cuve.ObjectId
-                        If Not Winkel2Curve Is Nothing Then ParkplatzFlaeche.pCurveID4 = Winkel2Curve.ObjectId
+                        If Not FahrbahnCurve Is Nothing AndAlso FahrbahnCurve.OwnerId = cSpace.ObjectId Then ParkplatzFlaeche.pCurveID2 = FahrbahnCurve.ObjectId
+                        If Not Winkel1Cuve Is Nothing AndAlso Winkel1Cuve.OwnerId = cSpace.ObjectId Then ParkplatzFlaeche.pCurveID3 = Winkel1Cuve.ObjectId
+                        If Not Winkel2Curve Is Nothing AndAlso Winkel2Curve.OwnerId = cSpace.ObjectId Then ParkplatzFlaeche.pCurveID4 = Winkel2Curve.ObjectId
                         ' The object is returned only if saving its cache data succeeds. Otherwise
                         ' the result stays Nothing.
                         If ParkplatzFlaeche.saveCacheData(TrAct, AcadDoc) Then
@@ -54,6 +55,7 @@ Partial Public Class HMapObjects
                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapParkplatzFlaeche.createObj")
                 End If
             Catch ex As Exception
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(ex.Message, "TORTERIO.HMap.HMapObjects.HMapParkplatzFlaeche.createObj")
             End Try
         End Function
 
