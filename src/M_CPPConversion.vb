@@ -31,6 +31,7 @@ Module M_CPPConversion
                 Case "e", "E" : desiredType = "E" : desiredDefaultPrecisionOrLength = 6
                 Case "s", "S"
                     Throw New ArgumentException("String type format string not supported", "format")
+                Case Else : Return ret
             End Select
             If m.Groups(propertyName).Success Then
                 desiredDefaultPrecisionOrLength = Integer.Parse(m.Groups(propertyName).Value)
