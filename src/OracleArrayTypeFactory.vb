@@ -4,8 +4,8 @@ Public MustInherit Class OracleArrayTypeFactoryBase(Of T)
     Implements IOracleArrayTypeFactory
 
     Public Function CreateArray(ByVal numElems As Integer) As Array Implements IOracleArrayTypeFactory.CreateArray
-        ' VB takes the upper bound: 3 elements means T(2); zero or less still yields one.
-        If (numElems > 0) Then
+        ' VB takes the upper bound: 3 elements means T(2), zero means T(-1); less than zero still yields one.
+        If (numElems >= 0) Then
             Return New T(numElems - 1) {}
         End If
         Return New T(0) {}
