@@ -115,6 +115,7 @@ Public Class TORTERIOGeomConvert
                         textFile = Nothing
                      Catch ex As Exception
                         Debug.Print(ex.Message)
+                        MessageAdd("Error saving pointfile '" & FileNamePnts & "'.", "TORTERIO.HMap.TORTERIOGeomConvert.TORTERIOGeomToPoints_importGML", ex, MsgTypes.All, False, Nothing)
                      End Try
                   End If
 
@@ -334,6 +335,10 @@ Public Class TORTERIOGeomConvert
                trReadOnly.Dispose()
                trReadOnly = Nothing
             End If
+            If f IsNot Nothing Then
+               If Not f.IsDisposed Then f.Dispose()
+               f = Nothing
+            End If
          End Try
       End If
 
@@ -517,6 +522,7 @@ Public Class TORTERIOGeomConvert
    ''' PntsFromFaces01.txt in that folder.
    ''' </summary>
    Public Shared Sub TORTERIOGeomToPoints_createPointsFromTriangles()
+      Dim Akt_LastID As Long = MessagesLastID(MsgTypes.All)
       Dim BasePntsFileName As String = "PntsFromFaces01.txt"
       Dim BasePntsDict As New Dictionary(Of String, PntItem)
 
@@ -574,6 +580,9 @@ Public Class TORTERIOGeomConvert
 
             Catch ex As Exception
                Debug.Print(ex.Message)
+               MessageAdd("Error reading DWG file '" & dwgfile & "'.", _
+                          "TORTERIO.HMap.TORTERIOGeomConvert.TORTERIOGeomToPoints_createPointsFromTriangles", _
+                          ex, MsgTypes.All, False, Nothing)
             Finally
                If tr IsNot Nothing Then
                   tr.Dispose()
@@ -613,12 +622,18 @@ Public Class TORTERIOGeomConvert
                   textFile = Nothing
                Catch ex As Exception
                   Debug.Print(ex.Message)
+                  MessageAdd("Error saving pointfile '" & FileNameNodes & "'.", _
+                             "TORTERIO.HMap.TORTERIOGeomConvert.TORTERIOGeomToPoints_createPointsFromTriangles", _
+                             ex, MsgTypes.All, False, Nothing)
                End Try
             End If
          End If
 
       End If
 
+      If MessagesErrOccured(Akt_LastID) Then
+         MessagesShow(Akt_LastID, MsgTypes.All, Nothing, False, False)
+      End If
    End Sub
 #End Region
 End Class
