@@ -182,10 +182,9 @@ Public Class Type2Block
                         ReadType2Block.AutoRotate = CInt(Val(strKeyvalPair(1).Trim))
                     Case "AUTOROTATEANGLE"
                         ' The angle is given in degrees and stored in radians, so 90 becomes about
-                        ' 1.5708. The dot is swapped for a comma before CDbl, which parses by the
-                        ' current culture, so "45.5" is read as 45.5 only where the comma is the
-                        ' decimal separator.
-                        ReadType2Block.AutoRotateAngleRad = CDbl(Replace(Trim(strKeyvalPair(1)), ".", ",")) * Math.PI / 180
+                        ' 1.5708. A comma is swapped for a dot and the value is parsed with the
+                        ' invariant culture, so "45.5" and "45,5" are both read as 45.5.
+                        ReadType2Block.AutoRotateAngleRad = Double.Parse(Replace(Trim(strKeyvalPair(1)), ",", "."), System.Globalization.CultureInfo.InvariantCulture) * Math.PI / 180
                     Case "ISLABEL"
                         ReadType2Block.IsLabel = CInt(Val(strKeyvalPair(1).Trim))
                     Case "ATT"
@@ -193,12 +192,11 @@ Public Class Type2Block
                         ' A second ATT line with the same name makes Add throw, which stops the
                         ' read at that line.
                         ReadType2Block.Attributes.Add(Att, "TORTERIOKey_" & Att.AttName, Nothing, Nothing)
-                        ' Names taken from the tag part are added without a duplicate check, so a
-                        ' repeated name throws and ends the read. The text part below checks for
-                        ' repeats instead.
+                        ' Names taken from the tag part are added only once; a repeated name keeps
+                        ' the first entry. The text part below also reports repeats.
                         For j As Integer = 0 To TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_CharCount(Att.TagString, "<") - 1
                             Dim Prop As New Type2BlockProperties(Trim(TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart2(Att.TagString, j, "<", ">", False)))
-                            If Len(Prop.PropName) > 0 Then ReadType2Block.Properties.Add(Prop, "TORTERIOKey_" & Prop.PropName, Nothing, Nothing)
+                            If Len(Prop.PropName) > 0 AndAlso Not ReadType2Block.Properties.Contains("TORTERIOKey_" & Prop.PropName) Then ReadType2Block.Properties.Add(Prop, "TORTERIOKey_" & Prop.PropName, Nothing, Nothing)
                             If Prop.PropName.ToUpper = "PNR" Then ReadType2Block.pIncludes_PNR = True
                             If Prop.PropName.ToUpper = "HOEHE" Then ReadType2Block.pIncludes_HOEHE = True
                             If Prop.PropName.ToUpper = "GNR" Then ReadType2Block.pIncludes_GNR = True
@@ -227,9 +225,9 @@ Public Class Type2Block
                             If Prop.PropName.ToUpper = "HOEHE_MAX" Then ReadType2Block.pIncludes_HoeheMax = True
                             If Prop.PropName.ToUpper = "DATUM" Then ReadType2Block.pIncludes_DATUM = True
                             Prop = Nothing
-                            'Lies 'Att.AttVisibleEnable' aus der ersten Zeile in der CFG-Datei (z.B.:   {ATT1}{41<Text>}{V})
-                            Att.AttVisibleEnable = ((j < 1) And TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart2(strCfgLines(i), 0, "{", "}", False) = "V")
                         Next
+                        'Lies 'Att.AttVisibleEnable' aus der ersten Zeile in der CFG-Datei (z.B.:   {ATT1}{41<Text>}{V})
+                        Att.AttVisibleEnable = (TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart2(strCfgLines(i), 0, "{", "}", False) = "V")
                         Att = Nothing
                         intAttIndex += 1
                 End Select
