@@ -490,10 +490,10 @@ Done:
     ''' </summary>
     Private Sub CMD_CommandStartTop_Click(sender As Object, e As EventArgs) Handles CMD_CommandStartTop.Click, CMD_CommandStartBottom.Click
 
-        Debug.Print("Autograf Command Start: " & getCommandItemString(pMenMainSelected) & " / " & getCommandItemString(pMenSubSelected))
+        Debug.Print("Autograf Command Start: " & getCommandGroupString(pMenMainSelected) & " / " & getCommandItemString(pMenSubSelected))
 
 
-        RaiseEvent CommandStarted(getCommandItemString(pMenMainSelected), getCommandItemString(pMenSubSelected), PG_CommandSettings.SelectedObject)
+        RaiseEvent CommandStarted(getCommandGroupString(pMenMainSelected), getCommandItemString(pMenSubSelected), PG_CommandSettings.SelectedObject)
 
         HMapClassesAG.HMapClassBaseAG.startCommandGlobal(PG_CommandSettings, TXT_CommandName)
     End Sub
