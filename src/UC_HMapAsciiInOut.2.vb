@@ -70,7 +70,7 @@ Partial Public Class UC_HMapAsciiInOut
         ' The code-list controls are filled before the saved checkbox state is restored.
         Me.InitializeCodelistControls()
 
-        Me.CHK_AsciiImport_UseBlockNameFromList.Checked = My.Settings.AppForm_AsciiInOut_CodeListUse
+        Me.CHK_AsciiImport_UseBlockNameFromList.Checked = My.Settings.AppForm_AsciiInOut_CodeListUse AndAlso Me.COMB_AsciiImport_UseBlockNameFromList.Items.Count > 0
 
 
     End Sub
