@@ -52,7 +52,8 @@ Partial Public Class UC_HMapAsciiInOut
                 ' The order of the fields here is the column layout of a saved format line.
                 ' Changing the order, or inserting a field, changes what each position means in
                 ' every line written from then on. The name and the layer, CSV and datum fields
-                ' are trimmed; the other fields are written as typed.
+                ' are trimmed (a separator of only a space or tab is kept); the other fields are
+                ' written as typed.
                 Dim sNewEntry As String = sFormatName & "|"
                 sNewEntry &= TXT_PNrFrom.Text & "|" & TXT_PNrTo.Text & "|"
                 sNewEntry &= TXT_XFrom.Text & "|" & TXT_XTo.Text & "|"
@@ -74,7 +75,7 @@ Partial Public Class UC_HMapAsciiInOut
                 sNewEntry &= TXT_AsciiPntLayerNameFrom.Text.Trim & "|"
                 sNewEntry &= TXT_AsciiPntLayerNameTo.Text.Trim & "|"
                 sNewEntry &= CStr(IIf(CHK_AsciiPntImport_IsCSV.Checked, "Y", "N")) & "|"
-                sNewEntry &= TXT_AsciiPntImport_CsvSeparator.Text.Trim & "|"
+                sNewEntry &= If(TXT_AsciiPntImport_CsvSeparator.Text.Trim.Length > 0, TXT_AsciiPntImport_CsvSeparator.Text.Trim, TXT_AsciiPntImport_CsvSeparator.Text) & "|"
                 sNewEntry &= TXT_AsciiPntDatumFrom.Text.Trim & "|"
                 sNewEntry &= TXT_AsciiPntDatumTo.Text.Trim
 
@@ -163,7 +164,7 @@ Partial Public Class UC_HMapAsciiInOut
                 sLstFullPath = My.Computer.FileSystem.CombinePath(sLstFullPath, COMB_AsciiImport_UseBlockNameFromList.Text)
 
                 If My.Computer.FileSystem.FileExists(sLstFullPath) Then
-                    Dim sFileContent() As String = Split(My.Computer.FileSystem.ReadAllText(sLstFullPath), vbCrLf)
+                    Dim sFileContent() As String = Split(My.Computer.FileSystem.ReadAllText(sLstFullPath).Replace(vbCrLf, vbLf), vbLf)
                     If sFileContent.GetLength(0) > 0 Then
                         ' The header line selects the type-01 parser. The header itself starts
                         ' with "#", so the loop skips it. Type-00 lines must also contain ";".
