@@ -319,9 +319,10 @@ Partial Public Class UC_HMapAsciiInOut
                             ' including empty, means not CSV.
                             Me.CHK_AsciiPntImport_IsCSV.Checked = rec(iRec).Trim.ToUpper.StartsWith("Y")
                         Case 31
-                            ' An empty separator field keeps the default ";".
-                            If rec(iRec).Trim.Length > 0 Then
-                                Me.TXT_AsciiPntImport_CsvSeparator.Text = rec(iRec).Trim
+                            ' An empty separator field keeps the default ";"; a space or tab
+                            ' is kept as it is.
+                            If rec(iRec).Length > 0 Then
+                                Me.TXT_AsciiPntImport_CsvSeparator.Text = If(rec(iRec).Trim.Length > 0, rec(iRec).Trim, rec(iRec))
                             End If
 
                         Case 32
@@ -440,9 +441,11 @@ Partial Public Class UC_HMapAsciiInOut
         Friend Sub New(ByRef UC As UC_HMapAsciiInOut, ByVal AsciiLine As String, ByRef FieldOrder As SortedList(Of Integer, String))
             Try
                 If (Not AsciiLine Is Nothing) AndAlso AsciiLine.Length > 0 AndAlso Not AsciiLine.StartsWith("#") AndAlso Not AsciiLine.StartsWith("'") Then
-                    ' The separator is trimmed, so a space or tab separator becomes empty. Split
-                    ' then returns the whole line as a single field.
-                    Dim fields() As String = Split(AsciiLine, UC.TXT_AsciiPntImport_CsvSeparator.Text.Trim)
+                    ' The separator is trimmed, unless it consists only of whitespace such as a
+                    ' space or tab, in which case it is used as entered.
+                    Dim sep As String = UC.TXT_AsciiPntImport_CsvSeparator.Text
+                    If sep.Trim.Length > 0 Then sep = sep.Trim
+                    Dim fields() As String = Split(AsciiLine, sep)
                     Dim iRec As Integer = 0
                     For Each fldorde As KeyValuePair(Of Integer, String) In FieldOrder
 
