@@ -130,7 +130,8 @@ Partial Public Class UC_HMapAsciiInOut
     ''' <summary>
     ''' Base for parsed code list entries. Code is trimmed and upper-cased. CodeOrder comes from an
     ''' 8-digit counter shared by all instances, so the strings sort in creation order up to
-    ''' 99999999.
+    ''' 99999999; a non-empty given order is put in front of it, so entries sort by that order
+    ''' first and lines with the same order stay apart.
     ''' </summary>
     Public Class HMapCodeTypeItemBase
         Private Shared pCODE_ODER_Counter As Integer = 0
@@ -149,6 +150,7 @@ Partial Public Class UC_HMapAsciiInOut
         Public Sub New(ByVal CodeStr As String, ByVal CodeOrder As String)
             pCODE_ODER_Counter += 1
             pCODE_ORDER = Format(pCODE_ODER_Counter, "00000000")
+            If CodeOrder IsNot Nothing AndAlso CodeOrder.Trim.Length > 0 Then pCODE_ORDER = CodeOrder.Trim & pCODE_ORDER
             pCODE = CodeStr.Trim.ToUpper
         End Sub
 
