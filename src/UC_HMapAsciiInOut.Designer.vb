@@ -1263,7 +1263,7 @@ Partial Class UC_HMapAsciiInOut
         'FDLG_AsciiFile_Select
         '
         Me.FDLG_AsciiFile_Select.CheckFileExists = False
-        Me.FDLG_AsciiFile_Select.DefaultExt = "*.asc"
+        Me.FDLG_AsciiFile_Select.DefaultExt = "asc"
         Me.FDLG_AsciiFile_Select.FileName = "OpenFileDialog1"
         Me.FDLG_AsciiFile_Select.Filter = "ASC-Dateien|*.asc|TXT-Dateien|*.txt|Alle Dateien|*.*"
         Me.FDLG_AsciiFile_Select.SupportMultiDottedExtensions = True
