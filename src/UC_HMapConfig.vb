@@ -282,9 +282,9 @@ Public Class UC_HMapConfig
                 Return My.Settings.HMapPnt_HeightDecSep
             End Get
             Set(value As String)
-                ' Nothing or "" is refused with a message, and the old separator is kept. Accepted
-                ' values are stored trimmed.
-                If value IsNot Nothing AndAlso value.Length > 0 Then
+                ' Nothing, "" or only whitespace is refused with a message, and the old separator
+                ' is kept. Accepted values are stored trimmed.
+                If value IsNot Nothing AndAlso value.Trim.Length > 0 Then
                     My.Settings.HMapPnt_HeightDecSep = value.Trim
                 Else
                     MsgBox("Angegebenes Zeichnen als Dezimaltrennung nicht gültig")
@@ -364,7 +364,7 @@ Public Class UC_HMapConfig
         <DisplayName("Valis Interface aktivieren"), Description("ob Valis Interface aktiviert oder deaktiviert sein soll"), Category("X_EXTENSIONS"), [ReadOnly](True)>
         Public Property ValisInterfaceEnable As Boolean
             Get
-                Return False
+                Return My.Settings.ModuleUse_Valis
             End Get
             Set(value As Boolean)
                 If value <> My.Settings.ModuleUse_Valis Then
@@ -381,7 +381,7 @@ Public Class UC_HMapConfig
         <DisplayName("HMap-Autograf Interface aktivieren"), Description("ob HMap-Autograf Interface aktiviert oder deaktiviert sein soll"), Category("X_EXTENSIONS"), [ReadOnly](True)>
         Public Property AutografInterfaceEnable As Boolean
             Get
-                Return False
+                Return My.Settings.ModuleUse_Autograf
             End Get
             Set(value As Boolean)
                 If value <> My.Settings.ModuleUse_Autograf Then
