@@ -173,15 +173,18 @@ Partial Public Class UC_HMapMainUI
             Catch ex As Exception
             End Try
 
-            For Each HMapBlockGroup As Type2BlockGroups In HMapBlockGroups
-                Dim IDX As Integer = COMB_AcadBlockCodeGroups.Items.Add(HMapBlockGroup.GroupName)
-                If HMapBlockGroup.GroupName = LastSelectedGroupName Then
-                    ' n counts from zero alongside each Add, so Items(n) is the item just
-                    ' added, given the list starts empty.
-                    COMB_AcadBlockCodeGroups.SelectedItem = COMB_AcadBlockCodeGroups.Items(n)
-                End If
-                n = n + 1
-            Next
+            ' No groups are set when no loaded block has properties.
+            If HMapBlockGroups IsNot Nothing Then
+                For Each HMapBlockGroup As Type2BlockGroups In HMapBlockGroups
+                    Dim IDX As Integer = COMB_AcadBlockCodeGroups.Items.Add(HMapBlockGroup.GroupName)
+                    If HMapBlockGroup.GroupName = LastSelectedGroupName Then
+                        ' n counts from zero alongside each Add, so Items(n) is the item just
+                        ' added, given the list starts empty.
+                        COMB_AcadBlockCodeGroups.SelectedItem = COMB_AcadBlockCodeGroups.Items(n)
+                    End If
+                    n = n + 1
+                Next
+            End If
 
             ' Falls back to the first group when the stored group is not present. Setting
             ' SelectedItem fires the group handler, which fills the block code list.
@@ -332,15 +335,17 @@ Partial Public Class UC_HMapMainUI
                 LastSelectedGroupName = My.Settings.LastSelected_COMB_AcadBlockCodeGroups
             Catch ex As Exception
             End Try
-            For Each HMapBlockGroup As Type2BlockGroups In HMapBlockGroups
-                If Not (COMB_AcadBlockCodeGroups.Items.Contains(HMapBlockGroup.GroupName)) Then
-                    Dim IDX As Integer = COMB_AcadBlockCodeGroups.Items.Add(HMapBlockGroup.GroupName)
-                    If HMapBlockGroup.GroupName = LastSelectedGroupName Then
-                        COMB_AcadBlockCodeGroups.SelectedItem = COMB_AcadBlockCodeGroups.Items(n)
+            If HMapBlockGroups IsNot Nothing Then
+                For Each HMapBlockGroup As Type2BlockGroups In HMapBlockGroups
+                    If Not (COMB_AcadBlockCodeGroups.Items.Contains(HMapBlockGroup.GroupName)) Then
+                        Dim IDX As Integer = COMB_AcadBlockCodeGroups.Items.Add(HMapBlockGroup.GroupName)
+                        If HMapBlockGroup.GroupName = LastSelectedGroupName Then
+                            COMB_AcadBlockCodeGroups.SelectedItem = COMB_AcadBlockCodeGroups.Items(IDX)
+                        End If
+                        n = n + 1
                     End If
-                    n = n + 1
-                End If
-            Next
+                Next
+            End If
             If COMB_AcadBlockCodeGroups.SelectedItem Is Nothing AndAlso COMB_AcadBlockCodeGroups.Items.Count > 0 Then
                 COMB_AcadBlockCodeGroups.SelectedItem = COMB_AcadBlockCodeGroups.Items.Item(0)
             End If
@@ -436,6 +441,7 @@ Partial Public Class UC_HMapMainUI
                 ' empty white preview. Exceptions are swallowed.
                 Dim g As Graphics = PIC_DWGThumbNail_FileName.CreateGraphics
                 g.Clear(Color.White)
+                g.Dispose()
 
                 Dim DropBlock As Type2Block
 
