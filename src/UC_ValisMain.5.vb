@@ -369,7 +369,9 @@ Partial Public Class UC_ValisMain
 	End Sub
 
 	Private Sub CMD_DwgTemplateLayouts_Refresh_Click(sender As Object, e As EventArgs) Handles CMD_DwgTemplateLayouts_Refresh.Click
+		Dim LastMsg As Long = MessagesLastID(MsgTypes.Default)
 		PlotTemplateLayout_updateList()
+		If LastMsg < MessagesLastID(MsgTypes.Default) Then MessagesShow(LastMsg, MsgTypes.Default, Nothing, True, False)
 	End Sub
 
 	Private Sub PlotTemplateLayout_updateList()
@@ -404,6 +406,7 @@ Partial Public Class UC_ValisMain
 					COMB04_PlotTemplateLayouts.SelectedIndex = 0
 				End If
 			Catch ex As Exception
+				MessageAdd2("Fehler beim Lesen der Plotvorlage: " & COMB04_PlotTemplate.Text, ex, MsgTypes.Default, False, Nothing)
 			Finally
 				If Not acTrans Is Nothing Then acTrans.Dispose()
 				If Not tmpDwg Is Nothing AndAlso tmpDwg.IsDisposed = False Then tmpDwg.Dispose()
