@@ -80,6 +80,8 @@ Partial Public Class UC_ValisMain
 
                                 'LOCK the Document
                                 '###############################################################################################################
+                                If mTrans IsNot Nothing Then mTrans.Dispose() : mTrans = Nothing
+                                If mDocLock IsNot Nothing Then mDocLock.Dispose() : mDocLock = Nothing
                                 mDocLock = mDoc.LockDocument()
                                 '###############################################################################################################
 
