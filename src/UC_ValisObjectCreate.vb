@@ -153,7 +153,7 @@ Public Class UC_ValisObjectCreate
                     pGisType = Nothing
             End Select
         Else
-            COMB_01_GisObjectType.SelectedItem = "undefiniert"
+            COMB_01_GisObjectType.SelectedIndex = -1
         End If
 
     End Sub
@@ -198,6 +198,7 @@ Public Class UC_ValisObjectCreate
         ' Both grids are cleared first, so a type without creation properties leaves them empty.
         PG_CreationPropsGIS.SelectedObject = Nothing
         PG_CreationPropsDATA.SelectedObject = Nothing
+        COMB_02_DataType.Items.Clear()
         ' Only point, line and label types get creation properties and data types; every other
         ' type only posts a message.
         Select Case COMB_01_GisObjectType.Text
