@@ -77,10 +77,13 @@ Public Class ValisApp
           Dim isContained As Boolean = False
           For Each tAcadDoc As Document In Bricscad.ApplicationServices.Application.DocumentManager
             ' Documents are matched by Name, here and in getValisDoc.
-            If tAcadDoc.Name = chkValisDoc.AcadDoc.Name Then
-              isContained = True
-              Exit For
-            End If
+            Try
+              If tAcadDoc.Name = chkValisDoc.AcadDoc.Name Then
+                isContained = True
+                Exit For
+              End If
+            Catch ex As Exception
+            End Try
           Next
           If Not isContained Then
             pValisDocColl.Remove(chkValisDoc)
@@ -90,11 +93,11 @@ Public Class ValisApp
         getValisDocCurrent(SendErrMsg)
 
       Catch ex As Exception
+        refreshValisDocColl = False
       End Try
     End If
-    ' Callers get True in every case. The version probe only decides whether the refresh runs, and
-    ' errors during the refresh are swallowed.
-    Return True
+    ' Callers get False when the version probe fails or the refresh throws, True otherwise.
+    Return refreshValisDocColl
   End Function
 
   Private Sub finalizeDocColl()
