@@ -359,6 +359,7 @@ Public Class ValisDbConnect
                 sessionInfo.Language = "GERMAN"
                 testConn.pOraConn.SetSessionInfo(sessionInfo)
                 testConn.pOraConn.Close()
+                retVal = True
                 MsgBox("Connection successful")
             Catch ex As Exception
                 If sendErrMsg Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Connection failed", ex, MsgTypes.Exception)
@@ -459,7 +460,7 @@ Public Class ValisDbConnect
                         Dim SqlStr As String = "SELECT COUNT(*) as ANZ FROM <TABLENAME> WHERE ""USER"" = 0"
                         Dim resTab As DataTable = getData(SqlStr.Replace("<TABLENAME>", pItem.TableName), False, False, "TB01", False, False, True)
                         Dim resCount As Integer = CInt(resTab.Rows(0)("ANZ"))
-                        If resCount > 1 Then outText = outText & vbNewLine & vbTab & "Tablename: " & pItem.TableName & " " & resCount.ToString
+                        If resCount > 0 Then outText = outText & vbNewLine & vbTab & "Tablename: " & pItem.TableName & " " & resCount.ToString
                     End If
                 Next
                 outText &= vbNewLine & vbNewLine
@@ -519,13 +520,16 @@ Public Class ValisDbConnect
                 SqlStr = SqlStr & " WHERE " & getSdoFilterSql(gisTableName, WindowCoords)
             End If
             Dim newCachedTab As DataTable = getData(SqlStr, False, True, gisTableName, False, False, True)
-            ' The primary key on ID is required by the Rows.Contains checks used when rows are
-            ' added to the cache.
-            newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
-            newCachedTab.AcceptChanges()
+            If Not newCachedTab Is Nothing Then
+                ' The primary key on ID is required by the Rows.Contains checks used when rows are
+                ' added to the cache.
+                newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
+                newCachedTab.AcceptChanges()
 
-            pTableCached_SYMBOL = newCachedTab
-            pTableCached_SYMBOL_TableName = gisTableName
+                pTableCached_SYMBOL = newCachedTab
+                pTableCached_SYMBOL_TableName = gisTableName
+                pTableCached_SYMBOL_WindowCoords = If(WindowCoords Is Nothing, Nothing, CType(WindowCoords.Clone(), Double()))
+            End If
         End If
 
         Return pTableCached_SYMBOL
@@ -582,6 +586,7 @@ Public Class ValisDbConnect
 
                 pTableCached_GRAFIK = newCachedTab
                 pTableCached_GRAFIK_TableName = gisTableName
+                pTableCached_GRAFIK_WindowCoords = If(WindowCoords Is Nothing, Nothing, CType(WindowCoords.Clone(), Double()))
             End If
         End If
 
@@ -605,9 +610,11 @@ Public Class ValisDbConnect
         Dim TargetIDs As String = IDs
         If pTableCached_GRAFIK Is Nothing Then
             pTableCached_GRAFIK = getTableByIDs_GRAFIK(TargetIDs)
-            pTableCached_GRAFIK.PrimaryKey = New DataColumn() {pTableCached_GRAFIK.Columns("ID")}
-            pTableCached_GRAFIK.AcceptChanges()
-            pTableCached_GRAFIK_TableName = HMapValis2.HMapValis_GisLine.getGisTableName
+            If Not pTableCached_GRAFIK Is Nothing Then
+                pTableCached_GRAFIK.PrimaryKey = New DataColumn() {pTableCached_GRAFIK.Columns("ID")}
+                pTableCached_GRAFIK.AcceptChanges()
+                pTableCached_GRAFIK_TableName = HMapValis2.HMapValis_GisLine.getGisTableName
+            End If
         Else
             Dim addTab As DataTable = getTableByIDs_GRAFIK(TargetIDs)
             If Not addTab Is Nothing AndAlso addTab.Rows.Count > 0 Then
@@ -719,11 +726,14 @@ Public Class ValisDbConnect
                 SqlStr = SqlStr & " WHERE " & getSdoFilterSql(gisTableName, WindowCoords)
             End If
             Dim newCachedTab As DataTable = getData(SqlStr, False, True, gisTableName, False, False, True)
-            newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
-            newCachedTab.AcceptChanges()
+            If Not newCachedTab Is Nothing Then
+                newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
+                newCachedTab.AcceptChanges()
 
-            pTableCached_POLYGON = newCachedTab
-            pTableCached_POLYGON_TableName = gisTableName
+                pTableCached_POLYGON = newCachedTab
+                pTableCached_POLYGON_TableName = gisTableName
+                pTableCached_POLYGON_WindowCoords = If(WindowCoords Is Nothing, Nothing, CType(WindowCoords.Clone(), Double()))
+            End If
         End If
 
         Return pTableCached_POLYGON
@@ -744,9 +754,11 @@ Public Class ValisDbConnect
         Dim TargetIDs As String = IDs
         If pTableCached_POLYGON Is Nothing Then
             pTableCached_POLYGON = getTableByIDs_POLYGON(TargetIDs)
-            pTableCached_POLYGON.PrimaryKey = New DataColumn() {pTableCached_POLYGON.Columns("ID")}
-            pTableCached_POLYGON.AcceptChanges()
-            pTableCached_POLYGON_TableName = HMapValis2.HMapValis_GisPolygon.getGisTableName
+            If Not pTableCached_POLYGON Is Nothing Then
+                pTableCached_POLYGON.PrimaryKey = New DataColumn() {pTableCached_POLYGON.Columns("ID")}
+                pTableCached_POLYGON.AcceptChanges()
+                pTableCached_POLYGON_TableName = HMapValis2.HMapValis_GisPolygon.getGisTableName
+            End If
         Else
             Dim addTab As DataTable = getTableByIDs_POLYGON(TargetIDs)
             If Not addTab Is Nothing AndAlso addTab.Rows.Count > 0 Then
@@ -801,6 +813,7 @@ Public Class ValisDbConnect
 
             'Spalten ermitteln
             Dim pTempTab As DataTable = getData("Select * FROM " & gisTableName & " WHERE ROWNUM = 1", False, True, gisTableName, False, False, True)
+            If pTempTab Is Nothing Then Return pTableCached_BESCHRIFTUNG
             Dim SqlStr As String = "Select "
             For Each pCol As DataColumn In pTempTab.Columns
                 If pCol.ColumnName.ToUpper = "TEXT" Then
@@ -820,11 +833,14 @@ Public Class ValisDbConnect
                 SqlStr = SqlStr & " WHERE " & getSdoFilterSql(gisTableName, WindowCoords)
             End If
             Dim newCachedTab As DataTable = getData(SqlStr, False, True, gisTableName, False, False, True)
-            newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
-            newCachedTab.AcceptChanges()
+            If Not newCachedTab Is Nothing Then
+                newCachedTab.PrimaryKey = New DataColumn() {newCachedTab.Columns("ID")}
+                newCachedTab.AcceptChanges()
 
-            pTableCached_BESCHRIFTUNG = newCachedTab
-            pTableCached_BESCHRIFTUNG_TableName = gisTableName
+                pTableCached_BESCHRIFTUNG = newCachedTab
+                pTableCached_BESCHRIFTUNG_TableName = gisTableName
+                pTableCached_BESCHRIFTUNG_WindowCoords = If(WindowCoords Is Nothing, Nothing, CType(WindowCoords.Clone(), Double()))
+            End If
         End If
 
         Return pTableCached_BESCHRIFTUNG
@@ -845,9 +861,11 @@ Public Class ValisDbConnect
         Dim TargetIDs As String = IDs
         If pTableCached_BESCHRIFTUNG Is Nothing Then
             pTableCached_BESCHRIFTUNG = getTableByIDs_BESCHRIFTUNG(TargetIDs)
-            pTableCached_BESCHRIFTUNG.PrimaryKey = New DataColumn() {pTableCached_BESCHRIFTUNG.Columns("ID")}
-            pTableCached_BESCHRIFTUNG.AcceptChanges()
-            pTableCached_BESCHRIFTUNG_TableName = HMapValis2.HMapValis_GisBeschriftung.getGisTableName
+            If Not pTableCached_BESCHRIFTUNG Is Nothing Then
+                pTableCached_BESCHRIFTUNG.PrimaryKey = New DataColumn() {pTableCached_BESCHRIFTUNG.Columns("ID")}
+                pTableCached_BESCHRIFTUNG.AcceptChanges()
+                pTableCached_BESCHRIFTUNG_TableName = HMapValis2.HMapValis_GisBeschriftung.getGisTableName
+            End If
         Else
             Dim addTab As DataTable = getTableByIDs_BESCHRIFTUNG(TargetIDs)
             If Not addTab Is Nothing AndAlso addTab.Rows.Count > 0 Then
@@ -863,15 +881,19 @@ Public Class ValisDbConnect
     End Function
 
     ''' <summary>
-    ''' Only the rows are removed; the tables, their schema and the remembered table names stay. A
-    ''' later getTableCached_* call for the same table and window can therefore return the emptied
-    ''' table without querying again.
+    ''' Only the rows are removed; the tables, their schema and the remembered table names stay. The
+    ''' remembered windows become an empty window that equals no window, so the next getTableCached_*
+    ''' call without useLastWindowCoords loads again; with useLastWindowCoords it keeps the table.
     ''' </summary>
     Friend Shared Sub clearCacheAll()
         If Not pTableCached_SYMBOL Is Nothing Then pTableCached_SYMBOL.Rows.Clear()
         If Not pTableCached_GRAFIK Is Nothing Then pTableCached_GRAFIK.Rows.Clear()
         If Not pTableCached_POLYGON Is Nothing Then pTableCached_POLYGON.Rows.Clear()
         If Not pTableCached_BESCHRIFTUNG Is Nothing Then pTableCached_BESCHRIFTUNG.Rows.Clear()
+        pTableCached_SYMBOL_WindowCoords = New Double() {}
+        pTableCached_GRAFIK_WindowCoords = New Double() {}
+        pTableCached_POLYGON_WindowCoords = New Double() {}
+        pTableCached_BESCHRIFTUNG_WindowCoords = New Double() {}
     End Sub
 
     Friend Shared Function addRowsToPUNKTfromGRAFIK(ByRef SourceTable As DataTable) As DataTable
@@ -1007,10 +1029,10 @@ Public Class ValisDbConnect
         Dim highIdx As Integer = IDStrArr.GetUpperBound(0)
         For IDx As Integer = lowIdx To highIdx
             Dim thisIDStr As String = IDStrArr(IDx)
-            ' Every ID in IDStrArr must exist in SourceRows. Otherwise quellRow is empty and
-            ' indexing it throws. A duplicate ID puts the same row in two positions.
+            ' An ID missing from SourceRows leaves its slot Nothing. A duplicate ID puts the
+            ' same row in two positions.
             Dim quellRow As DataRow() = sourceTab.Select("ID =" & thisIDStr)
-            retVal(IDx) = quellRow(0)
+            If quellRow.Length > 0 Then retVal(IDx) = quellRow(0)
         Next
 
         Return retVal
@@ -1053,6 +1075,8 @@ Public Class ValisDbConnect
         Private Shared pDbTablesCached_Prefix As String = ""
         Public Shared Function getValisTables(PrefixStr As String) As SortedList(Of String, ValisDbTable)
             If pDbTablesCached Is Nothing OrElse pDbTablesCached_Prefix <> PrefixStr Then
+                pDbTablesCached = Nothing
+                pDbTablesCached_Prefix = PrefixStr
                 ' In LIKE, an underscore in the prefix matches any single character, so the prefix
                 ' can match more table names than the literal text.
                 Dim SqlStr As String = "SELECT table_name FROM ALL_TABLES WHERE table_name like '" & Replace(PrefixStr, "'", "''") & "%'"
