@@ -336,7 +336,7 @@ Partial Public Class ValisDoc
 
                 End If
 
-            ElseIf AskForPointAndDist Then
+            ElseIf AskForPointAndDist AndAlso TrActIsOpen = True Then
                 TrActIsOpen = False
 
                 Dim PP_PromptResult As Bricscad.EditorInput.PromptPointResult
@@ -505,7 +505,7 @@ Partial Public Class ValisDoc
                 End If
 
 
-                If TrActIsOpen = True AndAlso dbWindowCoords_Point2d IsNot Nothing Then
+                If TrActIsOpen = True AndAlso dbWindowCoords_Point2d IsNot Nothing AndAlso tblGrafik IsNot Nothing Then
                     ValisDbConnect.addRowsToGRAFIKfromPOLYGON(tblPoly)
                     If debugMode = True Then TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage(tblGrafik.TableName & " - Abfrage 2: " & tblGrafik.Rows.Count.ToString, True, False, True)
                     ValisDbConnect.addRowsToPUNKTfromGRAFIK(tblGrafik)
@@ -514,7 +514,7 @@ Partial Public Class ValisDoc
                 End If
 
                 Dim maxElemCount As Integer = 5000
-                If TrActIsOpen = True AndAlso tblGrafik.Rows.Count > maxElemCount Then
+                If TrActIsOpen = True AndAlso tblGrafik IsNot Nothing AndAlso tblGrafik.Rows.Count > maxElemCount Then
                     If MsgBox("Mehr als " & maxElemCount.ToString & " Segmente (gesamt Segmente/Punkte: " & tblGrafik.Rows.Count.ToString & "/" & tblPnt.Rows.Count.ToString & "), fortsetzen?", MsgBoxStyle.OkCancel) <> vbOK Then
                         TrActIsOpen = False
                     Else
@@ -815,7 +815,7 @@ Partial Public Class ValisDoc
 
             If regTable.Has("ValisGisBaseData_" & tableName) = False Then
 
-                regTable.UpgradeOpen()
+                If regTable.IsWriteEnabled = False Then regTable.UpgradeOpen()
 
                 Dim regTableRow As New RegAppTableRecord
                 regTableRow.Name = "ValisGisBaseData_" & tableName
@@ -870,6 +870,7 @@ Partial Public Class ValisDoc
 
         Catch ex As Exception
             TORTERIOMessaging.MessageAdd2("Fehler bei Zuweisung der Gis-Base-EED-Daten an Gis-Basiselement", ex, TORTERIOMessaging.MsgTypes.AllMainAndDlg, False, Nothing)
+            saveGisBaseEED = False
 
         End Try
 
