@@ -399,6 +399,7 @@ Partial Public Class ValisEnvironmentContent
                     ' Errors inside an entry are logged here and not passed on, so the file reader
                     ' keeps going.
                     TORTERIOMessaging.MessageAdd2("Error importing  " & pParentTypeStr & " Line " & StartIndex.ToString)
+                    pIsValid = False
                 End Try
                 ' This is set after the Try, so the consumed count is also known when parsing
                 ' stopped early.
@@ -507,7 +508,9 @@ Partial Public Class EnvSettingsFileItem_LINIENTAB
                                         ' The curve is projected onto the default XY plane before
                                         ' offsetting, so the result lies at Z = 0 whatever the
                                         ' source elevation.
-                                        Dim OffsetCol As DBObjectCollection = tmpCurve.GetOrthoProjectedCurve(New Plane).GetOffsetCurves(OffsetDist)
+                                        Dim ProjCurve As Curve = tmpCurve.GetOrthoProjectedCurve(New Plane)
+                                        Dim OffsetCol As DBObjectCollection = ProjCurve.GetOffsetCurves(OffsetDist)
+                                        ProjCurve.Dispose()
                                         ' Exactly one offset result is accepted. When the offset
                                         ' yields none or several pieces, the curve keeps its
                                         ' unshifted shape but is still coloured and returned.
@@ -530,6 +533,11 @@ Partial Public Class EnvSettingsFileItem_LINIENTAB
                                             tmpCurve = Nothing
                                             tmpCurve = newcurve
                                         Else
+                                            If OffsetCol IsNot Nothing Then
+                                                For Each obj As DBObject In OffsetCol
+                                                    obj.Dispose()
+                                                Next
+                                            End If
                                             TORTERIOMessaging.MessageAdd2("Offset Polyline failed, returned 0 or more than 1 item, not supported yet")
                                         End If
                                     End If
@@ -566,7 +574,9 @@ Partial Public Class EnvSettingsFileItem_LINIENTAB
                                     OffsetCol = BaseGeom.GetOffsetCurves(OffsetDist)
                                 Else
                                     OffsetCol = New DBObjectCollection
-                                    OffsetCol.Add(CType(BaseGeom.Clone, Curve))
+                                    Dim tmpClone As Curve = CType(BaseGeom.Clone, Curve)
+                                    HMapValis2.HMapValis_GisObjBase.clearGisBaseEED(TrAct, tmpClone)
+                                    OffsetCol.Add(tmpClone)
                                 End If
                                 If OffsetCol IsNot Nothing AndAlso OffsetCol.Count >= 1 AndAlso OffsetCol.Count <= 1 Then
                                     Dim newcurve As Curve = CType(OffsetCol(0), Curve)
