@@ -299,6 +299,7 @@ Partial Public Class ValisEnvironmentContent
                 Catch ex As Exception
                     ' Out-of-range reads at the end of the file and failed conversions land here.
                     ' pLinesRead below still reports the lines consumed up to the failure.
+                    pIsValid = False
                     MessageAdd2("Error importing  " & pParentTypeStr & " Line " & StartIndex.ToString, Nothing, MsgTypes.Debug, False, Nothing)
                 End Try
                 ' Set outside the Try so the caller always receives a count, zero if nothing was
@@ -585,6 +586,7 @@ Partial Public Class ValisEnvironmentContent
                             MessageAdd2("Valis-Version not supported: '" & ValisVersion & "' / Filetype: '" & CallingTypeStr & "'", Nothing, MsgTypes.Debug, False, Nothing)
                     End Select
                 Catch ex As Exception
+                    pIsValid = False
                     MessageAdd2("Error importing  " & pParentTypeStr & " Line " & StartIndex.ToString, Nothing, MsgTypes.Debug, False, Nothing)
                 End Try
                 pLinesRead = LinesRead
@@ -788,7 +790,7 @@ Partial Public Class ValisEnvironmentContent
                     Dim TextLines() As String = My.Computer.FileSystem.ReadAllText(Me.FileNameAbsolute).Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                     ' Unlike the line symbol table, the version must be the very first non-empty
                     ' line; no leading comments are skipped.
-                    If TextLines(0).StartsWith("VALIS") Then
+                    If TextLines.Length > 0 AndAlso TextLines(0).StartsWith("VALIS") Then
                         Me.pValisVersion = TextLines(0).Trim
                         ' Data starts right after the version line.
                         Dim CurrLine As Integer = 1
