@@ -237,7 +237,7 @@ Partial Public Class ValisEnvironmentContent
                     ' Empty lines are removed, which means array indexes and the line numbers in
                     ' error messages count non-empty lines only, starting at 0.
                     Dim FileContent As String() = My.Computer.FileSystem.ReadAllText(Me.FileNameAbsolute).Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    If FileContent(0).StartsWith("VALIS") Then
+                    If FileContent.Length > 0 AndAlso FileContent(0).StartsWith("VALIS") Then
                         pValisVersion = FileContent(0).Trim
 
                         Dim lineIndex As Integer = 1
