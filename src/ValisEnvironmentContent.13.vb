@@ -111,7 +111,7 @@ Partial Public Class ValisEnvironmentContent
                 Dim db As Database = DestSpace.Database
                 layerId = DwgConnect.createLayer(db, TrAct, "ValisView", 254, True, -1, False)
                 pntLowerLeft = PntLL
-                pntUpperRight = New Point3d((pWidth + pntLowerLeft.X) * 1000.0, (pHeight + pntLowerLeft.Y) * 1000.0, 0.0)
+                pntUpperRight = New Point3d(pWidth * 1000.0 + pntLowerLeft.X, pHeight * 1000.0 + pntLowerLeft.Y, 0.0)
                 If Not asViewport Then
                     Dim frame As New Polyline()
                     frame.AddVertexAt(0, New Point2d(pntLowerLeft.X, pntLowerLeft.Y), 0.0, 0.0, 0.0)
@@ -126,11 +126,11 @@ Partial Public Class ValisEnvironmentContent
                 End If
                 If asViewport Then
                     Dim vp As New Viewport()
-                    ' The paper size is the section size times the scale number. For example, a
-                    ' width of 0.5 at scale 1000 gives a viewport 500 wide.
-                    vp.Width = pWidth * pMaßstabsZahl
-                    vp.Height = pHeight * pMaßstabsZahl
-                    vp.CenterPoint = New Point3d((pMinX + pWidth / 2.0) * pMaßstabsZahl, (pMinY + pHeight / 2.0) * pMaßstabsZahl, 0.0)
+                    ' The paper size and place are the section's times 1000. For example, a
+                    ' width of 0.5 gives a viewport 500 wide.
+                    vp.Width = pWidth * 1000.0
+                    vp.Height = pHeight * 1000.0
+                    vp.CenterPoint = New Point3d((pMinX + pWidth / 2.0) * 1000.0, (pMinY + pHeight / 2.0) * 1000.0, 0.0)
                     ' This is the half-diagonal of the section, turned by pRot (radians, as
                     ' RotateBy expects). Added to pX/pY, it gives the model point shown at the
                     ' viewport centre, which makes pX/pY the section's lower-left corner.
@@ -162,7 +162,7 @@ Partial Public Class ValisEnvironmentContent
                 Try
                     Dim rb As New ResultBuffer(New TypedValue() {
                         New TypedValue(1001, "ValisView"),
-                        New TypedValue(1000, "FileName:" & pPlannummer),
+                        New TypedValue(1000, "FileName:" & pFilename),
                         New TypedValue(1000, "Plannummer:" & pPlannummer),
                         New TypedValue(1000, "AusschnittName:" & pAusschnittName),
                         New TypedValue(1000, "BlattName:" & pBlattName),
