@@ -353,6 +353,8 @@ Partial Public Class ValisEnvironmentContent
                 If Not VLine.isWipeout Then
                     BlockDef.AppendEntity(PLine)
                     TrAct.AddNewlyCreatedDBObject(PLine, True)
+                Else
+                    PLine.Dispose()
                 End If
             Next
         End If
