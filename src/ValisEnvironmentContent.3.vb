@@ -80,10 +80,10 @@ Partial Public Class ValisEnvironmentContent
 
                     Dim currFileLine As Integer = 0
                     ' Leading "#" lines may come before the VALIS<Version> header.
-                    Do While contentLines(currFileLine).StartsWith("#") AndAlso currFileLine < contentLines.Count
+                    Do While currFileLine < contentLines.Count AndAlso contentLines(currFileLine).StartsWith("#")
                         currFileLine += 1
                     Loop
-                    If contentLines(currFileLine).StartsWith("VALIS") Then
+                    If currFileLine < contentLines.Count AndAlso contentLines(currFileLine).StartsWith("VALIS") Then
                         pValisVersion = contentLines(currFileLine).Trim
                         currFileLine += 1
                         Do While currFileLine < contentLines.Count
@@ -188,6 +188,10 @@ Partial Public Class ValisEnvironmentContent
                             End If
                             currFileLine += 1
                         End If
+                        If HasContent AndAlso StartIndex + currFileLine >= TextLines.Count Then
+                            HasContent = False
+                            pIsValid = False
+                        End If
                         If HasContent Then
                             Dim secondCodeLine As String = TextLines(StartIndex + currFileLine)
                             If Not String.IsNullOrWhiteSpace(secondCodeLine) AndAlso Not secondCodeLine.StartsWith("#") AndAlso secondCodeLine.StartsWith(vbTab) Then
@@ -208,7 +212,7 @@ Partial Public Class ValisEnvironmentContent
                             End If
                             currFileLine += 1
                         End If
-                        If HasContent Then
+                        If HasContent AndAlso StartIndex + currFileLine < TextLines.Count Then
                             If ValisVersion.ToUpper = "VALIS4.2.1" Then
                                 Do While HasContent
                                     Dim currLine As String = TextLines(StartIndex + currFileLine)
@@ -222,7 +226,7 @@ Partial Public Class ValisEnvironmentContent
                                     Else
                                         HasContent = False
                                     End If
-                                    currFileLine += 1
+                                    If HasContent Then currFileLine += 1
                                     ' Stops at the end of the array so the last entry in the file
                                     ' ends cleanly.
                                     If StartIndex + currFileLine >= TextLines.Count Then
@@ -242,7 +246,7 @@ Partial Public Class ValisEnvironmentContent
                                     Else
                                         HasContent = False
                                     End If
-                                    currFileLine += 1
+                                    If HasContent Then currFileLine += 1
                                     If StartIndex + currFileLine >= TextLines.Count Then
                                         Exit Do
                                     End If
@@ -263,7 +267,7 @@ Partial Public Class ValisEnvironmentContent
                                     Else
                                         HasContent = False
                                     End If
-                                    currFileLine += 1
+                                    If HasContent Then currFileLine += 1
                                     If StartIndex + currFileLine >= TextLines.Count Then
                                         Exit Do
                                     End If
@@ -310,7 +314,7 @@ Partial Public Class ValisEnvironmentContent
                     Dim contentLines As String() = content.Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                     ' The header is taken as the version without checking for the VALIS prefix.
                     ' Only VALIS4.2.1 is accepted by Item.
-                    pValisVersion = contentLines(0).Trim
+                    If contentLines.Length > 0 Then pValisVersion = contentLines(0).Trim
                     For i As Integer = 1 To contentLines.GetUpperBound(0) - 1 Step 2
                         Try
                             Dim newItem As New Item(contentLines, i, pValisVersion, pFileType)
@@ -718,7 +722,7 @@ Partial Public Class ValisEnvironmentContent
                     pContentItems = New Generic.Dictionary(Of String, EnvSettingsFileItem_SubItem)
                     Dim content As String = My.Computer.FileSystem.ReadAllText(FileNameAbsolute)
                     Dim contentLines As String() = content.Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    If contentLines(0).StartsWith("VALIS") Then
+                    If contentLines.Length > 0 AndAlso contentLines(0).StartsWith("VALIS") Then
                         pValisVersion = contentLines(0).Trim
                         Dim currFileLine As Integer = 1
                         Dim BereichsTypNow As String = ""
