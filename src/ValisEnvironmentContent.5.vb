@@ -165,7 +165,7 @@ Partial Public Class ValisEnvironmentContent
                                                     Dim ElemCnt As Integer = Math.Round(ActLength / pDist, 0)
                                                     Dim ElementDist As Double = ActLength / ElemCnt
                                                     For elemIdx As Integer = 1 To ElemCnt
-                                                        Dim PntLocation3d As Point3d = actCurve.GetPointAtDist(ElementDist * elemIdx)
+                                                        Dim PntLocation3d As Point3d = actCurve.GetPointAtDist(pDistStart + ElementDist * elemIdx)
                                                         ' The rotation follows the local tangent at each
                                                         ' insertion point, projected onto the XY plane.
                                                         Dim Angl As Double = actCurve.GetFirstDerivative(PntLocation3d).AngleOnPlane(UCSPlane)
@@ -253,8 +253,9 @@ Partial Public Class ValisEnvironmentContent
                             Case Else
                         End Select
 
-                        ' This dispatch on pMode runs after the version block above, for every
-                        ' version.
+                        ' This dispatch on pMode runs after the version block above, for the
+                        ' versions that block does not handle.
+                        If pValisVersion <> "VALIS4.1.1" AndAlso pValisVersion <> "VALIS4.3.1" Then
                         Select Case pMode
                             Case 0
                                 MessageAdd2("Linesymbolline mode " & pMode.ToString & " not supported, yet.", Nothing, MsgTypes.Fehler, False, Nothing)
@@ -310,6 +311,7 @@ Partial Public Class ValisEnvironmentContent
                             Case Else
                                 MessageAdd2("Linesymbolline unknown mode " & pMode.ToString & ".", Nothing, MsgTypes.Fehler, False, Nothing)
                         End Select
+                        End If
 
                     Else
                         MessageAdd2("BlockDef for code '" & pSymbCode & "' can't be created", Nothing, MsgTypes.Fehler, False, Nothing)
@@ -417,12 +419,12 @@ Partial Public Class ValisEnvironmentContent
                     pContentItems = New Dictionary(Of String, EnvSettingsFileItem_SubItem)
                     ' Carriage returns are removed before splitting on LF, so CRLF and LF files
                     ' read the same. Blank lines are dropped, so LineIdx counts non-empty lines
-                    ' only. An empty file yields an empty array, and TextLines(0) then throws
-                    ' outside the per-line Try.
+                    ' only. An empty file yields an empty array and is reported as not valid
+                    ' below.
                     Dim TextLines() As String = My.Computer.FileSystem.ReadAllText(FileNameAbsolute).Replace(Chr(13), "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
                     ' The header check is case-sensitive. The trimmed first line becomes the
                     ' version passed to every item.
-                    If TextLines(0).StartsWith(ValisFileStartsWith) Then
+                    If TextLines.Length > 0 AndAlso TextLines(0).StartsWith(ValisFileStartsWith) Then
                         pValisVersion = TextLines(0).Trim
                         Dim LineIdx As Integer = 1
                         Dim ActBereich As String = ""
@@ -434,10 +436,10 @@ Partial Public Class ValisEnvironmentContent
                                 ' A line starting with the section name switches the current
                                 ' section. Only later lines read while the section is LAYERFARBEN
                                 ' become items.
-                                If TextLines(LineIdx).ToUpper.StartsWith("LAYERFARBEN") Then
-                                    ActBereich = "LAYERFARBEN" 'Bereich Beginn
-                                ElseIf TextLines(LineIdx).ToUpper.StartsWith("LAYERFARBENBEREICH") Then
+                                If TextLines(LineIdx).ToUpper.StartsWith("LAYERFARBENBEREICH") Then
                                     ActBereich = "LAYERFARBENBEREICH" 'Bereich Beginn
+                                ElseIf TextLines(LineIdx).ToUpper.StartsWith("LAYERFARBEN") Then
+                                    ActBereich = "LAYERFARBEN" 'Bereich Beginn
                                 ElseIf ActBereich = "LAYERFARBEN" Then
 
 
@@ -512,9 +514,9 @@ Partial Public Class ValisEnvironmentContent
                 If refresh OrElse pContentItems Is Nothing Then
                     pContentItems = New Dictionary(Of String, EnvSettingsFileItem_SubItem)
                     ' Same line splitting as the colour table: CR removed, blank lines dropped,
-                    ' and an empty file throws at TextLines(0).
+                    ' and an empty file is reported as not valid.
                     Dim TextLines() As String = My.Computer.FileSystem.ReadAllText(FileNameAbsolute).Replace(Chr(13), "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    If TextLines(0).StartsWith(ValisFileStartsWith) Then
+                    If TextLines.Length > 0 AndAlso TextLines(0).StartsWith(ValisFileStartsWith) Then
                         pValisVersion = TextLines(0).Trim
                         Dim LineIdx As Integer = 1
 
