@@ -28,7 +28,7 @@ Partial Public Class ValisEnvironmentContent
             ' database's current layer whenever no valid layer id results, including when the
             ' LAYER column is missing.
             Dim retVal As ObjectId = ObjectId.Null
-            If Row.Table.Columns.Contains("LAYER") Then
+            If Row.Table.Columns.Contains("LAYER") AndAlso Not Row.IsNull("LAYER") Then
                 Dim pLAYERnr As Integer = Convert.ToInt32(Row.Item("LAYER"))
                 If pLAYERnr <> 0 Then
                     ' An empty name creates no layer here and leads to the current-layer fallback.
