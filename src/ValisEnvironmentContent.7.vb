@@ -172,6 +172,7 @@ Partial Public Class ValisEnvironmentContent
               ' of the symbol draw above it.
               ordertab.MoveToBottom(ids)
             End If
+            If borders.ObjectId.IsNull Then borders.Dispose()
 
 
           Next
@@ -232,12 +233,12 @@ Partial Public Class ValisEnvironmentContent
           ' only non-empty lines, and items may be separated by blank lines.
           Dim TextLines() As String = My.Computer.FileSystem.ReadAllText(FileNameAbsolute).Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
           Dim LineIndex As Integer = 0
-          Do While TextLines(LineIndex).StartsWith("#") AndAlso LineIndex < TextLines.Count
+          Do While LineIndex < TextLines.Count AndAlso TextLines(LineIndex).StartsWith("#")
             LineIndex += 1
           Loop
           ' The first line that is not a "#" comment must hold the VALIS version. It is passed to
           ' every item, and only "VALIS4.4.1" (case-insensitive) is parsed.
-          If TextLines(LineIndex).StartsWith("VALIS") Then
+          If LineIndex < TextLines.Count AndAlso TextLines(LineIndex).StartsWith("VALIS") Then
             pValisVersion = TextLines(LineIndex).Trim
             LineIndex += 1
             While LineIndex < TextLines.Count
@@ -419,6 +420,7 @@ Partial Public Class ValisEnvironmentContent
           ' Errors are reported and not rethrown, so the reader loop continues with pLinesRead as
           ' far as it got.
           MessageAdd2("Error importing  " & pParentTypeStr & " Line " & StartIndex.ToString, Nothing, TORTERIOMessaging.MsgTypes.Undefined, False, Nothing)
+          pIsValid = False
         End Try
 
         pLinesRead = ValisLinesRead
