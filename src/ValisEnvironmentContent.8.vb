@@ -326,6 +326,7 @@ Partial Public Class ValisEnvironmentContent
                     End Select
                 Catch ex As System.Exception
                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error importing  " & pParentTypeStr & " Line " & StartIndex.ToString(), ex)
+                    pIsValid = False
                 End Try
                 ' Set even after a parse failure, so it counts the lines consumed up to that
                 ' point.
@@ -562,7 +563,7 @@ Partial Public Class ValisEnvironmentContent
                     If farbeItem IsNot Nothing Then textColor = farbeItem.getAsCadColor()
                 End If
 
-                insertPoint = New Point3d(posX, posY, insertPoint.Z)
+                insertPoint = New Point3d(posX, posY, posZ)
                 If offsetX <> 0.0 OrElse offsetY <> 0.0 Then insertPoint = New Point3d(insertPoint.X + offsetX, insertPoint.Y + offsetY, insertPoint.Z)
 
                 Dim rotRad As Double = ValisRot_to_CadRotRad(rotation)
@@ -606,7 +607,7 @@ Partial Public Class ValisEnvironmentContent
                         Dim lineText As DBText = createTextObj(TrAct, btr, linePoint, lineStr, textHeight, rotRad, hJust, vJust, textStyleId, gapFactor, textColor, textLineWeight)
                         If lineText IsNot Nothing Then resultIds.Add(lineText.ObjectId)
                     Next
-                    textBlockHeight = (lineIndex - 2) * lineDistance + textHeight
+                    textBlockHeight = (lineIndex - 1) * lineDistance + textHeight
                 Else
                     Dim singleText As DBText = createTextObj(TrAct, btr, insertPoint, textStr, textHeight, rotRad, hJust, vJust, textStyleId, gapFactor, textColor, textLineWeight)
                     If singleText IsNot Nothing Then
