@@ -453,6 +453,7 @@ Partial Public Class ValisEnvironmentContent
                     plPlus.Color = Color
                     plPlus.LineWeight = LineWeight
                     Space.AppendEntity(plPlus)
+                    TrAct.AddNewlyCreatedDBObject(plPlus, True)
                     createTextObj_TYPE6.Add(plPlus.ObjectId)
 
 
@@ -464,6 +465,7 @@ Partial Public Class ValisEnvironmentContent
                     pl.Color = Color
                     pl.LineWeight = LineWeight
                     Space.AppendEntity(pl)
+                    TrAct.AddNewlyCreatedDBObject(pl, True)
                     createTextObj_TYPE6.Add(pl.ObjectId)
                 End If
             End Function
@@ -508,6 +510,7 @@ Partial Public Class ValisEnvironmentContent
                     Circ.Color = Color
                     Circ.LineWeight = LineWeight
                     Space.AppendEntity(Circ)
+                    TrAct.AddNewlyCreatedDBObject(Circ, True)
                     createTextObj_TYPE7.Add(Circ.ObjectId)
                 End If
             End Function
