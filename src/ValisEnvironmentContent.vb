@@ -122,6 +122,8 @@ Partial Public Class ValisEnvironmentContent
                     Next
 
 
+                Else
+                    pCachedLayerNames = Nothing
                 End If
             Else
                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler bei Einlesen der Layerliste, nach max. Anzahl Versuche nun Abbruch. Bitte neu starten.")
@@ -252,6 +254,8 @@ Partial Public Class ValisEnvironmentContent
 
                     Next
 
+                Else
+                    pCachedPunktTypTable = Nothing
                 End If
             Else
                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler bei Einlesen der Punkttypenliste, nach max. Anzahl Versuche nun Abbruch. Bitte neu starten.")
@@ -315,6 +319,8 @@ Partial Public Class ValisEnvironmentContent
 
                     Next
 
+                Else
+                    pCachedLinienTypNames = Nothing
                 End If
             Else
                 TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler bei Einlesen der Linientypenliste, nach max. Anzahl Versuche nun Abbruch. Bitte neu starten.")
