@@ -108,6 +108,23 @@ Public Class PointsEditTests
     End Sub
 
     <Fact>
+    Public Sub RenumberPoints_PolylinieEntlang_PolylineAboveZero_NumbersPointsInItsOrder()
+        Dim doc As Document = PointDrawing()
+        Dim b As ObjectId = AddPoint(doc, 20, 0.5, 3, "2")
+        Dim a As ObjectId = AddPoint(doc, 5, -0.5, 0, "3")
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(30, 0), 0, 0, 0)
+        pl.Elevation = 400
+        Dim plId As ObjectId = SymbolLibrary.AddEntity(doc, pl)
+        Preset("100")
+        TestHost.Answer("Polylinie", plId, "1")
+        AppGlobal.renumPoints()
+        Assert.Equal("100", SymbolLibrary.Att(doc, a, "PNR"))
+        Assert.Equal("101", SymbolLibrary.Att(doc, b, "PNR"))
+    End Sub
+
+    <Fact>
     Public Sub RenumberPoints_PresetWithKGNr_WritesBothParts()
         Dim doc As Document = PointDrawing()
         Dim p1 As ObjectId = AddPoint(doc, 0, 0, 0, "1", "", "", "99")
