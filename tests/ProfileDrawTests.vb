@@ -182,6 +182,20 @@ Public Class ProfileDrawTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Profile_MultipleStations_TwoPoints_EachLabelDrawnOnce()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        TestHost.Answer(line, New Point3d(35, 0, 0), 1200.0, New Point3d(50, 0, 0), 1215.0, "")
+        AppGlobal.setProfileMultipleStations()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim texts As List(Of String) = TestHost.ModelSpaceIds(doc, "TEXT").Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), DBText).TextString).ToList()
+            Assert.Equal(1, texts.Where(Function(t) t = "1200").Count)
+            Assert.Equal(1, texts.Where(Function(t) t = "1215").Count)
+        End Using
+    End Sub
+
     ' ------------------------------------------------------------------ #47 profile update / move
 
     <Fact>
