@@ -592,6 +592,24 @@ Public Class TrafficTests
     End Sub
 
     <Fact>
+    Public Sub BulkIds_GzStartingLikeAnEntryAlreadyThere_IsAdded()
+        Dim doc As Document = Start2()
+        Dim sign As ObjectId
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            sign = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(tr, doc, tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), IO.Path.Combine(SymDir, "VT_VZ_205.dwg"), New Point3d(5, 5, 0), doc.Database.Clayer, New Scale3d(1), 0, True)
+            Dim atts As AttributeCollection = CType(tr.GetObject(sign, OpenMode.ForRead), BlockReference).AttributeCollection
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, atts, "DB_ID", "42")
+            TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefSetAttValue(tr, atts, "DB_IDSTR", "GZ:A-30")
+            tr.Commit()
+        End Using
+        Dim gz As String = IO.Path.Combine(SymDir, "gz.txt")
+        IO.File.WriteAllText(gz, "42;A-3" & vbCrLf)
+        TestHost.Answer(gz)
+        HMapLoad.HMapCommands.HMapVerkehr_SetDBIDSTR_fromGZFile()
+        Assert.Equal("GZ:A-30|GZ:A-3", SymbolLibrary.Att(doc, sign, "DB_IDSTR"))
+    End Sub
+
+    <Fact>
     Public Sub Db_DelMasts_ErasesMastsKnownInTheDbWithTheirSigns_MarksMismatches()
         Dim doc As Document = Start2()
         Login()
