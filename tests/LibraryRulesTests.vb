@@ -104,6 +104,22 @@ Public Class LibraryRulesTests
         Assert.True(t.IncludesPNR)
     End Sub
 
+    <Fact>
+    Public Sub SymbolCfg_AutoRotateAngleWithADecimalPoint_VisibilityWithTwoPlaceholders()
+        Dim dir As String = SymbolLibrary.NewFolder()
+        IO.File.WriteAllText(IO.Path.Combine(dir, "STEIN.cfg"), "AUTOROTATEANGLE:22.5" & vbCrLf & "ATT:NR{V}{NR}{<PNR> <HOEHE>}")
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        ' as Initialize sets it
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US", False)
+        Try
+            Dim t As Type2Block = Type2Block.Point_ReadCfgFile(dir.Replace(IO.Path.DirectorySeparatorChar, "\"c) & "\STEIN.cfg")
+            Assert.Equal(22.5 * Math.PI / 180, t.AutoRotateAngleRad, 9)
+            Assert.True(CType(t.Attributes("TORTERIOKey_NR"), Type2BlockAttributes).AttVisibleEnable)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     ' ------------------------------------------------------------ run-time properties of a point (property grid)
 
     <Fact>
