@@ -153,6 +153,28 @@ Public Class ProfileDrawTests
     End Sub
 
     <Fact>
+    Public Sub Profile_SetBaseStation_ProjectedLineIsLabelledWithItsStation()
+        Dim doc As Document = Start()
+        Dim s As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        DefineBlock(doc, s.HMapPro_PLinePntBlockName, "$STATION;0.00")
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        TestHost.Answer(line, New Point3d(35, 0, 0), 1200.0)
+        AppGlobal.setProfileBaseStationOffset()
+        line = ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts)
+        ' a pipe drawn into the diagram on a projection layer, 1 below the profile line (stations 1215 to 1245)
+        SymbolLibrary.AddEntity(doc, New Line(pts(1) - Vector3d.YAxis, pts(2) - Vector3d.YAxis), "HMapPro_PROJ")
+        TestHost.Answer(line)
+        AppGlobal.updateProfile()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim labels As IEnumerable(Of String) = TestHost.ModelSpaceIds(doc, "INSERT").Select(Function(i) CType(tr.GetObject(i, OpenMode.ForRead), BlockReference)) _
+                .Where(Function(b) b.Layer = s.HMapPro_ProfTextLayerLTG) _
+                .Select(Function(b) Math.Round(b.Position.X, 6) & " " & TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefGetAttValue(tr, b.AttributeCollection, "$STATION;0.00"))
+            Assert.Equal({pts(1).X & " 1215.00", pts(2).X & " 1245.00"}, labels)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Profile_SetBaseStation_PointOffAxis_IsRefused()
         Dim doc As Document = Start()
         Dim pts As List(Of Point3d) = Nothing
@@ -217,6 +239,39 @@ Public Class ProfileDrawTests
         Assert.Equal(3, pts.Count)
         ' 400 / 410 / 402 now: the first rise doubles against the unchanged first point
         Assert.Equal(2.0 * (before(1).Y - before(0).Y), pts(1).Y - pts(0).Y, 6)
+    End Sub
+
+    <Fact>
+    Public Sub Profile_Update_LeavesLinesOutsideTheDiagramUnprojected()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        ' a line on a projection layer between the drawing's origin and the diagram
+        SymbolLibrary.AddEntity(doc, New Line(New Point3d(30, 50, 0), New Point3d(60, 60, 0)), "HMapPro_PROJ")
+        TestHost.Answer(line)
+        AppGlobal.updateProfile()
+        Dim s As TORTERIO.HMap.My.MySettings = TORTERIO.HMap.My.MySettings.Default
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Assert.DoesNotContain(TestHost.ModelSpaceIds(doc), Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Entity).Layer = s.HMapPro_ProfTextLayerLTG)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Profile_Update_KeepsTheStoredTextScaleOfProjectedLines()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        ' value 45 of the "HMapProf" record (group "Add02") is the text scale of projected lines
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ent As Entity = tr.GetObject(line, OpenMode.ForWrite)
+            Dim xd As TypedValue() = ent.GetXDataForApplication("HMapProf").AsArray()
+            xd(45) = New TypedValue(xd(45).TypeCode, 0.5)
+            ent.XData = New ResultBuffer(xd)
+            tr.Commit()
+        End Using
+        TestHost.Answer(line)
+        AppGlobal.updateProfile()
+        Assert.Equal(0.5, ProfileValue(doc, ProfileLine(doc, TestHost.ModelSpaceIds(doc), pts), 45), 6)
     End Sub
 
     <Fact>
