@@ -505,6 +505,24 @@ Public Class TrafficTests
     End Sub
 
     <Fact>
+    Public Sub ParkingArea_EndLineShortOfTheKerb_DividesUpToTheKerbEnd()
+        Dim doc As Document = Start2()
+        Dim ids As ObjectId() = {SymbolLibrary.AddEntity(doc, Pline(0, 0, 20, 0)), SymbolLibrary.AddEntity(doc, Pline(0, 5, 20, 5)),
+                                 SymbolLibrary.AddEntity(doc, Pline(0, 0, 0, 5)), SymbolLibrary.AddEntity(doc, Pline(20.5, 0.5, 20.5, 5))}
+        TestHost.Answer(ids(0), ids(1), ids(2), ids(3))
+        AppGlobal.addVerkehrObj_ParkplatzFlaeche()
+        Dim dividers As New List(Of Double)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            For Each id As ObjectId In TestHost.ModelSpaceIds(doc).Except(ids)
+                Dim c As Curve = tr.GetObject(id, OpenMode.ForRead)
+                If c.StartPoint.Y = 0 Then dividers.Add(Math.Round(c.StartPoint.X, 6))
+            Next
+        End Using
+        ' the end line meets the kerb's extension at x 20.5: the stalls run to the kerb's end at 20
+        Assert.Equal({0.0, 0.0, 5.0, 10.0, 15.0, 20.0}, dividers)
+    End Sub
+
+    <Fact>
     Public Sub ParkCounts_FindAreasByLayer_ThenCountTheVehiclesOfAKategoriePerRegion()
         Dim doc As Document = Start2()
         Dim ids As ObjectId() = ParkingCurves(doc, "_1_Gehsteig", "_2_Strasse", "_3_Richtung", "_3_Richtung")
