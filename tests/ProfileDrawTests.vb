@@ -275,6 +275,19 @@ Public Class ProfileDrawTests
     End Sub
 
     <Fact>
+    Public Sub Profile_Update_VerticalLineInTheDiagram_UpdatesWithoutError()
+        Dim doc As Document = Start()
+        Dim pts As List(Of Point3d) = Nothing
+        Dim line As ObjectId = ProfileLine(doc, CreateProfile(doc, AxisWithContours(doc)), pts)
+        ' a line drawn upright in the diagram on a projection layer: both of its ends lie at one station
+        SymbolLibrary.AddEntity(doc, New Line(New Point3d(pts(1).X, pts(0).Y, 0), New Point3d(pts(1).X, pts(1).Y, 0)), "HMapPro_PROJ")
+        Dim last As Long = TORTERIOMessaging.MessagesLastID()
+        TestHost.Answer(line)
+        AppGlobal.updateProfile()
+        Assert.False(TORTERIOMessaging.MessagesErrOccured(last))
+    End Sub
+
+    <Fact>
     Public Sub Profile_Update_AfterSaveAndReopen_RedrawsTheProfile()
         Dim doc As Document = Start()
         Dim pts As List(Of Point3d) = Nothing
