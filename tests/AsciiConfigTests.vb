@@ -78,6 +78,30 @@ Public Class AsciiConfigTests
     End Sub
 
     <Fact>
+    Public Sub ImportPoints_CsvWithTabSeparator_SplitsTheLinesIntoFields()
+        Dim doc As Document = AsciiDrawing()
+        Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut
+        FixedColumns(ui)
+        For Each f In {(ui.TXT_PNrFrom, ui.TXT_PNrTo, "1"), (ui.TXT_XFrom, ui.TXT_XTo, "2"), (ui.TXT_YFrom, ui.TXT_YTo, "3"),
+                       (ui.TXT_ZFrom, ui.TXT_ZTo, "4"), (ui.TXT_CodeFrom, ui.TXT_CodeTo, "5")}
+            f.Item1.Text = f.Item3
+            f.Item2.Text = f.Item3
+        Next
+        ui.CHK_AsciiPntImport_IsCSV.Checked = True
+        ui.TXT_AsciiPntImport_CsvSeparator.Text = vbTab
+        Dim file As String = Path.Combine(Path.GetTempPath(), "hmap_ascii_tab.txt")
+        IO.File.WriteAllText(file, "000101" & vbTab & "1000.50" & vbTab & "2000.25" & vbTab & "345.60" & vbTab & "BAUM" & vbCrLf)
+        ui.TXT_AsciiFile_Name.Text = file
+        ui.COMB_LayerSourceToUseForImport.SelectedIndex = 0
+        Click(ui.CMD_AsciiFile_Import)
+        Dim pts = Points(doc)
+        Assert.Single(pts)
+        Assert.Equal(New Point3d(1000.5, 2000.25, 0), pts(0).Item1)
+        Assert.Equal("000101", pts(0).Item2("PNR"))
+        Assert.Equal("BAUM", pts(0).Item2("CODE"))
+    End Sub
+
+    <Fact>
     Public Sub ExportPoints_WritesTheSelectedSymbolsInTheTabColumns()
         Dim doc As Document = AsciiDrawing()
         Dim ui As UC_HMapAsciiInOut = HMapLoad.HMapAsciiInOut
