@@ -175,6 +175,16 @@ Public Class ValisTests
     End Sub
 
     <Fact>
+    Public Sub QueryAll_AfterAWindowQuery_DrawsTheObjectsOutsideTheWindow()
+        Dim doc As Document = ValisDrawing()
+        TestHost.Answer(New Point3d(4900, 4900, 0), New Point3d(5100, 5100, 0))
+        Click("CMD_Query_FromDbWINDOW_Click")
+        Click("CMD_Query_FromDbALL_Click")
+        Assert.Contains("LWPOLYLINE|V_1_GRAFIK 9011|", GisEntities(doc))
+        Assert.Contains("INSERT|V_1_BESCH 9021|Beschriftung A", GisEntities(doc))
+    End Sub
+
+    <Fact>
     Public Sub QueryWithFilter_DrawsTheMatchingRowsOnly_AndNeedsAFilter()
         Dim doc As Document = ValisDrawing()
         Dim ui As UC_ValisMain = ValisApp.pUIValisControl
