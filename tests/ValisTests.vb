@@ -285,6 +285,33 @@ Public Class ValisTests
     End Sub
 
     <Fact>
+    Public Sub Environment_ReadsEveryAttributeLabelEntry_AndSkipsAnEmptyTable()
+        ' An environment beside the shipped layer table: two attribute-label entries and an empty layer colour table.
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_valis_env")
+        Directory.CreateDirectory(Path.Combine(dir, "env"))
+        Directory.CreateDirectory(Path.Combine(dir, "tab"))
+        File.Copy(Path.Combine(Path.GetDirectoryName(ShippedEnvironment()), "valis-tabellen", "LAYER.lay"), Path.Combine(dir, "tab", "LAYER.lay"), True)
+        File.WriteAllText(Path.Combine(dir, "tab", "ATTR.tat"), "VALIS4.2.1" & vbLf & "A" & vbLf & vbTab & "PUNKT" & vbTab & "1" & vbLf & vbTab & "NR" & vbTab & "1" & vbLf & "B" & vbLf & vbTab & "PUNKT" & vbTab & "2" & vbLf)
+        File.WriteAllText(Path.Combine(dir, "tab", "LFARB.lfa"), "")
+        File.WriteAllText(Path.Combine(dir, "env", "valis.env"), "PROJEKTION" & vbTab & "3" & vbLf & "LAYERTABELLE" & vbTab & "../tab/LAYER" & vbLf &
+                          "ATTRIBUTBESCHRIFTUNGSTABELLE" & vbTab & "../tab/ATTR" & vbLf & "LAYERFARBENTABELLE" & vbTab & "../tab/LFARB" & vbLf)
+        Dim oldFile As String = S.VALIS_EnvironmentFile
+        S.VALIS_EnvironmentFile = Path.Combine(dir, "env", "valis.env")
+        ' As at a start: the environment and its form are set up anew, which reads the tables.
+        ValisEnvironmentContent.pValisEnvContent = Nothing
+        ValisEnvironmentContent.pValisEnvForm = Nothing
+        Try
+            Assert.True(ValisEnvironmentContent.initEnvironment(False, False, False))
+            Assert.NotNull(ValisEnvironmentContent.getATTRIBUTBESCHRIFTUNGDEF("A"))
+            Assert.NotNull(ValisEnvironmentContent.getATTRIBUTBESCHRIFTUNGDEF("B"))
+        Finally
+            S.VALIS_EnvironmentFile = oldFile
+            ValisEnvironmentContent.pValisEnvContent = Nothing
+            ValisEnvironmentContent.pValisEnvForm = Nothing
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ConnectionCheck_WithAWrongPassword_Fails()
         ValisDrawing()
         Dim ui As UC_ValisMain = ValisApp.pUIValisControl
