@@ -357,7 +357,7 @@ Partial Class UC_HMapMainUI
         '
         'FDLG_ProfileExport_Select
         '
-        Me.FDLG_ProfileExport_Select.DefaultExt = "*.txt"
+        Me.FDLG_ProfileExport_Select.DefaultExt = "txt"
         Me.FDLG_ProfileExport_Select.FileName = "HMapProfileAscii.txt"
         Me.FDLG_ProfileExport_Select.Filter = "ASC-Dateien|*.asc|TXT-Dateien|*.txt|Alle Dateien|*.*"
         Me.FDLG_ProfileExport_Select.OverwritePrompt = False
