@@ -313,7 +313,7 @@ Public Class UC_HMapDrawUI
     With OpenFileDialog
       .CheckFileExists = True
       .CheckPathExists = True
-      .DefaultExt = "*.txt"
+      .DefaultExt = "txt"
       .InitialDirectory = "C:\"
       If .ShowDialog = DialogResult.OK Then
         FullFileName = .FileName
