@@ -423,6 +423,7 @@ Partial Public Class AppGlobal
 
     Public Shared Sub createBemSperrmassOnCurve()
 
+        Dim msgIdLast As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
         Dim doc As Document = Nothing
         Dim acaddoc As BricscadApp.IAcadDocument = Nothing
         Dim docLock As DocumentLock = Nothing
@@ -519,6 +520,9 @@ Partial Public Class AppGlobal
 
             If doc IsNot Nothing Then
                 doc = Nothing
+            End If
+            If TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.All) > msgIdLast Then
+                TORTERIOMessaging.MessagesShow(msgIdLast, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
             End If
         End Try
     End Sub
