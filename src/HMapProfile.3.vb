@@ -190,7 +190,7 @@ Partial Public Class HMapObjects
                 Next
 
                 If dblMin < 99999999 Then
-                    getBaseHeightAuto = Int(dblMin) : If dblMin < 0 Then getBaseHeightAuto -= 1 'So kann ich immer abrunden zu 1er Werten
+                    getBaseHeightAuto = Int(dblMin) 'So kann ich immer abrunden zu 1er Werten
                 End If
             End If
         End Function
