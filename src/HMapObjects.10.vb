@@ -96,7 +96,7 @@ Partial Public Class HMapObjects
         ''' Detaches the drawing entities from this object. The main line, curves 2 to 4 and the block
         ''' reference are re-tagged with the key name alone, leaving no entity-type entry. Display lines
         ''' are either erased or re-tagged the same way in both the key record and the HMapSig
-        ''' record. pDispLines must already be loaded by getAllGeom. Errors are swallowed.
+        ''' record. pDispLines must already be loaded by getAllGeom. Errors are logged and return False.
         ''' </summary>
         Public Function explodeSig(ByRef TrAct As Transaction, ByRef AcadDoc As Document, ByVal EraseSigLines As Boolean) As Boolean
             Try
@@ -126,7 +126,9 @@ Partial Public Class HMapObjects
                         Next
                     End If
                 End If
+                Return True
             Catch ex As Exception
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Auflösen des VerkehrObjekts wurde abgebrochen (SignaturID: '" & Me.Key & "')", "TORTERIO.HMap.HMapObjects.HMapVerkBase.explodeSig", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Error, False, Nothing)
             End Try
         End Function
         ''' <summary>
@@ -152,7 +154,8 @@ Partial Public Class HMapObjects
         ''' Rebuilds the display: erases old display elements, regenerates them, then tags every
         ''' entity. The order matters, because deleteDispLines reloads the IDs from the drawing and
         ''' caches the vehicle-count block position before createDispElements runs. Returns True
-        ''' without action when the main line is invalid, and False when tagging throws.
+        ''' without action when the main line is invalid, and False when no display is created or
+        ''' tagging throws.
         ''' </summary>
         Public Function saveCacheData(ByRef TrAct As Transaction, ByRef AcadDoc As Document) As Boolean
 
@@ -265,6 +268,7 @@ Partial Public Class HMapObjects
                     End Try
                 Else
                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Es konnten kein Darstellung generiert werden", "TORTERIO.HMap.HMapObjects.HMapVerkBase.saveCacheData", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+                    saveCacheData = False
                 End If
             End If
 
