@@ -125,7 +125,7 @@ Partial Public Class ValisEnvironmentContent
                     ' The first non-blank line is the header. Its trimmed text picks the layout in
                     ' Item. A file without it sets isValid to False, so later calls return False
                     ' without reading the file again.
-                    If pLines(0).StartsWith("VALIS") Then
+                    If pLines.Length > 0 AndAlso pLines(0).StartsWith("VALIS") Then
                         pValisVersion = pLines(0).Trim
 
                         ' Index 0 is the header, so entries start at 1.
@@ -416,7 +416,7 @@ Partial Public Class ValisEnvironmentContent
                 If refresh OrElse pContentItems Is Nothing Then
                     pContentItems = New Dictionary(Of String, EnvSettingsFileItem_SubItem)
                     Dim pLines() As String = My.Computer.FileSystem.ReadAllText(FileNameAbsolute).Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    If pLines(0).StartsWith("VALIS") Then
+                    If pLines.Length > 0 AndAlso pLines(0).StartsWith("VALIS") Then
                         pValisVersion = pLines(0).Trim
 
                         Dim i As Integer = 1
@@ -777,7 +777,7 @@ Partial Public Class ValisEnvironmentContent
                 If refresh OrElse pContentItems Is Nothing Then
                     pContentItems = New Dictionary(Of String, EnvSettingsFileItem_SubItem)
                     Dim pLines() As String = My.Computer.FileSystem.ReadAllText(FileNameAbsolute).Replace(vbCr, "").Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
-                    If pLines(0).StartsWith("VALIS") Then
+                    If pLines.Length > 0 AndAlso pLines(0).StartsWith("VALIS") Then
                         pValisVersion = pLines(0).Trim
 
                         Dim i As Integer = 1
