@@ -165,7 +165,7 @@ Partial Public Class ValisEnvironmentContent
                     ' The first non-empty line must begin with "VALIS" (case-sensitive); its
                     ' trimmed text becomes the version that each item constructor compares
                     ' case-insensitively.
-                    If tWerte(0).StartsWith("VALIS") Then
+                    If tWerte.Length > 0 AndAlso tWerte(0).StartsWith("VALIS") Then
                         'Version
                         pValisVersion = tWerte(0).Trim
 
@@ -676,7 +676,7 @@ Partial Public Class ValisEnvironmentContent
                     tText = tText.Replace(vbCr, "")
                     Dim tWerte As String() = tText.Split(vbLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
 
-                    If tWerte(0).StartsWith("VALIS") Then
+                    If tWerte.Length > 0 AndAlso tWerte(0).StartsWith("VALIS") Then
                         'Version
                         pValisVersion = tWerte(0).Trim
 
