@@ -87,7 +87,7 @@ Public Class DrawFunctionTests
         End Using
     End Function
 
-    ' ------------------------------------------------------------------ #49 survey codes
+    ' ------------------------------------------------------------------ survey codes
 
     ''' <summary>A symbol folder with a point symbol PKT (PNR) and a tree symbol BAUM, loaded as the symbol library.</summary>
     Private Shared Sub PointSymbols()
@@ -171,7 +171,7 @@ Public Class DrawFunctionTests
         Assert.Empty(TestHost.ModelSpaceIds(doc, "LWPOLYLINE"))
     End Sub
 
-    ' ------------------------------------------------------------------ #53 catalogue
+    ' ------------------------------------------------------------------ catalogue
 
     <Fact>
     Public Sub Catalogue_LoadsTreeAndFilters_SavesAndDeletesFunctions()
@@ -206,7 +206,7 @@ Public Class DrawFunctionTests
         Assert.False(NewFunc("Lisp-Funktion").isReadyForSave())
     End Sub
 
-    ' ------------------------------------------------------------------ #54 drag a function into the drawing
+    ' ------------------------------------------------------------------ drag a function into the drawing
 
     <Fact>
     Public Sub Drag_LineFunction_MakesCombinedLayerAndDrawsLine()
@@ -250,7 +250,7 @@ Public Class DrawFunctionTests
         Assert.Empty(TestHost.ModelSpaceIds(doc, "LINE"))
     End Sub
 
-    ' ------------------------------------------------------------------ #55 DKM layer conversion
+    ' ------------------------------------------------------------------ DKM layer conversion
 
     <Fact>
     Public Sub DkmToOecad_MovesEntitiesToTypedTargetLayers()
@@ -283,7 +283,7 @@ Public Class DrawFunctionTests
         End Using
     End Sub
 
-    ' ------------------------------------------------------------------ #56 DKM deleted markers
+    ' ------------------------------------------------------------------ DKM deleted markers
 
     <Fact>
     Public Sub MarkErased_LineGetsMidpointMarkerAndDeletedLayer()
@@ -306,7 +306,7 @@ Public Class DrawFunctionTests
         End Using
     End Sub
 
-    ' ------------------------------------------------------------------ #58 band, break lines
+    ' ------------------------------------------------------------------ band, break lines
 
     <Fact>
     Public Sub BreakLines_SplitsBothCurvesAtTheirCrossing()
@@ -354,7 +354,7 @@ Public Class DrawFunctionTests
         End Using
     End Sub
 
-    ' ------------------------------------------------------------------ #57 parcel division export
+    ' ------------------------------------------------------------------ parcel division export
 
     <Fact>
     Public Sub TrennstueckExport_WritesTrnFileNextToDrawing()
@@ -384,7 +384,7 @@ Public Class DrawFunctionTests
         Assert.Equal("TR=7 FL=124 BE=o GV=12/1 BV=Acker/Wiese GZ=12/2 BZ=Garten", IO.File.ReadAllText(trn).Trim())
     End Sub
 
-    ' ------------------------------------------------------------------ #59 layer filter freeze/thaw
+    ' ------------------------------------------------------------------ layer filter freeze/thaw
 
     <Fact>
     Public Sub LayerState_FreezesAndThawsByTickedFilterRows()
@@ -405,7 +405,7 @@ Public Class DrawFunctionTests
         Assert.False(Layer(doc, "XY").IsFrozen)
     End Sub
 
-    ' ------------------------------------------------------------------ #53 catalogue export / import
+    ' ------------------------------------------------------------------ catalogue export / import
 
     Private Shared Sub Click(handler As String)
         GetType(UC_HMapDrawUI).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ui, {Ui, EventArgs.Empty})
@@ -445,7 +445,7 @@ Public Class DrawFunctionTests
         Assert.Equal(1, Ui.DGV_LayerReplaces.Rows.Count)
     End Sub
 
-    ' ------------------------------------------------------------------ #57 parcel division frame / block
+    ' ------------------------------------------------------------------ parcel division frame / block
 
     <Fact>
     Public Sub TrennstueckRahmen_DrawsTheBoundaryAroundTheInnerPoint()
@@ -562,7 +562,7 @@ Public Class DrawFunctionTests
         Assert.Single(TestHost.ModelSpaceIds(doc, "LINE"))
     End Sub
 
-    ' ------------------------------------------------------------------ #58 far-target symbol, replace block
+    ' ------------------------------------------------------------------ far-target symbol, replace block
 
     <Fact>
     Public Sub FernzielEinfDreh_InsertsSymbolTurnedToTargetWithItsNumber()

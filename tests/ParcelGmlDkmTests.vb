@@ -64,7 +64,7 @@ Public Class ParcelGmlDkmTests
         Return res
     End Function
 
-    ' ------------------------------------------------------------------ #75 owner labels
+    ' ------------------------------------------------------------------ owner labels
 
     ''' <summary>
     ''' A symbol library with a parcel number symbol (GNR) and the label block EIG; a drawing with
@@ -225,7 +225,7 @@ Public Class ParcelGmlDkmTests
         Assert.Single(Inserts(doc))
     End Sub
 
-    ' ------------------------------------------------------------------ #77 GML to 3D faces
+    ' ------------------------------------------------------------------ GML to 3D faces
 
     ''' <summary>A GML file with one position list per ring; the points of a ring are given as "x y z;x y z;...".</summary>
     Private Shared Sub WriteGml(fileName As String, ParamArray rings As String())
@@ -319,7 +319,7 @@ Public Class ParcelGmlDkmTests
         Assert.Equal("keep.dxf", S.GMLImport_DestDxfFile)
     End Sub
 
-    ' ------------------------------------------------------------------ #7 DKM DXF read in after conversion
+    ' ------------------------------------------------------------------ DKM DXF read in after conversion
 
     ''' <summary>A DXF (the stand-in's drawing form) with a line on layer DKM_GRENZE and a block reference.</summary>
     Private Shared Function DkmDxf() As String
@@ -367,7 +367,7 @@ Public Class ParcelGmlDkmTests
         Assert.Empty(TestHost.ModelSpaceIds(doc))
     End Sub
 
-    ' ------------------------------------------------------------------ #74 boundary polyline (the catenary: LibraryRulesTests)
+    ' ------------------------------------------------------------------ boundary polyline (the catenary: LibraryRulesTests)
 
     Private Shared Sub AddLines(doc As Document, ParamArray pts As Double())
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -408,7 +408,7 @@ Public Class ParcelGmlDkmTests
         End Using
     End Sub
 
-    ' ------------------------------------------------------------------ #76 drawing query
+    ' ------------------------------------------------------------------ drawing query
 
     <Fact>
     Public Sub DwgQuery_CountsTheSelectedObjectsByTypeAndLayer()

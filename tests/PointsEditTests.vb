@@ -59,7 +59,7 @@ Public Class PointsEditTests
         S.HMapAG_BlockInsert_PnrCount = True
     End Sub
 
-    ' ---------------------------------------------------------------- #12 renumber
+    ' ---------------------------------------------------------------- renumber
 
     <Fact>
     Public Sub RenumberPoints_Mehrfach_NumbersTheSelectedBlocksFromThePreset()
@@ -151,7 +151,7 @@ Public Class PointsEditTests
         Assert.Equal(3, Bricscad.EditorInput.Editor.Answers.Count)
     End Sub
 
-    ' ---------------------------------------------------------------- #13 find and zoom
+    ' ---------------------------------------------------------------- find and zoom
 
     Private Shared Sub ClickPointSearch()
         Dim m As Reflection.MethodInfo = GetType(UC_HMapMainUI).GetMethod("CMD_PointSearch_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -180,7 +180,7 @@ Public Class PointsEditTests
         Assert.Equal(New Point2d(-40, 70), doc.Editor.GetCurrentView().CenterPoint)
     End Sub
 
-    ' ---------------------------------------------------------------- #14 'PN / 'PN3
+    ' ---------------------------------------------------------------- 'PN / 'PN3
 
     <Fact>
     Public Sub TransparentPN_AnswersTheRunningCommandWithThePointsCoordinates()
@@ -205,7 +205,7 @@ Public Class PointsEditTests
         End Using
     End Sub
 
-    ' ---------------------------------------------------------------- #15 Z to height
+    ' ---------------------------------------------------------------- Z to height
 
     <Fact>
     Public Sub PointsZtoHeight_MovesHeightBlocksToTheirHeight()
@@ -228,7 +228,7 @@ Public Class PointsEditTests
         Assert.Equal(0.0, Pos(doc, p2).Z)
     End Sub
 
-    ' ---------------------------------------------------------------- #16 interpolate
+    ' ---------------------------------------------------------------- interpolate
 
     <Fact>
     Public Sub InterpolateHeight_ThreeBasePoints_TakesTheirPlane()
@@ -265,7 +265,7 @@ Public Class PointsEditTests
         Assert.Equal("0", SymbolLibrary.Att(doc, t, "HOEHE"))
     End Sub
 
-    ' ---------------------------------------------------------------- #17 zero heights off/on
+    ' ---------------------------------------------------------------- zero heights off/on
 
     <Fact>
     Public Sub HeightZeroOffOn_HidesAndShowsOnlyZeroHeights()
@@ -279,7 +279,7 @@ Public Class PointsEditTests
         Assert.True(HeightVisible(doc, z))
     End Sub
 
-    ' ---------------------------------------------------------------- #18 CAD points
+    ' ---------------------------------------------------------------- CAD points
 
     <Fact>
     Public Sub CreatePoints_MakesAPointAtEachHeightSymbolButZeroHeights()
@@ -294,7 +294,7 @@ Public Class PointsEditTests
         End Using
     End Sub
 
-    ' ---------------------------------------------------------------- #20 polyline by numbers
+    ' ---------------------------------------------------------------- polyline by numbers
 
     <Fact>
     Public Sub PlineByPNr2D_SingleAndRangeInput_DrawsA2DPolyline()

@@ -77,7 +77,7 @@ Public Class ProfileDrawTests
         Return TestHost.ModelSpaceIds(doc).Except(before).ToList()
     End Function
 
-    ' ------------------------------------------------------------------ #43 terrain model
+    ' ------------------------------------------------------------------ terrain model
 
     <Fact>
     Public Sub Dgm_AnswersNotSupported()
@@ -87,7 +87,7 @@ Public Class ProfileDrawTests
         Assert.True(TORTERIOMessaging.MessagesErrOccured(last))
     End Sub
 
-    ' ------------------------------------------------------------------ #44 profile creation
+    ' ------------------------------------------------------------------ profile creation
 
     ''' <summary>The profile line of a profile (the curve with the "HMapProf" record) and its vertices.</summary>
     Private Shared Function ProfileLine(doc As Document, ids As IEnumerable(Of ObjectId), ByRef pts As List(Of Point3d)) As ObjectId
@@ -135,7 +135,7 @@ Public Class ProfileDrawTests
         Assert.Equal(5, names.Where(Function(n) n = s.HMapPro_AxisTicsYBlockName).Count)
     End Sub
 
-    ' ------------------------------------------------------------------ #45 profile stations
+    ' ------------------------------------------------------------------ profile stations
 
     <Fact>
     Public Sub Profile_SetBaseStation_StoresOffsetOnProfileLine()
@@ -218,7 +218,7 @@ Public Class ProfileDrawTests
         End Using
     End Sub
 
-    ' ------------------------------------------------------------------ #47 profile update / move
+    ' ------------------------------------------------------------------ profile update / move
 
     <Fact>
     Public Sub Profile_Update_RedrawsWithChangedContourHeight()
@@ -314,7 +314,7 @@ Public Class ProfileDrawTests
         Assert.Equal(before(2) + New Vector3d(30, 40, 0), pts(2))
     End Sub
 
-    ' ------------------------------------------------------------------ #46 reassign survey points
+    ' ------------------------------------------------------------------ reassign survey points
 
     ''' <summary>Loads a symbol library with the height point "HP" (attributes PNR and HOEHE).</summary>
     Private Shared Sub HeightPointSymbol()
@@ -397,7 +397,7 @@ Public Class ProfileDrawTests
         Assert.Equal(b.Y, pts(2).Y, 6)
     End Sub
 
-    ' ------------------------------------------------------------------ #47 profile style / freeze
+    ' ------------------------------------------------------------------ profile style / freeze
 
     ''' <summary>The model space entities that carry the profile record "HMapProf" (the profile lines).</summary>
     Private Shared Function ProfileLines(doc As Document) As List(Of ObjectId)
@@ -490,7 +490,7 @@ Public Class ProfileDrawTests
         Assert.Equal({line}, ProfileLines(doc))
     End Sub
 
-    ' ------------------------------------------------------------------ #48 profile export to ASCII
+    ' ------------------------------------------------------------------ profile export to ASCII
 
     <Fact>
     Public Sub Profile_ExportToAscii_WritesStationsAndHeights()

@@ -350,7 +350,7 @@ Public Class SignatureDimensionTests
         Assert.Equal({"4 HMapBem", "3 HMapBem"}, AlignedDims(doc).ToArray)
     End Sub
 
-    ' ------------------------------------------------------------ running dimension (#40)
+    ' ------------------------------------------------------------ running dimension
 
     ''' <summary>The ordinate dimensions of model space: measurement, style and layer.</summary>
     Private Shared Function OrdinateDims(doc As Document) As List(Of String)
@@ -411,7 +411,7 @@ Public Class SignatureDimensionTests
         Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(m0))
     End Sub
 
-    ' ------------------------------------------------------------ 2D polylines to 3D (#42)
+    ' ------------------------------------------------------------ 2D polylines to 3D
 
     Private Shared ReadOnly HpTags As String() = {"PNR", "HOEHE"}
 

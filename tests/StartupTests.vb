@@ -50,7 +50,7 @@ Public Class StartupTests
         End Using
     End Function
 
-    ' ------------------------------------------------------------ #1 start through the host
+    ' ------------------------------------------------------------ start through the host
 
     <Fact>
     Public Sub HostStart_LicenceRefused_LoadFailsAndHMapLoadDoesNothing()
@@ -66,7 +66,7 @@ Public Class StartupTests
         Assert.DoesNotContain("UserInterface", after)
     End Sub
 
-    ' ------------------------------------------------------------ #2 HMapLoad / HMapUnDock / HMapUnLoad
+    ' ------------------------------------------------------------ HMapLoad / HMapUnDock / HMapUnLoad
 
     <Fact>
     Public Sub HMapLoad_ShowsPaletteAndAttachesHandler_UnDockAndUnLoad()
@@ -99,7 +99,7 @@ Public Class StartupTests
         TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
     End Sub
 
-    ' ------------------------------------------------------------ #3 HMapCommand relay
+    ' ------------------------------------------------------------ HMapCommand relay
 
     <Fact>
     Public Sub PaletteButton_RelaysThroughHMapCommand()
@@ -176,7 +176,7 @@ Public Class StartupTests
         End Using
     End Sub
 
-    ' ------------------------------------------------------------ #4 LISP event switches
+    ' ------------------------------------------------------------ LISP event switches
 
     <Fact>
     Public Sub LispFunctions_SwitchTheDocumentEventsOffAndOn()
@@ -189,7 +189,7 @@ Public Class StartupTests
         Assert.True(TORTERIO.TORTERIOAcadConn.TORTERIOAcDocED.RunningInstance.EnableEvents)
     End Sub
 
-    ' ------------------------------------------------------------ #5 document events
+    ' ------------------------------------------------------------ document events
 
     ''' <summary>A slope signature between two lines (top y=10, bottom y=0); returns the edges.</summary>
     Private Shared Function Slope(doc As Document) As ObjectId()
@@ -259,7 +259,7 @@ Public Class StartupTests
         Assert.True(HasHMapXData(doc, edges(0)))
     End Sub
 
-    ' ------------------------------------------------------------ #8 symbols along curves
+    ' ------------------------------------------------------------ symbols along curves
 
     ''' <summary>The symbol PKT (with a PNR attribute) in a new symbol folder, read in by HMapReinitSymbols and chosen on the HMap tab.</summary>
     Private Shared Sub SymbolPKT(doc As Document)
@@ -316,7 +316,7 @@ Public Class StartupTests
         Assert.Equal(3, InsertPositions(doc, "PKT").Count)
     End Sub
 
-    ' ------------------------------------------------------------ #11 HMapUpdateAllBlocks
+    ' ------------------------------------------------------------ HMapUpdateAllBlocks
 
     <Fact>
     Public Sub UpdateAllBlocks_WithoutTheMasterFolder_ReportsAndChangesNothing()

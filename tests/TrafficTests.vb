@@ -1,4 +1,4 @@
-' Traffic jobs (#60-#73): road markings, traffic points, signs and their database (PostgreSQL
+' Traffic jobs: road markings, traffic points, signs and their database (PostgreSQL
 ' hmap_verkehr on 127.0.0.1, see db/verkehr.sql).
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices

@@ -326,7 +326,7 @@ Public Class ValisTests
         Assert.True(TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Exception) > before)
     End Sub
 
-    ' ---- object creation, point move, save changed items (valisB)
+    ' ---- object creation, point move, save changed items
 
     ''' <summary>Opens the creation form of the tab's button, sets the grid's properties and clicks START, then closes the form.</summary>
     Private Shared Sub CreateWithForm(button As String, ParamArray gridValues As Object())
