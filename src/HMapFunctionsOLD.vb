@@ -25,7 +25,7 @@ Public Class HMapFunctionsOLD
                 If raster_in.Value > 0.0 Then
                     raster = raster_in.Value
                 Else
-                    TORTERIOTools.TORTERIOMessaging.MessageAdd("Rasterabstand muss grösser 0.0 sein", "TORTERIO.HMap.HMapFunctionsOLD.rasterGeom", Nothing, CType(255, TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                    TORTERIOTools.TORTERIOMessaging.MessageAdd("Rasterabstand muss grösser 0.0 sein", "TORTERIO.HMap.HMapFunctionsOLD.rasterGeom", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                     cancel_Flag = False
                 End If
             Else
@@ -41,7 +41,7 @@ Public Class HMapFunctionsOLD
             If Not elements Is Nothing AndAlso elements.Count > 0 Then
                 filtered_ids = elements
             Else
-                TORTERIOTools.TORTERIOMessaging.MessageAdd("Keine Elemente ausgewählt", "TORTERIO.HMap.HMapFunctionsOLD.rasterGeom", Nothing, CType(255, TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                TORTERIOTools.TORTERIOMessaging.MessageAdd("Keine Elemente ausgewählt", "TORTERIO.HMap.HMapFunctionsOLD.rasterGeom", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 cancel_Flag = False
             End If
         End If

@@ -101,13 +101,13 @@ Partial Public Class HMapObjects
                             createObj = myHMapObj
                         End If
                     Else
-                        MessageAdd("Kein Verkehrslinientyp ausgewählt", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                        MessageAdd("Kein Verkehrslinientyp ausgewählt", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                     End If
                 Else
-                    MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                    MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                 End If
             Catch ex As Exception
-                MessageAdd("Fehler beim Erzeugen der Verkehrslinie", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, CType(255, MsgTypes), False, Nothing)
+                MessageAdd("Fehler beim Erzeugen der Verkehrslinie", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, MsgTypes.All, False, Nothing)
             End Try
         End Function
 
@@ -130,11 +130,11 @@ Partial Public Class HMapObjects
                             myHMapObj.pLineObjID = LineObj.ObjectId
                             ' A failed save stops the whole loop at once.
                             If Not myHMapObj.saveCacheData(TrAct, AcadDoc) Then
-                                MessageAdd("Fehler bei Umwandlung zu Verkehrsobjekt, Handle &h" & Hex(LineObj.Handle.Value) & "." & vbCrLf & "Gesamter Vorgang abgebrochen.", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                                MessageAdd("Fehler bei Umwandlung zu Verkehrsobjekt, Handle &h" & Hex(LineObj.Handle.Value) & "." & vbCrLf & "Gesamter Vorgang abgebrochen.", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                                 Return False
                             End If
                         Else
-                            MessageAdd("Kein Verkehrslinientyp ausgewählt", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                            MessageAdd("Kein Verkehrslinientyp ausgewählt", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                         End If
                     Next
                 Else
@@ -142,7 +142,7 @@ Partial Public Class HMapObjects
                 End If
 
             Catch ex As Exception
-                MessageAdd("Feher ", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, CType(255, MsgTypes), False, Nothing)
+                MessageAdd("Feher ", "TORTERIO.HMap.HMapObjects.HMapVerkLinie.createObj", ex, MsgTypes.All, False, Nothing)
                 createObjMultiple = False
             End Try
         End Function
@@ -251,16 +251,16 @@ Partial Public Class HMapObjects
                                 createObj = myHMapObj
                             End If
                         Else
-                            MessageAdd("Kein Verkehrslinientyp ausgewählt", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                            MessageAdd("Kein Verkehrslinientyp ausgewählt", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                         End If
                     Else
-                        MessageAdd("Kein Richtungspfeil gezeigt", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                        MessageAdd("Kein Richtungspfeil gezeigt", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                     End If
                 Else
-                    MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, CType(160, MsgTypes), False, Nothing)
+                    MessageAdd("Kein Element gezeigt oder Element nicht im Modellbereich", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", Nothing, MsgTypes.MsgUserError, False, Nothing)
                 End If
             Catch ex As Exception
-                MessageAdd("Fehler bei Erstellung Verkehrsfläche", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", ex, CType(255, MsgTypes), False, Nothing)
+                MessageAdd("Fehler bei Erstellung Verkehrsfläche", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj", ex, MsgTypes.All, False, Nothing)
             End Try
         End Function
 
@@ -322,7 +322,7 @@ Partial Public Class HMapObjects
                                 ' the direction arrow picked for this area, at scale 1, so
                                 ' moving or turning the arrow changes the fill on the next
                                 ' regeneration.
-                                Dim blRefObjID As ObjectId = BlockRefInsert(TrAct, AcadDoc, ModelSpace, BlockFullName, BlRefObj.Position, LineLayer, New Scale3d(1, 1, 1), BlRefObj.Rotation, True, CType(255, MsgTypes))
+                                Dim blRefObjID As ObjectId = BlockRefInsert(TrAct, AcadDoc, ModelSpace, BlockFullName, BlRefObj.Position, LineLayer, New Scale3d(1, 1, 1), BlRefObj.Rotation, True, MsgTypes.All)
 
                                 If blRefObjID.IsValid Then
                                     Dim BlRef As BlockReference = getObjectByObjectID(TrAct, blRefObjID, OpenMode.ForWrite)
@@ -347,14 +347,14 @@ Partial Public Class HMapObjects
 
 
                                 Else
-                                    MessageAdd("Fehler Erstellung Verkehrsfläche, Block nicht eingesetzt ('" & VerkTypeDef.FBlockName_Fill & "')", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createDispElements", Nothing, CType(255, MsgTypes), False, Nothing)
+                                    MessageAdd("Fehler Erstellung Verkehrsfläche, Block nicht eingesetzt ('" & VerkTypeDef.FBlockName_Fill & "')", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createDispElements", Nothing, MsgTypes.All, False, Nothing)
                                 End If
                             Else
-                                MessageAdd("Fehler Erstellung Verkehrsfläche, Block nicht gefunden ('" & VerkTypeDef.FBlockName_Fill & "')", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createDispElements", Nothing, CType(255, MsgTypes), False, Nothing)
+                                MessageAdd("Fehler Erstellung Verkehrsfläche, Block nicht gefunden ('" & VerkTypeDef.FBlockName_Fill & "')", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createDispElements", Nothing, MsgTypes.All, False, Nothing)
                             End If
 
                         Else
-                            MessageAdd("Fehler bei Segmentierung des Grenzelements", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createDispElements", Nothing, CType(255, MsgTypes), False, Nothing)
+                            MessageAdd("Fehler bei Segmentierung des Grenzelements", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createDispElements", Nothing, MsgTypes.All, False, Nothing)
                         End If
                     End If
 
@@ -411,23 +411,23 @@ Partial Public Class HMapObjects
                                 ' definition, and the fill goes on the second one.
                                 Dim LineLayer As ObjectId = createLayer(TrAct, AcadDoc.Database, VerkHMapTypeDef.ALayerName3, VerkHMapTypeDef.ALayerColor3, -1, 0, "", False, True, 0)
                                 Dim FScale As Scale3d = New Scale3d(1, 1, 1)
-                                Dim blRefObjID As ObjectId = BlockRefInsert(TrAct, AcadDoc, ModelSpace, BlockFullName, acInsPtWCS, LineLayer, FScale, RotAngle, True, CType(255, MsgTypes))
+                                Dim blRefObjID As ObjectId = BlockRefInsert(TrAct, AcadDoc, ModelSpace, BlockFullName, acInsPtWCS, LineLayer, FScale, RotAngle, True, MsgTypes.All)
                                 If blRefObjID.IsValid Then
 
                                     createObj_Richtungspfeil = True
                                 Else
-                                    MessageAdd("Fehler bei Blockeinfügung", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj_Richtungspfeil", Nothing, CType(255, MsgTypes), False, Nothing)
+                                    MessageAdd("Fehler bei Blockeinfügung", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj_Richtungspfeil", Nothing, MsgTypes.All, False, Nothing)
                                 End If
 
                             End If
                         End If
                     End If
                 Else
-                    MessageAdd("Kein Flächentyp gewählt", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj_Richtungspfeil", Nothing, CType(255, MsgTypes), False, Nothing)
+                    MessageAdd("Kein Flächentyp gewählt", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj_Richtungspfeil", Nothing, MsgTypes.All, False, Nothing)
                 End If
 
             Catch ex As Exception
-                MessageAdd("Fehler bei Blockeinfügung", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj_Richtungspfeil", ex, CType(255, MsgTypes), False, Nothing)
+                MessageAdd("Fehler bei Blockeinfügung", "TORTERIO.HMap.HMapObjects.HMapVerkFlaeche.createObj_Richtungspfeil", ex, MsgTypes.All, False, Nothing)
             End Try
         End Function
 

@@ -283,7 +283,7 @@ Partial Public Class HMapObjects
                                                                 End If
                                                             End If
                                                         Catch ex As Exception
-                                                            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler bei Datumsauswertung", ex, CType(160, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                                                            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler bei Datumsauswertung", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgUserError, False, Nothing)
                                                         End Try
 
 

@@ -278,7 +278,7 @@ Partial Public Class HMapObjects
 
             Dim hResult As Boolean = False
 
-            TORTERIOTools.TORTERIOMessaging.MessageAdd2("SaveAsDefaults not implemented yet", Nothing, CType(255, TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+            TORTERIOTools.TORTERIOMessaging.MessageAdd2("SaveAsDefaults not implemented yet", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
 
             Return hResult
 
@@ -523,7 +523,7 @@ Partial Public Class HMapObjects
                     hResult = False
                 End If
             Catch ex As System.Exception
-                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Unbekannter Fehler bei der Abfrage der DGM-Daten", Nothing, CType(255, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Unbekannter Fehler bei der Abfrage der DGM-Daten", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 hResult = False
             End Try
 
@@ -572,7 +572,7 @@ Partial Public Class HMapObjects
 
             Dim hResult As Boolean = False
 
-            TORTERIOTools.TORTERIOMessaging.MessageAdd2("SaveAsDefaults not implemented yet", Nothing, CType(255, TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+            TORTERIOTools.TORTERIOMessaging.MessageAdd2("SaveAsDefaults not implemented yet", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
 
             Return hResult
 
@@ -843,7 +843,7 @@ Partial Public Class HMapObjects
                                 "Daten des VerkehrsObjekts nicht konsistent, " & _
                                 "Detailinformation Abrufen wurde abgebrochen " & _
                                 "(VerkehrObjID: '" & Key & "', Element-Handle: '" & Hex(pDispLines(0).Handle.Value) & "')", _
-                                "TORTERIO.HMap.HMapObjects.HMapVerkBase.getCacheData", ex, CType(255, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                                "TORTERIO.HMap.HMapObjects.HMapVerkBase.getCacheData", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
 
                                 ' A group that cannot be read is reported, and the search goes on
                                 ' with the next "HMapSig" entry. Exit For is reached only after a

@@ -43,7 +43,7 @@ Partial Public Class HMapObjects
                             ' silently and does not change isOK.
                             If HMapProfilePoint.getCADCoord(Me, HMapProfilePnt.Dist0 + pStationBaseOffset, HMapProfilePnt.Height, RefPos, 0) Then
                                 'Block einfügen
-                                Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOID, Me.pPntTextScaleDGM * ScaleAll, 0, True, CType(255, MsgTypes))
+                                Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOID, Me.pPntTextScaleDGM * ScaleAll, 0, True, MsgTypes.All)
                                 If BlRefObjID.IsValid Then
                                     ObjIDs.Add(BlRefObjID)
 
@@ -71,7 +71,7 @@ Partial Public Class HMapObjects
                                     Dim RefPos As Point3d = New Point3d
                                     If HMapProfilePoint.getCADCoord(Me, projectedGeomPoint.Sta, projectedGeomPoint.Elev, RefPos, 0) Then
                                         'Block einfügen
-                                        Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOIDLTG, Me.pPntTextScaleLTG * ScaleAll, 0, True, CType(255, MsgTypes))
+                                        Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOIDLTG, Me.pPntTextScaleLTG * ScaleAll, 0, True, MsgTypes.All)
                                         If BlRefObjID.IsValid Then
                                             ObjIDs.Add(BlRefObjID)
 
@@ -89,7 +89,7 @@ Partial Public Class HMapObjects
                         Next
                     End If
                 Else
-                    MessageAdd("BlockDefinition nicht gefunden ('" & My.Settings.HMapPro_PLinePntBlockName & "')", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineBlocks", Nothing, CType(255, MsgTypes), False, Nothing)
+                    MessageAdd("BlockDefinition nicht gefunden ('" & My.Settings.HMapPro_PLinePntBlockName & "')", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineBlocks", Nothing, MsgTypes.All, False, Nothing)
                     isOK = False
                 End If
 
@@ -137,7 +137,7 @@ Partial Public Class HMapObjects
                         ' negative band offset.
                         If HMapProfilePoint.getCADCoord(Me, StationBaseOffset, BaseHeight, RefPos, -1 * pBandOffset) Then
                             'Block einfügen
-                            Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOID, Me.pAxisTextXScale * ScaleAll, 0, True, CType(255, MsgTypes))
+                            Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOID, Me.pAxisTextXScale * ScaleAll, 0, True, MsgTypes.All)
                             If BlRefObjID.IsValid Then
                                 ObjIDs.Add(BlRefObjID)
 
@@ -184,7 +184,7 @@ Partial Public Class HMapObjects
                                         TextExplObj.Dispose()
                                     Next
                                 Catch ex As System.Exception
-                                    MessageAdd("Fehler bei Basisblock-Linienerstellung", "TORTERIO.HMap.HMapObjects.HMapProfile.createBaseBlock2", Nothing, CType(255, MsgTypes), False, Nothing)
+                                    MessageAdd("Fehler bei Basisblock-Linienerstellung", "TORTERIO.HMap.HMapObjects.HMapProfile.createBaseBlock2", Nothing, MsgTypes.All, False, Nothing)
                                     isOK = False
                                 End Try
 
@@ -193,11 +193,11 @@ Partial Public Class HMapObjects
                             End If
                         End If
                     Catch ex As System.Exception
-                        MessageAdd("Fehler bei Basisblock-Defintion", "TORTERIO.HMap.HMapObjects.HMapProfile.createBaseBlock2", Nothing, CType(255, MsgTypes), False, Nothing)
+                        MessageAdd("Fehler bei Basisblock-Defintion", "TORTERIO.HMap.HMapObjects.HMapProfile.createBaseBlock2", Nothing, MsgTypes.All, False, Nothing)
                         isOK = False
                     End Try
                 Else
-                    MessageAdd("BlockDefinition nicht gefunden ('" & My.Settings.HMapPro_BaseBlockName & "')", "TORTERIO.HMap.HMapObjects.HMapProfile.createBaseBlock2", Nothing, CType(255, MsgTypes), False, Nothing)
+                    MessageAdd("BlockDefinition nicht gefunden ('" & My.Settings.HMapPro_BaseBlockName & "')", "TORTERIO.HMap.HMapObjects.HMapProfile.createBaseBlock2", Nothing, MsgTypes.All, False, Nothing)
                     isOK = False
                 End If
             End If
@@ -237,7 +237,7 @@ Partial Public Class HMapObjects
                                     Dim NewScale As Scale3d = New Scale3d(HMapProfilePnt.BlScaleXProfile * ScaleX, HMapProfilePnt.BlScaleYProfile * ScaleY, 1) * ScaleAll
 
                                     'Block einfügen
-                                    Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOID, NewScale, 0, True, CType(255, MsgTypes))
+                                    Dim BlRefObjID As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert(TrAct, AcadDoc, ModSp, FullFileName, RefPos, BlLayerOID, NewScale, 0, True, MsgTypes.All)
                                     If BlRefObjID.IsValid Then
                                         ObjIDs.Add(BlRefObjID)
                                         ' Stores the inserted symbol on its station so the
@@ -245,12 +245,12 @@ Partial Public Class HMapObjects
                                         HMapProfilePnt.ProfileExtraBlockID = BlRefObjID
                                     Else
                                         isOK = False
-                                        MessageAdd("Fehler bei Profil-Symbol-Erstellung (0)", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineSymbs", Nothing, CType(255, MsgTypes), False, Nothing)
+                                        MessageAdd("Fehler bei Profil-Symbol-Erstellung (0)", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineSymbs", Nothing, MsgTypes.All, False, Nothing)
                                         Exit For
                                     End If
                                 End If
                             Else
-                                MessageAdd("BlockDefinition nicht gefunden ('" & HMapProfilePnt.BlNameProfile & "')", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineBlocks", Nothing, CType(255, MsgTypes), False, Nothing)
+                                MessageAdd("BlockDefinition nicht gefunden ('" & HMapProfilePnt.BlNameProfile & "')", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineBlocks", Nothing, MsgTypes.All, False, Nothing)
                                 isOK = False
                             End If
                         End If
@@ -258,7 +258,7 @@ Partial Public Class HMapObjects
                 Catch ex As System.Exception
                     ' An exception stops the remaining stations. Symbols inserted before it
                     ' stay in ObjIDs.
-                    MessageAdd("Fehler bei Profil-Symbol-Erstellung (1)", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineSymbs", Nothing, CType(255, MsgTypes), False, Nothing)
+                    MessageAdd("Fehler bei Profil-Symbol-Erstellung (1)", "TORTERIO.HMap.HMapObjects.HMapProfile.createPLineSymbs", Nothing, MsgTypes.All, False, Nothing)
                     isOK = False
                 End Try
             End If

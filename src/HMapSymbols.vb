@@ -204,7 +204,7 @@ Public Class HMapSymbols
                     Next
                 Catch ex As Exception
                     ' An error stops the rest of the file. Values already applied stay set.
-                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Einlesen der Konfigurationsdatei fuer 'AutoRotate'", "TORTERIO.HMap.HMapSymbols.InitSymbols_getAutoRotateValues", ex, CType(255, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler beim Einlesen der Konfigurationsdatei fuer 'AutoRotate'", "TORTERIO.HMap.HMapSymbols.InitSymbols_getAutoRotateValues", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 End Try
             End If
         End If
@@ -246,7 +246,7 @@ Public Class HMapSymbols
             Dim BlockName As String = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getBlockName(TrAct, BlRef, True)
             Result = torteRioMapKnownBlock(BlockName, IncludesPNR, IncludesHOEHE)
         Catch ex As Exception
-            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Error getting BlockName", "TORTERIO.HMap.HMapSymbols.torteRioMapKnownBlock", ex, CType(160, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Error getting BlockName", "TORTERIO.HMap.HMapSymbols.torteRioMapKnownBlock", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgUserError, False, Nothing)
         End Try
         Return Result
     End Function

@@ -217,7 +217,7 @@ Public Class UC_ValisObjectCreate
                 COMB_02_DataType.Items.AddRange(HMapValis2_AdminTables.ValisAdmin_TableNameItem.getTables_ObjectsOnly.Keys.ToArray)
                 COMB_02_DataType.SelectedIndex = 0
             Case Else
-                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Detaileinstellungen für Erstellung von Typ: '" & COMB_01_GisObjectType.Text & "' noch nicht implementiert", Nothing, CType(255, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes), False, Nothing)
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Detaileinstellungen für Erstellung von Typ: '" & COMB_01_GisObjectType.Text & "' noch nicht implementiert", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
         End Select
     End Sub
 

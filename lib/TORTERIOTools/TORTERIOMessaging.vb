@@ -136,7 +136,7 @@ Namespace TORTERIO.TORTERIOTools
             End Function
         End Class
 
-        Friend Const SeverityMask As MsgTypes = CType(255, MsgTypes)
+        Friend Const SeverityMask As MsgTypes = MsgTypes.All
         Private Const MaxKept As Integer = 20000
 
         Private ReadOnly pLock As New Object
