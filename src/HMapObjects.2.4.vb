@@ -191,8 +191,7 @@ Partial Public Class HMapObjects
         <System.ComponentModel.Browsable(False)>
         Public ReadOnly Property PNrSortStr() As String
             Get
-                Dim ret As String = PnrToSortStr(Me)
-                Return ret
+                Return PnrToSortStr(Me)
             End Get
         End Property
 

@@ -494,13 +494,11 @@ Partial Public Class HMapValis2
     End Function
 
     Private Function getTextContent(ByRef TrAct As Transaction, ByRef AcadDocDB As Database, ByVal SourceText As String, Optional SourceDataRow As DataRow = Nothing) As String
-      Dim retrVal As String = SourceText
-      Return retrVal
+      Return SourceText
     End Function
 
     Private Function getSourceDataRow(ByRef TrAct As Transaction, ByRef AcadDocDB As Database, ByVal TableName As String, ByVal ID As Integer, ByVal getValueFromDB As Boolean) As DataRow
-      Dim retrVal As DataRow = Nothing
-      Return retrVal
+      Return Nothing
     End Function
 
     Public Shared Function drawGisObjectsInCAD(ByRef TrAct As Transaction, ByRef AcadDocDB As Database, ByVal ModelSpaceOnly As Boolean) As Integer

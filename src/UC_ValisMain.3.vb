@@ -512,13 +512,11 @@ Partial Public Class UC_ValisMain
     ''' Val parse in the selection handler.
     ''' </summary>
     Friend Function getVersionNumber() As Integer
-        Dim resultVersion As Integer = CInt(COMB_01_DbSelect.Text.Split("["c)(1).Replace("]", ""))
-        Return resultVersion
+        Return CInt(COMB_01_DbSelect.Text.Split("["c)(1).Replace("]", ""))
     End Function
     Friend Function getVersionPrefix() As String
         ' For version 12 the prefix is "V_12_".
-        Dim resultPrefix As String = "V_" & getVersionNumber() & "_"
-        Return resultPrefix
+        Return "V_" & getVersionNumber() & "_"
     End Function
     ''' <summary>
     ''' "Proj [12]" gives "Proj". Without "[" the result is "".
@@ -533,8 +531,7 @@ Partial Public Class UC_ValisMain
     Friend Function drawGisOnly() As Boolean
         ' 0 is the value TS01_GIS_CAD_Click stores for TS01_GISy_CADn. Any other value returns
         ' False.
-        Dim resultValue As Boolean = My.Settings.VALIS_QRY_Geom_GIS_CAD = 0
-        Return resultValue
+        Return My.Settings.VALIS_QRY_Geom_GIS_CAD = 0
     End Function
     Private Sub CMD_PlotViewTablesRefresh_Click(sender As Object, e As EventArgs)
         Dim LastErrorMessageID As Long = MessagesLastID()

@@ -679,8 +679,7 @@ Public Class ValisDbConnect
 
     Friend Shared Function existsIDinGRAFIK(ID As Integer) As Boolean
         ' False when no GRAFIK cache is loaded.
-        Dim retVal As Boolean = Not pTableCached_GRAFIK Is Nothing AndAlso pTableCached_GRAFIK.Rows.Contains(ID)
-        Return retVal
+        Return Not pTableCached_GRAFIK Is Nothing AndAlso pTableCached_GRAFIK.Rows.Contains(ID)
     End Function
 
     Private Shared pTableCached_POLYGON As DataTable = Nothing
@@ -995,8 +994,7 @@ Public Class ValisDbConnect
     End Function
 
     Private Shared Function getSegments(LineIDs() As Integer, TablePrefix As String) As DataRow()
-        Dim RET As DataRow() = getSegments(String.Join(",", LineIDs), TablePrefix)
-        Return RET
+        Return getSegments(String.Join(",", LineIDs), TablePrefix)
     End Function
 
     Friend Shared Function getSegments(LineIDsStr As String, TablePrefix As String) As DataRow()
