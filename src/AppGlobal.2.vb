@@ -316,7 +316,7 @@ Partial Public Class AppGlobal
                             ' The inserted block itself is skipped by comparing hex handle
                             ' strings.
                             If Not CType(Hex(tmpEnt.Handle.Value), String) = CType(BlRef, BricscadDb.IAcadBlockReference).Handle Then 'nicht eigenes Element
-                                Dim tmpEntType As String = CType(tmpEnt, Object).GetType.ToString
+                                Dim tmpEntType As String = tmpEnt.GetType.ToString
                                 ' Exact type names are compared, so derived types do not match.
                                 If tmpEntType = GetType(Teigha.DatabaseServices.Line).ToString _
                                         OrElse tmpEntType = GetType(Teigha.DatabaseServices.Polyline).ToString _
@@ -446,7 +446,7 @@ Partial Public Class AppGlobal
             If Not oldHOEHE = 0 Then
                 Try
                     insertionPoint(2) = 0
-                    CType(BlRef, BricscadDb.IAcadBlockReference).InsertionPoint = CType(insertionPoint, Object)
+                    CType(BlRef, BricscadDb.IAcadBlockReference).InsertionPoint = insertionPoint
                 Catch ex As Exception
                 End Try
             End If

@@ -86,7 +86,7 @@ Partial Public Class HMapObjects
                 pGeomBaseObjID = ObjID
                 Dim e0 As Entity = TrAct.GetObject(ObjID, OpenMode.ForRead)
                 pLayerName = e0.Layer
-                Dim etyp As String = CType(e0, Object).GetType.Name
+                Dim etyp As String = e0.GetType.Name
                 ' Dispatch compares the exact runtime type name, so a subclass of a listed type
                 ' does not match and falls through to Case Else.
                 Select Case etyp
@@ -139,7 +139,7 @@ Partial Public Class HMapObjects
                         Dim pg = projectedGeomPoint.getStaElev(tpos, profile)
                         pGeomPoints.Add(pg.Sta, pg)
                     Case Else
-                        TORTERIOMessaging.MessageAdd2("Object inside HMap-Profile can't be evaluated, object-type not supported (" & CType(e0, Object).GetType.Name & ")", _
+                        TORTERIOMessaging.MessageAdd2("Object inside HMap-Profile can't be evaluated, object-type not supported (" & e0.GetType.Name & ")", _
                                                  Nothing, TORTERIOMessaging.MsgTypes.Information + TORTERIOMessaging.MsgTypes.DebugMode, False)
                         ' An unsupported object leaves GeomPoints empty, while GeomObjID and
                         ' LayerName are still set.
