@@ -1,5 +1,0 @@
-Partial Public Class HMapObjects
-
-
-
-End Class
