@@ -247,7 +247,8 @@ Partial Public Class HMapObjects
         Protected pGeomInsideProfileObjIDs As ObjectIdCollection
         Protected pPntSymbDraw As Boolean
 
-        ' Fields as in the AutoCAD copy of this class (HMapProfile.6.vb, HMapObjects.4.2.vb).
+        ' Fields as in the AutoCAD copy of this class (HMapProfile.SigZaunAndProperties.AutoCAD.vb,
+        ' HMapObjects.Profile.CacheData.AutoCAD.vb).
         ''' <summary>
         ''' Keyed by station value, so the points are always ordered by ascending station.
         ''' </summary>
