@@ -940,7 +940,7 @@ Public Class F_Eigentuemer
                 mStr = pGstEigentuemerFamname.Trim
                 ' A legal person (flag "JA", any case) with an empty family name is shown by its
                 ' designation. Only the CSV constructor sets the flag.
-                If mStr.Length <= 0 AndAlso pGstEigentuemerIstJuristisch.Trim.ToUpper = "JA" Then mStr = pGstEigentuemerBezeichnung
+                If mStr.Length <= 0 AndAlso pGstEigentuemerIstJuristisch IsNot Nothing AndAlso pGstEigentuemerIstJuristisch.Trim.ToUpper = "JA" Then mStr = pGstEigentuemerBezeichnung
 
                 Return mStr
             End Get

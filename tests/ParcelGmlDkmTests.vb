@@ -213,6 +213,24 @@ Public Class ParcelGmlDkmTests
     End Sub
 
     <Fact>
+    Public Sub OwnerRegisters_OldFixedFormat_OwnerWithoutFamilyName_StillShown()
+        Start()
+        Dim dir As String = NewDir("gsttxt_")
+        Dim gst As String = Path.Combine(dir, "gst.txt"), ez As String = Path.Combine(dir, "ez.txt")
+        File.WriteAllLines(gst, {Fixed((1, "45001"), (7, "123"), (12, "4"), (30, "0"), (32, "51"), (52, "VHW1"), (62, "45001"), (68, "12"))})
+        ' the family name (from column 47 to the first underscore) is empty
+        Dim head As String = "45001" & "45001" & "   12" & "   1" & " " & "1".PadLeft(13) & "2".PadLeft(13)
+        File.WriteAllLines(ez, {head & "_Hans_1960-01-01_Hauptstraße 1_4020 Linz_"})
+        S.HMap_GstBeschriftung_FileName_GstToEz = gst
+        S.HMap_GstBeschriftung_FileName_EzToEigentuemer = ez
+        Using fe As New F_Eigentuemer
+            GetType(WinForms.Form).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fe, {EventArgs.Empty})
+            Dim parcel As WinForms.TreeNode = Assert.Single(fe.TREE_GstEzEigentuemer.Nodes.Cast(Of WinForms.TreeNode))
+            Assert.Equal(" Hans (1960-01-01), 4020 Linz, Hauptstraße 1", Assert.Single(parcel.Nodes("VHW1").Nodes.Cast(Of WinForms.TreeNode)).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OwnerLabels_LabelBlockMissing_ReportsAndInsertsNothing()
         Dim gst As String = Nothing, ez As String = Nothing
         Dim doc As Document = ParcelDrawing(gst, ez)
