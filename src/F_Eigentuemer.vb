@@ -856,7 +856,7 @@ Public Class F_Eigentuemer
             pFileStructure = 3
             Try
                 pKG1 = removeQuotationMarks(FieldsStr(0))
-                pKG1 = removeQuotationMarks(FieldsStr(1))
+                pKG2 = removeQuotationMarks(FieldsStr(1))
                 pGst = removeQuotationMarks(TORTERIO_StringPart(FieldsStr(2), 0, "/"))
                 ' IIf is an ordinary function, so both branches are evaluated and
                 ' TORTERIO_StringPart runs even when field 2 has no slash. Only the result is

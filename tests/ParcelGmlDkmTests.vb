@@ -231,6 +231,27 @@ Public Class ParcelGmlDkmTests
     End Sub
 
     <Fact>
+    Public Sub OwnerRegisters_OldQuotedCommaFormat_OwnersJoinTheirParcel()
+        Start()
+        Dim dir As String = NewDir("gsttxt_")
+        Dim gst As String = Path.Combine(dir, "gst.txt"), ez As String = Path.Combine(dir, "ez.txt")
+        ' parcel: KG, parcel number, EZ, KG of the EZ, area, map sheet, VHW, boundary index
+        File.WriteAllLines(gst, {"""KG"",""GSTNR"",""EZ"",""KGEZ"",""FLAECHE"",""MBL"",""VHW"",""GK""",
+                                 """45001"",""123/4"",""12"",""45001"",""500"","""",""VHW1"","""""})
+        ' owner: KG, KG of the EZ, parcel number, EZ, name, street, postcode and town, share
+        File.WriteAllLines(ez, {"""KG"",""KGEZ"",""GSTNR"",""EZ"",""NAME"",""STRASSE"",""POSTLEITZAHL"",""ANTEIL""",
+                                """45001"",""45001"",""123/4"",""12"",""Maier Hans"",""Hauptstraße 1"",""4020 Linz"",""1/2"""})
+        S.HMap_GstBeschriftung_FileName_GstToEz = gst
+        S.HMap_GstBeschriftung_FileName_EzToEigentuemer = ez
+        Using fe As New F_Eigentuemer
+            GetType(WinForms.Form).GetMethod("OnLoad", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fe, {EventArgs.Empty})
+            Dim parcel As WinForms.TreeNode = Assert.Single(fe.TREE_GstEzEigentuemer.Nodes.Cast(Of WinForms.TreeNode))
+            Assert.Equal("123/4@45001 (EZ:12)", parcel.Text)
+            Assert.Equal("Maier Hans  (), 4020 Linz, Hauptstraße 1", Assert.Single(parcel.Nodes("VHW1").Nodes.Cast(Of WinForms.TreeNode)).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OwnerLabels_LabelBlockMissing_ReportsAndInsertsNothing()
         Dim gst As String = Nothing, ez As String = Nothing
         Dim doc As Document = ParcelDrawing(gst, ez)
