@@ -693,7 +693,7 @@ Partial Public Class ValisEnvironmentContent
                                     End If
 
                                     'die restlichen Zeilen des Eintrags überspringen
-                                    i += tEnvSettingsFileItem_SYMBLINIENTAB_Item.pLinesRead
+                                    i += tEnvSettingsFileItem_SYMBLINIENTAB_Item.pLinesRead - 1
                                 Else
                                     'falls falsches Ende, weitermachen
                                 End If

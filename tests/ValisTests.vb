@@ -312,6 +312,33 @@ Public Class ValisTests
     End Sub
 
     <Fact>
+    Public Sub Environment_ReadsEverySymbolLineEntry()
+        ' An environment beside the shipped layer table: a symbol line table of two entries, each a code line and its data line.
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_valis_env_slin")
+        Directory.CreateDirectory(Path.Combine(dir, "env"))
+        Directory.CreateDirectory(Path.Combine(dir, "tab"))
+        File.Copy(Path.Combine(Path.GetDirectoryName(ShippedEnvironment()), "valis-tabellen", "LAYER.lay"), Path.Combine(dir, "tab", "LAYER.lay"), True)
+        File.WriteAllText(Path.Combine(dir, "tab", "SYMB.slin"), "VALIS4.1.1" & vbLf & "A" & vbLf & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbTab & "3.5" & vbTab & "1" & vbTab & "4.5" & vbTab & "0" & vbTab & "POST2" & vbLf &
+                          "B" & vbLf & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbTab & "2.5" & vbTab & "1" & vbTab & "4.5" & vbTab & "0" & vbTab & "POST2" & vbLf)
+        File.WriteAllText(Path.Combine(dir, "env", "valis.env"), "PROJEKTION" & vbTab & "3" & vbLf & "LAYERTABELLE" & vbTab & "../tab/LAYER" & vbLf &
+                          "SYMBOLLINIENTABELLE" & vbTab & "../tab/SYMB" & vbLf)
+        Dim oldFile As String = S.VALIS_EnvironmentFile
+        S.VALIS_EnvironmentFile = Path.Combine(dir, "env", "valis.env")
+        ' As at a start: the environment and its form are set up anew, which reads the tables.
+        ValisEnvironmentContent.pValisEnvContent = Nothing
+        ValisEnvironmentContent.pValisEnvForm = Nothing
+        Try
+            Assert.True(ValisEnvironmentContent.initEnvironment(False, False, False))
+            Assert.Equal(3.5, ValisEnvironmentContent.getSYMBOLLINIEN("A").Dist)
+            Assert.Equal(2.5, ValisEnvironmentContent.getSYMBOLLINIEN("B").Dist)
+        Finally
+            S.VALIS_EnvironmentFile = oldFile
+            ValisEnvironmentContent.pValisEnvContent = Nothing
+            ValisEnvironmentContent.pValisEnvForm = Nothing
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ConnectionCheck_WithAWrongPassword_Fails()
         ValisDrawing()
         Dim ui As UC_ValisMain = ValisApp.pUIValisControl
