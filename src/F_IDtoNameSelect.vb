@@ -60,8 +60,8 @@ Partial Public Class F_IDtoNameSelect
                         RetVal = MyBase.EditValue(context, provider, value)
                     Else
                         Dim dgvr As DataGridViewRow = AppForm.DGV_Values.SelectedRows(0)
-                        Dim DisplayText As String = dgvr.Cells(1).Value.ToString
-                        Dim ID As Integer = CInt(dgvr.Cells(0).Value.ToString)
+                        Dim DisplayText As String = dgvr.Cells(0).Value.ToString
+                        Dim ID As Integer = CInt(dgvr.Cells(1).Value.ToString)
                         RetVal = TextToPG(ID, DisplayText)
                     End If
                 Else
@@ -148,7 +148,7 @@ Partial Public Class F_IDtoNameSelect
         Friend Shared Sub setSelectedRow(ByRef AppForm As F_IDtoNameSelect, ID As Integer)
             If AppForm.DGV_Values.Rows.Count > 0 Then
                 For Each actRow As DataGridViewRow In AppForm.DGV_Values.Rows
-                    If actRow.Cells(0).Value = ID Then
+                    If actRow.Cells(1).Value = ID Then
                         AppForm.DGV_Values.CurrentCell = actRow.Cells(0)
                         Exit For
                     Else : Debug.Print("")

@@ -338,6 +338,57 @@ Public Class ValisTests
         End Try
     End Sub
 
+    ''' <summary>The property grid's context of a property named LayerName, as the layer name editor gets it.</summary>
+    Private Class LayerNameContext
+        Implements System.ComponentModel.ITypeDescriptorContext
+        Public Property LayerName As String
+        Public ReadOnly Property Container As System.ComponentModel.IContainer Implements System.ComponentModel.ITypeDescriptorContext.Container
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public ReadOnly Property Instance As Object Implements System.ComponentModel.ITypeDescriptorContext.Instance
+            Get
+                Return Me
+            End Get
+        End Property
+        Public ReadOnly Property PropertyDescriptor As System.ComponentModel.PropertyDescriptor Implements System.ComponentModel.ITypeDescriptorContext.PropertyDescriptor
+            Get
+                Return System.ComponentModel.TypeDescriptor.GetProperties(Me)("LayerName")
+            End Get
+        End Property
+        Public Sub OnComponentChanged() Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanged
+        End Sub
+        Public Function OnComponentChanging() As Boolean Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanging
+            Return True
+        End Function
+        Public Function GetService(serviceType As Type) As Object Implements IServiceProvider.GetService
+            Return Nothing
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub LayerNameEditor_PreselectsTheStoredLayer_AndOkReturnsIt()
+        TestHost.NewDrawing()
+        Dim oldFile As String = S.VALIS_EnvironmentFile
+        S.VALIS_EnvironmentFile = ShippedEnvironment()
+        ValisEnvironmentContent.pValisEnvContent = Nothing
+        ValisEnvironmentContent.pValisEnvForm = Nothing
+        Try
+            Assert.True(ValisEnvironmentContent.initEnvironment(False, False, False))
+            ' The property holds the shipped table's second layer; the user opens the list and clicks OK.
+            Dim stored As String = F_IDtoNameSelect.DGVSelect.TextToPG(6, ValisEnvironmentContent.getLayerName(6))
+            Dim result As Object = Nothing
+            SymbolLibrary.WhileModal(Sub() result = New F_IDtoNameSelect.DGVSelect().EditValue(New LayerNameContext, Nothing, stored),
+                                     Sub(f) CType(f, F_IDtoNameSelect).CMD_OK.PerformClick())
+            Assert.Equal(stored, result)
+        Finally
+            S.VALIS_EnvironmentFile = oldFile
+            ValisEnvironmentContent.pValisEnvContent = Nothing
+            ValisEnvironmentContent.pValisEnvForm = Nothing
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ConnectionCheck_WithAWrongPassword_Fails()
         ValisDrawing()
