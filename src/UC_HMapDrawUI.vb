@@ -398,7 +398,7 @@ Public Class UC_HMapDrawUI
           ' functions and leaves the grid as it is.
           Me.DGV_LayerReplaces.Rows.Clear()
           Dim HMapDrawSerializer As New XmlSerializer(GetType(HMapDrawFuncConfig))
-          ConfigFileStream = New FileStream(FullFileName, FileMode.Open)
+          ConfigFileStream = New FileStream(FullFileName, FileMode.Open, FileAccess.Read)
           Dim ImportedData As New HMapDrawFuncConfig
           ImportedData = CType(HMapDrawSerializer.Deserialize(ConfigFileStream), HMapDrawFuncConfig)
           If Not ImportedData Is Nothing AndAlso Not ImportedData.FunctionsList Is Nothing AndAlso ImportedData.FunctionsList.Count > 0 Then

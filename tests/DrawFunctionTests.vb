@@ -445,6 +445,21 @@ Public Class DrawFunctionTests
         Assert.Equal(1, Ui.DGV_LayerReplaces.Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub Catalogue_FileOpenElsewhereForReading_StillLoads()
+        Start()
+        LoadCatalogue(Func("Gerade", "Linien", "Linie", "GR"), Filter("Kataster", "K_*"))
+        ' another program reads the catalogue and lets others only read it meanwhile
+        Using hold As New IO.FileStream(Settings.TORTERIOAcadAppsPath & "\HMapNET\HMapDrawFunctions\HMap_Kataster_T.xml", IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            Using t As Timer = ProfileDrawTests.OnModal(Sub(f) f.DialogResult = DialogResult.OK)
+                GetType(UC_HMapDrawUI).GetField("pEnableEvaluated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Ui, False)
+                Assert.True(Ui.Initialize())
+            End Using
+        End Using
+        Assert.Equal("Linie", CType(Node("Linien\Gerade").Tag, DrawFunc).FunctionName)
+        Assert.Equal(1, Ui.DGV_LayerReplaces.Rows.Count)
+    End Sub
+
     ' ------------------------------------------------------------------ parcel division frame / block
 
     <Fact>
