@@ -1495,9 +1495,10 @@ Public Class UC_HMapDrawUI
         Dim ShortBlDat As Type2Block
         ShortBlDat = CType(HMapSymbols.HMapBlockInfos(BlockKey), Type2Block)
         Dim Model As Teigha.DatabaseServices.BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, Teigha.DatabaseServices.OpenMode.ForWrite)
-        ' Uses the selected filter row and the dropped function's LayerName; if that layer cannot
-        ' be created, the current layer is used.
-        Dim NewLayerName As String = UCControlObj.getCombinedLayerName()
+        ' Uses the selected filter row and the dropped function's LayerName; without a selected row,
+        ' or if that layer cannot be created, the current layer is used.
+        Dim NewLayerName As String = ""
+        If UCControlObj.DGV_LayerReplaces.SelectedRows.Count > 0 Then NewLayerName = UCControlObj.getCombinedLayerName()
         Dim NewLayerId As Teigha.DatabaseServices.ObjectId = TORTERIOAcTools.createLayer(TrAct, AcadDoc.Database, NewLayerName, 7, -1, 0, "", True, True, 0)
         If Not NewLayerId.IsValid Then NewLayerId = AcadDoc.Database.Clayer
         Dim BlScaleF As Double = HMapDWGMassstab / 1000

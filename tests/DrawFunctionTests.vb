@@ -606,6 +606,23 @@ Public Class DrawFunctionTests
     End Sub
 
     <Fact>
+    Public Sub FernzielEinfDreh_WithoutLayerNameOrFilterRow_InsertsOnTheCurrentLayer()
+        Dim doc As Document = Start()
+        LoadSymbols(Sub(dir)
+                        WriteSymbol(dir, "PKT", "Punkte", "PNR=")
+                        WriteSymbol(dir, "FZ", "Punkte", "ZIEL=")
+                    End Sub)
+        AppGlobal.HMapDWGMassstab = 500
+        LoadCatalogue(Func("Fernziel", "Punkte", "Fernziel Einf Dreh", "", "FZ;ZIEL"), "")
+        Dim base As ObjectId = AddSymbol(doc, "PKT", 2, 3, "PNR=1")
+        Dim target As ObjectId = AddSymbol(doc, "PKT", 12, 13, "PNR=77")
+        Drag(NewFunc("Fernziel Einf Dreh", "", "FZ;ZIEL"), base, target)
+        Dim added As List(Of ObjectId) = TestHost.ModelSpaceIds(doc, "INSERT").Except({base, target}).ToList()
+        Assert.Single(added)
+        Assert.Equal(LayerOf(doc, base), LayerOf(doc, added(0)))
+    End Sub
+
+    <Fact>
     Public Sub BlockErsetzen_SwapsThePickedSymbolOnFilteredLayersKeepingValues()
         Dim doc As Document = Start()
         LoadSymbols(Sub(dir)
