@@ -250,9 +250,10 @@ Public Class Type2Block
             ReadType2Block.BlockName = TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(ReadType2Block.BlockName, -1, "\")
             ReadType2Block.Description = FileName
         Catch ex As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Fehler bei Block-CFG: '" & FileName & "'", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.ALL, False, Nothing)
+            ReadType2Block = Nothing
         End Try
-        ' Also reached after any error above. The caller then gets the defaults plus whatever
-        ' lines were read before the failure, and BlockName may still be Nothing.
+        ' After any error above the file is reported and Nothing is returned, so the caller skips it.
         Return ReadType2Block
     End Function
 

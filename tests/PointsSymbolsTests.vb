@@ -137,6 +137,20 @@ Public Class PointsSymbolsTests
     End Sub
 
     <Fact>
+    Public Sub InitSymbols_ACfgThatCannotBeRead_IsReportedAndSkipped_TheOthersLoad()
+        TestHost.NewDrawing()
+        Dim dir As String = NewSymbolLibrary()
+        ' the same attribute twice
+        SymbolLibrary.WriteSymbol(dir, "STEIN", "GROUP:Steine" & vbLf & "ATT:NR{V}{NR}{<NR>}" & vbLf & "ATT:NR{V}{NR}{<NR>}", "NR")
+        Dim lastErr As Long = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err)
+        Assert.True(HMapSymbols.InitSymbols())
+        Assert.True(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(lastErr))
+        Assert.False(HMapSymbols.torteRioMapKnownBlock("STEIN"))
+        Assert.Equal(",HP,", HMapSymbols.BlockNames_PNR)
+        Assert.Equal(",BAUM,", HMapSymbols.BlockNames_WIPEOUT)
+    End Sub
+
+    <Fact>
     Public Sub PointAlongCurve_InsertsASymbolFromAGroupSubfolder()
         Dim doc As Document = SymbolDrawing()
         Dim group As String = IO.Path.Combine(Settings.TORTERIOAcadAppsPath, "Symbols", "HMap", "Vegetation")
