@@ -248,7 +248,7 @@ Partial Public Class AppGlobal
         Dim ret As Boolean
         Dim bLast As Long = MessagesLastID(MsgTypes.AllMessages)
 
-        If HMapCommandBeforeStart(False) Then
+        If HMapCommandBeforeStart(True) Then
             Try
                 If pAcadDocHandler Is Nothing Then
                     MsgBox("HMap-AutoCAD Handler nicht initialisiert")

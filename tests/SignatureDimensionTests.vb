@@ -626,6 +626,19 @@ Public Class SignatureDimensionTests
                                              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Properties_EditedInTheGrid_SavedByTheUpdateCommand_RedrawTheSignature()
+        Dim doc As Document = Start()
+        TestHost.Answer(AddLine(doc, 0, 10, 20, 10), AddLine(doc, 0, 0, 20, 0))
+        AppGlobal.createSigBoesch()
+        doc.Editor.SetImpliedSelection(WithXData(doc, "HMapSig").ToArray)
+        CType(HMapSelection.PGSelectedObjects(0), HMapObjects.HMapSigBoesch).SigDist = 10
+        Dim shown As New List(Of String)
+        SymbolLibrary.WhileModal(Sub() AppGlobal.HMapUpdateStartFromCommandLine(), Sub(f) shown.Add(f.Text))
+        Assert.Empty(shown)
+        Assert.Equal(New Double() {10, 5, 10}, SigLines(doc).ToArray)
+    End Sub
+
     ''' <summary>The Y extent (end minus start) of each line in the signature blocks.</summary>
     Private Shared Function SigLineDy(doc As Document) As List(Of Double)
         Dim dys As New List(Of Double)
