@@ -248,7 +248,7 @@ Public Class UC_ValisObjectCreate
     End Sub
 
     Private Sub CMD_Cancel_Click(sender As Object, e As EventArgs) Handles CMD_Cancel.Click
-        pFormClosedWith = FormCloseType.GisAndObject ' richtig wäre ja .Canceled => also nicht speichern
+        pFormClosedWith = FormCloseType.Cancel
         RaiseEvent closeAction()
     End Sub
 

@@ -457,6 +457,15 @@ Public Class ValisTests
     End Sub
 
     <Fact>
+    Public Sub CreateForm_Cancel_ClosesWithCancel()
+        ValisDrawing()
+        Click("CMD_EditAndCreate_PointCreate_Click")
+        Dim f As F_ValisObjectCreate = TestHost.SharedField(GetType(F_ValisObjectCreate), "pFormShared")
+        GetType(UC_ValisObjectCreate).GetMethod("CMD_Cancel_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.UC_ValisObjectCreate1, {Nothing, EventArgs.Empty})
+        Assert.Equal(UC_ValisObjectCreate.FormCloseType.Cancel, f.UC_ValisObjectCreate1.FormClosedWith)
+    End Sub
+
+    <Fact>
     Public Sub PointMove_MovesThePickedPointAndMarksItChanged()
         Dim doc As Document = ValisDrawing()
         TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
