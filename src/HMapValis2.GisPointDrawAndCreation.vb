@@ -402,8 +402,9 @@ Partial Public Class HMapValis2
 
             retStr &= SdoStr & ","
             ' The ID is computed inside the INSERT as the current maximum plus one. For example,
-            ' MAX(ID)=41 gives 42. On an empty table MAX returns NULL, and NULL+1 is NULL.
-            retStr &= "(SELECT MAX(ID) as MAXID FROM " & TableName & ")+1,"
+            ' MAX(ID)=41 gives 42. On an empty table MAX returns NULL, which COALESCE turns into 0,
+            ' so the first row gets 1.
+            retStr &= "(SELECT COALESCE(MAX(ID), 0) as MAXID FROM " & TableName & ")+1,"
             retStr &= objLayer.ToString & ","
             retStr &= objPRO.ToString & ","
             retStr &= objVersion.ToString & ","

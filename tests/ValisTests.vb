@@ -524,6 +524,23 @@ Public Class ValisTests
     End Class
 
     <Fact>
+    Public Sub SaveChangedItems_NewPointIntoAnEmptyTable_GetsIDOne()
+        ValisDrawing()
+        ' A version without points yet.
+        Sql("DELETE FROM V_1_PUNKT WHERE ID >= :p0", 9000)
+        Click("COMB_01_PlotViewSelect_SelectedIndexChanged")
+        TestHost.Answer(New Point3d(400, 400, 0))
+        CreateWithForm("CMD_EditAndCreate_PointCreate_Click", "CreationType", 1, "Code", 12)
+        Try
+            Click("CMD_Save_SaveChangedItems_Click")
+            Assert.Equal(1L, CLng(Sql("SELECT ID FROM V_1_PUNKT WHERE X = :p0 AND Y = :p1", 400.0, 400.0)))
+        Finally
+            ' Its ID lies below the test rows that SeedRows clears.
+            Sql("DELETE FROM V_1_PUNKT WHERE X = :p0 AND Y = :p1 AND ID < :p2", 400.0, 400.0, 9000)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SaveChangedItems_WritesTheEditedLabelAndTheNewPoint()
         Dim doc As Document = ValisDrawing()
         TestHost.Answer(New Point3d(0, 0, 0), New Point3d(1000, 1000, 0))
