@@ -331,7 +331,8 @@ Partial Public Class HMapValis2
                     ' name.
                     Dim SDOVal As String = String.Concat(":PARAM_SDO")
                     sqlInsertString &= getSqlInsertString_VALUES(GisTableName, SDOVal) & ","
-                    sqlInsertString &= PKode & ", "
+                    ' The code goes in as the bind variable :PARAM_CODE, as text like its column.
+                    sqlInsertString &= ":PARAM_CODE, "
                     sqlInsertString &= Mode.ToString & ", "
                     sqlInsertString &= PointObj.Position.X.ToString.Replace(",", ".") & ", "
                     sqlInsertString &= PointObj.Position.Y.ToString.Replace(",", ".") & ", "
@@ -350,6 +351,7 @@ Partial Public Class HMapValis2
                     Dim test As HMapValisDbConnector.TORTERIOSpatialItems.TORTERIOSpatialGeom = HMapValis2_GeomToOracle.convertPntToOraObj(PointObj.Position.X, PointObj.Position.Y)
                     Dim myCmdParams As New List(Of HMapValisDbConnector.TORTERIOOraDefs.TORTERIOOraParameter)
                     myCmdParams.Add(New HMapValisDbConnector.TORTERIOOraDefs.TORTERIOOraParameter("PARAM_SDO", test))
+                    myCmdParams.Add(New HMapValisDbConnector.TORTERIOOraDefs.TORTERIOOraParameter("PARAM_CODE", PKode))
 
                     retValue = HMapValisDbConnector.TORTERIOOracleConnect.saveGeom2(ValisDbConnect.getDbConn(ResetConnection, outputMsgBox, outputErrMsg).OraConn, sqlInsertString, myCmdParams)
                     ' The point's XData, from which the next save reads its ID, takes the ID that the INSERT gave

@@ -44,14 +44,20 @@ Namespace HMapValisDbConnector.TORTERIOOraDefs
         End Function
     End Class
 
-    ''' <summary>A geometry bound to the statement's variable :ParamName.</summary>
+    ''' <summary>A geometry, or another value, bound to the statement's variable :ParamName.</summary>
     Public Class TORTERIOOraParameter
         Public ReadOnly Property ParamName As String
         Public ReadOnly Property Geom As TORTERIOSpatialGeom
+        Public ReadOnly Property Value As Object
 
         Public Sub New(paramName As String, geom As TORTERIOSpatialGeom)
             Me.ParamName = paramName
             Me.Geom = geom
+        End Sub
+
+        Public Sub New(paramName As String, value As Object)
+            Me.ParamName = paramName
+            Me.Value = value
         End Sub
     End Class
 
