@@ -27,8 +27,8 @@ Partial Public Class HMapObjects
                 My.Settings.HMapPro_AxisTextYScale = pAxisTextYScale
                 My.Settings.HMapPro_AxisTicsXInterval = pTicsXInterval
                 My.Settings.HMapPro_AxisTicsXShow = pTicsXShow
-                My.Settings.HMapPro_AxisTicsYInterval = pTicsXInterval
-                My.Settings.HMapPro_AxisTicsYShow = pTicsXShow
+                My.Settings.HMapPro_AxisTicsYInterval = pTicsYInterval
+                My.Settings.HMapPro_AxisTicsYShow = pTicsYShow
                 My.Settings.HMapPro_BlrefShow = pBlRefShow
                 My.Settings.HMapPro_DiagScaleAll = pScaleAll
                 My.Settings.HMapPro_DiagScaleX = pScaleX
@@ -71,8 +71,8 @@ Partial Public Class HMapObjects
                 pAxisTextYScale = My.Settings.HMapPro_AxisTextYScale
                 pTicsXInterval = My.Settings.HMapPro_AxisTicsXInterval
                 pTicsXShow = My.Settings.HMapPro_AxisTicsXShow
-                pTicsXInterval = My.Settings.HMapPro_AxisTicsYInterval
-                pTicsXShow = My.Settings.HMapPro_AxisTicsYShow
+                pTicsYInterval = My.Settings.HMapPro_AxisTicsYInterval
+                pTicsYShow = My.Settings.HMapPro_AxisTicsYShow
                 pBlRefShow = My.Settings.HMapPro_BlrefShow
                 pScaleAll = My.Settings.HMapPro_DiagScaleAll
                 pScaleX = My.Settings.HMapPro_DiagScaleX
@@ -125,8 +125,8 @@ Partial Public Class HMapObjects
                     .pAxisTextYScale = ProfObj.pAxisTextYScale
                     .pTicsXInterval = ProfObj.pTicsXInterval
                     .pTicsXShow = ProfObj.pTicsXShow
-                    .pTicsXInterval = ProfObj.pTicsXInterval
-                    .pTicsXShow = ProfObj.pTicsXShow
+                    .pTicsYInterval = ProfObj.pTicsYInterval
+                    .pTicsYShow = ProfObj.pTicsYShow
                     .pBlRefShow = ProfObj.pBlRefShow
                     .pScaleAll = ProfObj.pScaleAll
                     .pScaleX = ProfObj.pScaleX
