@@ -368,7 +368,7 @@ Partial Public Class HMapValis2
                 End If
 
 
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd2("Error saving back to database",
                                          ex, TORTERIOMessaging.MsgTypes.Err, False,
                                          Nothing)
