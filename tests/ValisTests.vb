@@ -285,16 +285,20 @@ Public Class ValisTests
     End Sub
 
     <Fact>
-    Public Sub Environment_ReadsEveryAttributeLabelEntry_AndSkipsAnEmptyTable()
-        ' An environment beside the shipped layer table: two attribute-label entries and an empty layer colour table.
+    Public Sub Environment_ReadsEveryEntryOfItsTables_AndSkipsAnEmptyTable()
+        ' An environment beside the shipped layer table: two attribute-label entries, a symbol line table of two entries
+        ' (each a code line and its data line) and an empty layer colour table.
         Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_valis_env")
         Directory.CreateDirectory(Path.Combine(dir, "env"))
         Directory.CreateDirectory(Path.Combine(dir, "tab"))
         File.Copy(Path.Combine(Path.GetDirectoryName(ShippedEnvironment()), "valis-tabellen", "LAYER.lay"), Path.Combine(dir, "tab", "LAYER.lay"), True)
         File.WriteAllText(Path.Combine(dir, "tab", "ATTR.tat"), "VALIS4.2.1" & vbLf & "A" & vbLf & vbTab & "PUNKT" & vbTab & "1" & vbLf & vbTab & "NR" & vbTab & "1" & vbLf & "B" & vbLf & vbTab & "PUNKT" & vbTab & "2" & vbLf)
+        File.WriteAllText(Path.Combine(dir, "tab", "SYMB.slin"), "VALIS4.1.1" & vbLf & "A" & vbLf & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbTab & "3.5" & vbTab & "1" & vbTab & "4.5" & vbTab & "0" & vbTab & "POST2" & vbLf &
+                          "B" & vbLf & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbTab & "2.5" & vbTab & "1" & vbTab & "4.5" & vbTab & "0" & vbTab & "POST2" & vbLf)
         File.WriteAllText(Path.Combine(dir, "tab", "LFARB.lfa"), "")
         File.WriteAllText(Path.Combine(dir, "env", "valis.env"), "PROJEKTION" & vbTab & "3" & vbLf & "LAYERTABELLE" & vbTab & "../tab/LAYER" & vbLf &
-                          "ATTRIBUTBESCHRIFTUNGSTABELLE" & vbTab & "../tab/ATTR" & vbLf & "LAYERFARBENTABELLE" & vbTab & "../tab/LFARB" & vbLf)
+                          "ATTRIBUTBESCHRIFTUNGSTABELLE" & vbTab & "../tab/ATTR" & vbLf & "SYMBOLLINIENTABELLE" & vbTab & "../tab/SYMB" & vbLf &
+                          "LAYERFARBENTABELLE" & vbTab & "../tab/LFARB" & vbLf)
         Dim oldFile As String = S.VALIS_EnvironmentFile
         S.VALIS_EnvironmentFile = Path.Combine(dir, "env", "valis.env")
         ' As at a start: the environment and its form are set up anew, which reads the tables.
@@ -304,31 +308,6 @@ Public Class ValisTests
             Assert.True(ValisEnvironmentContent.initEnvironment(False, False, False))
             Assert.NotNull(ValisEnvironmentContent.getATTRIBUTBESCHRIFTUNGDEF("A"))
             Assert.NotNull(ValisEnvironmentContent.getATTRIBUTBESCHRIFTUNGDEF("B"))
-        Finally
-            S.VALIS_EnvironmentFile = oldFile
-            ValisEnvironmentContent.pValisEnvContent = Nothing
-            ValisEnvironmentContent.pValisEnvForm = Nothing
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub Environment_ReadsEverySymbolLineEntry()
-        ' An environment beside the shipped layer table: a symbol line table of two entries, each a code line and its data line.
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "hmap_valis_env_slin")
-        Directory.CreateDirectory(Path.Combine(dir, "env"))
-        Directory.CreateDirectory(Path.Combine(dir, "tab"))
-        File.Copy(Path.Combine(Path.GetDirectoryName(ShippedEnvironment()), "valis-tabellen", "LAYER.lay"), Path.Combine(dir, "tab", "LAYER.lay"), True)
-        File.WriteAllText(Path.Combine(dir, "tab", "SYMB.slin"), "VALIS4.1.1" & vbLf & "A" & vbLf & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbTab & "3.5" & vbTab & "1" & vbTab & "4.5" & vbTab & "0" & vbTab & "POST2" & vbLf &
-                          "B" & vbLf & vbTab & "1" & vbTab & "0" & vbTab & "0" & vbTab & "2.5" & vbTab & "1" & vbTab & "4.5" & vbTab & "0" & vbTab & "POST2" & vbLf)
-        File.WriteAllText(Path.Combine(dir, "env", "valis.env"), "PROJEKTION" & vbTab & "3" & vbLf & "LAYERTABELLE" & vbTab & "../tab/LAYER" & vbLf &
-                          "SYMBOLLINIENTABELLE" & vbTab & "../tab/SYMB" & vbLf)
-        Dim oldFile As String = S.VALIS_EnvironmentFile
-        S.VALIS_EnvironmentFile = Path.Combine(dir, "env", "valis.env")
-        ' As at a start: the environment and its form are set up anew, which reads the tables.
-        ValisEnvironmentContent.pValisEnvContent = Nothing
-        ValisEnvironmentContent.pValisEnvForm = Nothing
-        Try
-            Assert.True(ValisEnvironmentContent.initEnvironment(False, False, False))
             Assert.Equal(3.5, ValisEnvironmentContent.getSYMBOLLINIEN("A").Dist)
             Assert.Equal(2.5, ValisEnvironmentContent.getSYMBOLLINIEN("B").Dist)
         Finally
